@@ -18,7 +18,7 @@ Public Class frmCSV
 
         Dim templeteResouce As Byte()
         Dim templeteFile As String
-        Dim TableDefines(,) As String
+        Dim TableDefines As Object
         Dim errMsg As String = ""
 
         folderDialog.Description = "CSVフォルダ選択"
@@ -41,7 +41,7 @@ Public Class frmCSV
         AppSettings(pCurrentPath)
         templeteResouce = My.Resources.DatabaseDefineSubInfo
 
-        templeteFile = getExcelSubFileName
+        templeteFile = getExcelSubFileName(True, False, False, True)
         If System.IO.File.Exists(templeteFile) Then
             If creExcelBackup(templeteFile) = False Then
                 Cursor.Current = Cursors.Default
@@ -52,7 +52,8 @@ Public Class frmCSV
 
 
         ' 設定Excelを生成
-        If getSettingsAllCsvData(selectingPath, TableDefines) = False Then
+        Dim sOutLogPath As String = pCurrentPath & ".\..\output\log\" & Format(Now(), "yyyy-MM-dd_HH-mm-ss") & ".log"
+        If getSettingsAllCsvData(selectingPath, TableDefines, sOutLogPath) = False Then
             MessageBox.Show("例外エラーが発生しました" & vbNewLine & vbNewLine &
                             Err.Number & " : " &
                             Err.Description, "異常終了(CSV抽出)", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -65,13 +66,13 @@ Public Class frmCSV
 
         ' The blank template is already on disk here, so a False result leaves that unfilled
         ' template in place.
-        If creExcelFile(templeteFile, TableDefines) = False Then
+        If creExcelFile(templeteFile, TableDefines, sOutLogPath) = False Then
             Cursor.Current = Cursors.Default
             Exit Sub
         End If
 
         Cursor.Current = Cursors.Default
-        MessageBox.Show("設定ExcelファイルにCSV内容を取込みました" & vbNewLine & vbNewLine & "　" & getExcelSubFileName(False) & errMsg, "Excel生成", MessageBoxButtons.OK, MessageBoxIcon.Information)
+        MessageBox.Show("設定ExcelファイルにCSV内容を取込みました" & vbNewLine & vbNewLine & "　" & getExcelSubFileName(False, False, False, True) & errMsg, "Excel生成", MessageBoxButtons.OK, MessageBoxIcon.Information)
         Exit Sub
 
 catchEx:
@@ -87,7 +88,7 @@ catchEx:
         Dim templeteContent(,) As String
         Dim templeteResouce As Byte()
 
-        templeteFile = getExcelSubFileName()
+        templeteFile = getExcelSubFileName(True, False, False, True)
         If templeteFile = "" Then Exit Sub
 
         templeteResouce = My.Resources.DatabaseDefineSubInfo
@@ -108,7 +109,7 @@ catchEx:
         On Error GoTo catchEx
         ' An empty selection gives a value of 0, which the check below rejects.
         Dim inCastType As EnmInExcel = cmbInExcelClass.SelectedValue
-        Dim templeteFile As String = getTableDefineExcelFileName
+        Dim templeteFile As String = getTableDefineExcelFileName(False, False, False, False)
         Dim backupMsg As String = ""
 
         'Classの選択がされていない場合はアラート
@@ -253,11 +254,11 @@ catchEx:
     Private Sub btnBlankExcel_Click(sender As Object, e As EventArgs) Handles btnBlankExcel.Click
         On Error GoTo catchEx
         ' An existing file is backed up below even after the user confirms the overwrite.
-        Dim templeteFile As String = getExcelSubFileName()
+        Dim templeteFile As String = getExcelSubFileName(True, False, False, True)
         Dim backupMsg As String = ""
 
         If System.IO.File.Exists(templeteFile) Then
-            If MessageBox.Show("ファイルが既に存在します。上書きしてもよろしいですか。" & vbNewLine & vbNewLine & "　" & getExcelSubFileName(False), "テンプレートExcel出力", MessageBoxButtons.OKCancel, MessageBoxIcon.Information) = DialogResult.Cancel Then
+            If MessageBox.Show("ファイルが既に存在します。上書きしてもよろしいですか。" & vbNewLine & vbNewLine & "　" & getExcelSubFileName(False, False, False, True), "テンプレートExcel出力", MessageBoxButtons.OKCancel, MessageBoxIcon.Information) = DialogResult.Cancel Then
                 Exit Sub
             End If
         End If
@@ -275,7 +276,7 @@ catchEx:
 
         System.IO.File.WriteAllBytes(templeteFile, templeteResouce)
 
-        MessageBox.Show("テンプレートExcelファイルを保存しました" & vbNewLine & vbNewLine & "　" & getExcelSubFileName(False) & backupMsg, "テンプレートExcel出力", MessageBoxButtons.OK, MessageBoxIcon.Information)
+        MessageBox.Show("テンプレートExcelファイルを保存しました" & vbNewLine & vbNewLine & "　" & getExcelSubFileName(False, False, False, True) & backupMsg, "テンプレートExcel出力", MessageBoxButtons.OK, MessageBoxIcon.Information)
         Exit Sub
 catchEx:
         MessageBox.Show("例外エラーが発生しました" & vbNewLine & vbNewLine &

@@ -678,7 +678,7 @@ Partial Public Class frmSettings
 
         ' A5ER and Excel sources are files, so no connection is tried and no message is shown for
         ' them.
-        If conSettings.Dbtype <> EnmDB.A5ER And conSettings.Dbtype <> EnmDB.Excel Then
+        If conSettings.Dbtype <> EnmDB.A5M2 And conSettings.Dbtype <> EnmDB.Excel Then
             If judgeConnectDB(conSettings, blnBackup) Then
                 MessageBox.Show("接続に成功しました", "テスト接続", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Else

@@ -164,9 +164,9 @@ Module modAccessA5ER
                     name = picData
                     unitInfo.Id = picData
                     If section = C_A5ER_SEC_ENTITY Then
-                        unitInfo.ObjectType = EnmTableType.Table
+                        unitInfo.ObjectType = EnmDBObjectType.Table
                     Else
-                        unitInfo.ObjectType = EnmTableType.View
+                        unitInfo.ObjectType = EnmDBObjectType.View
                     End If
 
                 ElseIf (section = C_A5ER_SEC_ENTITY Or section = C_A5ER_SEC_VIEW) And line.IndexOf(C_A5ER_KEY_TBL_NAME_COM) > -1 Then
@@ -388,7 +388,7 @@ Module modAccessA5ER
     ''' "identity" and a "nextval" inside the default are case-sensitive; only the leading "nextval"
     ''' test ignores case.
     ''' </summary>
-    Private Function editSequenceCol(ByVal iColInfo, ByVal iIdUpperLower As EnmUpLo)
+    Private Function editSequenceCol(ByVal iColInfo As Object, ByVal iIdUpperLower As EnmUpLo)
         Dim unitRec
         ' unitRec and iColInfo refer to the same array, so a check further down reads values that
         ' an earlier branch has already rewritten.
@@ -427,7 +427,7 @@ Module modAccessA5ER
     End Function
 
     Private Function creForeignKeyId(ByVal iDBtype As EnmDBWeb, _
-                                     ByVal iForeignKeyInfo, _
+                                     ByVal iForeignKeyInfo As Object, _
                                      ByVal iIdx As Long) As String
         '----------------------------------------
         '外部キー名がない場合は、SSで命名する。

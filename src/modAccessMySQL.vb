@@ -9,6 +9,34 @@ Module modAccessMySQL
     Private pTableIdForeign As String
     Private pTableIdForeignCols As String
 
+    ' 外部キー情報のテーブル名（INFORMATION_SCHEMA）
+    Private Enum EnmTableId
+        INNODB_FOREIGN
+        INNODB_FOREIGN_COLS
+        INNODB_SYS_FOREIGN
+        INNODB_SYS_FOREIGN_COLS
+    End Enum
+
+    ' 日付型
+    Private Enum EnmDateType
+        [DATE]
+        TIME
+        DATETIME
+        TIMESTAMP
+        YEAR
+    End Enum
+
+    ' 文字型
+    Private Enum EnmCharaType
+        [CHAR]
+        VARCHAR
+    End Enum
+
+    ' 初期値（EXTRA）
+    Private Enum EnmDefaultVal
+        AUTO_INCREMENT
+    End Enum
+
     '--------------------------------------------------------------------------------
     '    Function : 対象のデータベースのコネクション情報を取得する [MySQL]
     '
@@ -63,10 +91,10 @@ Module modAccessMySQL
 
         ' MariaDB is detected by the word appearing anywhere in the version string, ignoring case.
         ' Anything else is reported as MySQL.
-        If InStr(pVersion.ToUpper, modCommon.EnmDBName.MariaDB.ToString.ToUpper) > 0 Then
-            oDBTypeName = modCommon.EnmDBName.MariaDB.ToString()
+        If InStr(pVersion.ToUpper, C_DB_TYPE_NAME_MARIADB.ToUpper) > 0 Then
+            oDBTypeName = C_DB_TYPE_NAME_MARIADB
         Else
-            oDBTypeName = modCommon.EnmDBName.MySQL.ToString()
+            oDBTypeName = C_DB_TYPE_NAME_MYSQL
         End If
         ' The connection is handed back still open. The caller owns it and must close it.
         oConn = MySQLCon
@@ -120,25 +148,25 @@ Module modAccessMySQL
         'Forを使ったうざったい表記にわざわざ変えたりしなくても良い 
         For Each drSrc In dTable.Rows
             dr = dt.NewRow
-            dr.Item(EnmTableList.objid.ToString) = drSrc.Item("TABLE_ID").ToString              'オブジェクトID
-            dr.Item(EnmTableList.objname.ToString) = ""                                         'オブジェクト名
-            dr.Item(EnmTableList.objcomment.ToString) = drSrc.Item("TABLE_COMMENT").ToString    'コメント
-            dr.Item(EnmTableList.tag.ToString) = ""                                             'タグ
-            dr.Item(EnmTableList.schema.ToString) = ""                                          'スキーマ
+            dr.Item(C_OBJ_LIST_TAG.ObjId.ToString) = drSrc.Item("TABLE_ID").ToString              'オブジェクトID
+            dr.Item(C_OBJ_LIST_TAG.ObjName.ToString) = ""                                         'オブジェクト名
+            dr.Item(C_OBJ_LIST_TAG.ObjComment.ToString) = drSrc.Item("TABLE_COMMENT").ToString    'コメント
+            dr.Item(C_OBJ_LIST_TAG.Tag.ToString) = ""                                             'タグ
+            dr.Item(C_OBJ_LIST_TAG.Schema.ToString) = ""                                          'スキーマ
             ' Only TABLE_TYPE exactly "VIEW" is recorded as a view. Every other type that is not
             ' excluded above is recorded as a table.
             If drSrc.Item("TABLE_TYPE").ToString = "VIEW" Then
-                dr.Item(EnmTableList.objtypeno.ToString) = CStr(modCommon.EnmDBObjectType.View)    'オブジェクト種類:ビュー
+                dr.Item(C_OBJ_LIST_TAG.ObjTypeNo.ToString) = CStr(modCommon.EnmDBObjectType.View)    'オブジェクト種類:ビュー
             Else
-                dr.Item(EnmTableList.objtypeno.ToString) = CStr(modCommon.EnmDBObjectType.Table)   'オブジェクト種類:テーブル
+                dr.Item(C_OBJ_LIST_TAG.ObjTypeNo.ToString) = CStr(modCommon.EnmDBObjectType.Table)   'オブジェクト種類:テーブル
             End If
-            dr.Item(EnmTableList.primarykeyid.ToString) = ""                                    '主キーインデックスのID
-            dr.Item(EnmTableList.addtableflg.ToString) = "0"                                    '追加テーブルフラグ
-            dr.Item(EnmTableList.orgobjid.ToString) = ""                                        '追加テーブルの場合、元になったオブジェクトのID
-            dr.Item(EnmTableList.createddl.ToString) = ""                                       'Create DDL
-            dr.Item(EnmTableList.exist_idx.ToString) = "0"                                      'インデックス存在有無
-            dr.Item(EnmTableList.exist_fk.ToString) = "0"                                       '外部キー存在有無
-            dr.Item(EnmTableList.exist_tr.ToString) = "0"                                       'トリガー存在有無
+            dr.Item(C_OBJ_LIST_TAG.PrimaryKeyId.ToString) = ""                                    '主キーインデックスのID
+            dr.Item(C_OBJ_LIST_TAG.AddTableFlg.ToString) = "0"                                    '追加テーブルフラグ
+            dr.Item(C_OBJ_LIST_TAG.OrgObjId.ToString) = ""                                        '追加テーブルの場合、元になったオブジェクトのID
+            dr.Item(C_OBJ_LIST_TAG.CreateDDL.ToString) = ""                                       'Create DDL
+            dr.Item(C_OBJ_LIST_TAG.ExistIdx.ToString) = "0"                                      'インデックス存在有無
+            dr.Item(C_OBJ_LIST_TAG.ExistFK.ToString) = "0"                                       '外部キー存在有無
+            dr.Item(C_OBJ_LIST_TAG.ExistTr.ToString) = "0"                                       'トリガー存在有無
             dt.Rows.Add(dr)
         Next
 
@@ -192,13 +220,13 @@ Module modAccessMySQL
         Dim mAdapter As New MySqlConnector.MySqlDataAdapter(command)
 
         'テーブル情報追加
-        wReturn.Add(iTableH.Item("objid"), EnmTableId.tableid.ToString)
-        wReturn.Add(iTableH.Item("objname"), EnmTableId.tablename.ToString)
-        wReturn.Add(iTableH.Item("objtypeno"), EnmTableId.objttypeno.ToString)
-        wReturn.Add(iTableH.Item("objcomment"), EnmTableId.tblcomment.ToString)
-        wReturn.Add(iTableH.Item("tag"), EnmTableId.tag.ToString)
-        wReturn.Add(iTableH.Item("schema"), EnmTableId.schema.ToString)
-        wReturn.Add(iTableH.Item("primarykeyid"), EnmTableId.primarykeyid.ToString)
+        wReturn.Add(iTableH.Item("objid"), C_DB_TAG.TableId.ToString)
+        wReturn.Add(iTableH.Item("objname"), C_DB_TAG.TableName.ToString)
+        wReturn.Add(iTableH.Item("objtypeno"), C_DB_TAG.ObjTypeNo.ToString)
+        wReturn.Add(iTableH.Item("objcomment"), C_DB_TAG.TableComment.ToString)
+        wReturn.Add(iTableH.Item("tag"), C_DB_TAG.Tag.ToString)
+        wReturn.Add(iTableH.Item("schema"), C_DB_TAG.Schema.ToString)
+        wReturn.Add(iTableH.Item("primarykeyid"), C_DB_TAG.PrimaryKeyId.ToString)
 
         'カラムデータ取得
         wSql = "select"
@@ -240,22 +268,22 @@ Module modAccessMySQL
             wColNo += 1
 
             dt = dtTableInfo.NewRow
-            dt.Item(EnmTableInfoCol.no.ToString) = wColNo.ToString      'No
-            dt.Item(EnmTableInfoCol.id.ToString) = wRow.Item("col_id").ToString   '物理カラム名
-            dt.Item(EnmTableInfoCol.name.ToString) = ""    '論理カラム名
-            dt.Item(EnmTableInfoCol.type.ToString) = wRow.Item("data_type").ToString   'データ型
+            dt.Item(C_DB_TAG.No.ToString) = wColNo.ToString      'No
+            dt.Item(C_DB_TAG.Id.ToString) = wRow.Item("col_id").ToString   '物理カラム名
+            dt.Item(C_DB_TAG.Name.ToString) = ""    '論理カラム名
+            dt.Item(C_DB_TAG.Type.ToString) = wRow.Item("data_type").ToString   'データ型
             If wRow.Item("pri").ToString = "*" Then '主キー
-                dt.Item(EnmTableInfoCol.pk.ToString) = "PK"
+                dt.Item(C_DB_TAG.PK.ToString) = "PK"
             Else
-                dt.Item(EnmTableInfoCol.pk.ToString) = ""
+                dt.Item(C_DB_TAG.PK.ToString) = ""
             End If
             If wRow.Item("nullable").ToString = "YES" Then 'Null許可
-                dt.Item(EnmTableInfoCol.null.ToString) = ""
+                dt.Item(C_DB_TAG.[Null].ToString) = ""
             Else
-                dt.Item(EnmTableInfoCol.null.ToString) = "No"
+                dt.Item(C_DB_TAG.[Null].ToString) = "No"
             End If
 
-            dt.Item(EnmTableInfoCol.code.ToString) = ""
+            dt.Item(C_DB_TAG.Code.ToString) = ""
 
             ' Only an EXTRA equal to auto_increment, in any case, takes the identity branch. Any
             ' other EXTRA text is treated as a column with an ordinary default.
@@ -268,9 +296,9 @@ Module modAccessMySQL
                     wRow.Item("def_val").ToString.ToUpper.IndexOf("NOW") > -1) Then
                     ' Defaults containing CURRENT_TIMESTAMP or NOW anywhere are recased to the
                     ' IdUpperLower setting. All other defaults are copied unchanged.
-                    dt.Item(EnmTableInfoCol.defval.ToString) = modCommon.retUpperLower(wRow.Item("def_val").ToString, iSettings.IdUpperLower)
+                    dt.Item(C_DB_TAG.DefVal.ToString) = modCommon.retUpperLower(wRow.Item("def_val").ToString, iSettings.IdUpperLower)
                 Else
-                    dt.Item(EnmTableInfoCol.defval.ToString) = wRow.Item("def_val").ToString
+                    dt.Item(C_DB_TAG.DefVal.ToString) = wRow.Item("def_val").ToString
                 End If
 
                 ' The type match is by substring, so DATETIME and TIMESTAMP also match the shorter
@@ -279,11 +307,11 @@ Module modAccessMySQL
                 ' becomes '2000-01-01'. CURRENT_TIMESTAMP starts with a letter and stays bare.
                 For Each wTmpSql In dateTypes
                     '日付型のデフォルト設定がある場合
-                    If (InStr(dt.Item(EnmTableInfoCol.type.ToString).ToUpper, wTmpSql.ToString) > 0) Then
+                    If (InStr(dt.Item(C_DB_TAG.Type.ToString).ToUpper, wTmpSql.ToString) > 0) Then
                         '先頭が数字 かつ 文字データを示す文字がない場合
                         If IsNumeric(Mid(wRow.Item("def_val").ToString, 1, 1)) And (InStr(wRow.Item("def_val").ToString, "'") = 0) Then
                             '前後に追加
-                            dt.Item(EnmTableInfoCol.defval.ToString) = "'" & wRow.Item("def_val").ToString & "'"
+                            dt.Item(C_DB_TAG.DefVal.ToString) = "'" & wRow.Item("def_val").ToString & "'"
                         End If
                         Exit For
                     End If
@@ -294,10 +322,10 @@ Module modAccessMySQL
                 ' stays empty and so looks the same as no default.
                 For Each wTmpSql In charaTypes
                     '文字型のデフォルト設定ありの場合
-                    If (InStr(dt.Item(EnmTableInfoCol.type.ToString).ToUpper, wTmpSql.ToString) > 0) Then
+                    If (InStr(dt.Item(C_DB_TAG.Type.ToString).ToUpper, wTmpSql.ToString) > 0) Then
                         '前後に追加
                         If (InStr(wRow.Item("def_val").ToString, "'") = 0 And wRow.Item("def_val").ToString <> "") Then
-                            dt.Item(EnmTableInfoCol.defval.ToString) = "'" & wRow.Item("def_val").ToString & "'"
+                            dt.Item(C_DB_TAG.DefVal.ToString) = "'" & wRow.Item("def_val").ToString & "'"
                         End If
                         Exit For
                     End If
@@ -305,13 +333,13 @@ Module modAccessMySQL
 
             Else
                 'Identity制約があるカラムの場合
-                dt.Item(EnmTableInfoCol.defval.ToString) = modCommon.retUpperLower(wRow.Item("identity_info").ToString, iSettings.IdUpperLower)
+                dt.Item(C_DB_TAG.DefVal.ToString) = modCommon.retUpperLower(wRow.Item("identity_info").ToString, iSettings.IdUpperLower)
 
             End If
 
-            dt.Item(EnmTableInfoCol.join.ToString) = ""   'ジョイン
-            dt.Item(EnmTableInfoCol.comment.ToString) = wRow.Item("comment").ToString '論理名
-            dt.Item(EnmTableInfoCol.seqopt.ToString) = "" 'シーケンスオプション
+            dt.Item(C_DB_TAG.Join.ToString) = ""   'ジョイン
+            dt.Item(C_DB_TAG.Comment.ToString) = wRow.Item("comment").ToString '論理名
+            dt.Item(C_DB_TAG.SeqOpt.ToString) = "" 'シーケンスオプション
 
 
             dtTableInfo.Rows.Add(dt)
@@ -323,7 +351,7 @@ Module modAccessMySQL
         dTable.Dispose()
 
         '戻り値
-        wReturn.Add(dtTableInfo, EnmTableId.tableinfo.ToString)
+        wReturn.Add(dtTableInfo, C_DB_TAG.TableInfo.ToString)
 
         oTableInfo = wReturn
         Return True
@@ -402,9 +430,9 @@ Module modAccessMySQL
             If idxid_bef <> wDBRow.Item("index_name").ToString And
                 idxid_bef <> "" Then
                 'インデックスID切り替わり時
-                wKey.Add(idxid_bef, EnmIndexId.indexid.ToString)
-                wKey.Add(uniq_bef, EnmIndexId.uniq.ToString)
-                wKey.Add(wRet, EnmIndexId.cols.ToString)
+                wKey.Add(idxid_bef, C_DB_TAG.IndexId.ToString)
+                wKey.Add(uniq_bef, C_DB_TAG.Uniq.ToString)
+                wKey.Add(wRet, C_DB_TAG.Cols.ToString)
                 'カラム順に格納
                 ReDim Preserve wReturn(cnt)
                 wReturn(cnt) = wKey
@@ -414,9 +442,9 @@ Module modAccessMySQL
             End If
 
             wRow = wRet.NewRow
-            wRow.Item(EnmIndexColsCol.no.ToString) = wDBRow.Item("key_ordinal").ToString   'No
-            wRow.Item(EnmIndexColsCol.id.ToString) = wDBRow.Item("colid").ToString          '物理カラム名
-            wRow.Item(EnmIndexColsCol.comment.ToString) = wDBRow.Item("comment").ToString   'カラムコメント
+            wRow.Item(C_DB_TAG.No.ToString) = wDBRow.Item("key_ordinal").ToString   'No
+            wRow.Item(C_DB_TAG.Id.ToString) = wDBRow.Item("colid").ToString          '物理カラム名
+            wRow.Item(C_DB_TAG.Comment.ToString) = wDBRow.Item("comment").ToString   'カラムコメント
             wRet.Rows.Add(wRow)
 
             idxid_bef = wDBRow.Item("index_name").ToString
@@ -435,9 +463,9 @@ Module modAccessMySQL
         ' wReturn stays a zero-length array rather than Nothing.
         If Not wRet.Rows.Count = 0 Then
             '最終作成分の格納
-            wKey.Add(idxid_bef, EnmIndexId.indexid.ToString)
-            wKey.Add(uniq_bef, EnmIndexId.uniq.ToString)
-            wKey.Add(wRet, EnmIndexId.cols.ToString)
+            wKey.Add(idxid_bef, C_DB_TAG.IndexId.ToString)
+            wKey.Add(uniq_bef, C_DB_TAG.Uniq.ToString)
+            wKey.Add(wRet, C_DB_TAG.Cols.ToString)
             'カラム順に格納
             ReDim Preserve wReturn(cnt)
             wReturn(cnt) = wKey
@@ -568,11 +596,11 @@ Module modAccessMySQL
                wFkey_bef <> "" Then
                 '外部キー切り替わり時
 
-                wKey.Add(wFkey_bef.Replace(iSettings.Dbname.ToUpper, "").Replace(iSettings.Dbname.ToLower, "").Replace("/", ""), EnmForeignKeyId.foreignkeyid.ToString)
-                wKey.Add(wDeleteRule_bef, EnmForeignKeyId.deleterule.ToString)
-                wKey.Add(wUpdateRule_bef, EnmForeignKeyId.updaterule.ToString)
-                wKey.Add(wRefRev_bef, EnmForeignKeyId.refrev.ToString)
-                wKey.Add(wRet, EnmForeignKeyId.cols.ToString)
+                wKey.Add(wFkey_bef.Replace(iSettings.Dbname.ToUpper, "").Replace(iSettings.Dbname.ToLower, "").Replace("/", ""), C_DB_TAG.ForeignKeyId.ToString)
+                wKey.Add(wDeleteRule_bef, C_DB_TAG.DeleteRule.ToString)
+                wKey.Add(wUpdateRule_bef, C_DB_TAG.UpdateRule.ToString)
+                wKey.Add(wRefRev_bef, C_DB_TAG.RefRev.ToString)
+                wKey.Add(wRet, C_DB_TAG.Cols.ToString)
                 'カラム順に格納
                 ReDim Preserve wReturn(cnt)
                 wReturn(cnt) = wKey
@@ -581,13 +609,13 @@ Module modAccessMySQL
                 wRet = getInitForeignKeyData()
             End If
             wRow = wRet.NewRow
-            wRow.Item(EnmForeignKeyIdCol.tableid.ToString) = wDBRow.Item("TABLE_ID").ToString.Replace(iSettings.Dbname.ToUpper, "").Replace(iSettings.Dbname.ToLower, "").Replace("/", "")   'テーブルスキーマのテーブルID
-            wRow.Item(EnmForeignKeyIdCol.schema.ToString) = ""   'テーブルのスキーマ
+            wRow.Item(C_DB_TAG.TableId.ToString) = wDBRow.Item("TABLE_ID").ToString.Replace(iSettings.Dbname.ToUpper, "").Replace(iSettings.Dbname.ToLower, "").Replace("/", "")   'テーブルスキーマのテーブルID
+            wRow.Item(C_DB_TAG.Schema.ToString) = ""   'テーブルのスキーマ
 
-            wRow.Item(EnmForeignKeyIdCol.id.ToString) = wDBRow.Item("COL_ID").ToString   'カラムID
-            wRow.Item(EnmForeignKeyIdCol.reftableid.ToString) = wDBRow.Item("REF_TABLE_ID").ToString.Replace(iSettings.Dbname.ToUpper, "").Replace(iSettings.Dbname.ToLower, "").Replace("/", "")   '相手先テーブルID
-            wRow.Item(EnmForeignKeyIdCol.refschema.ToString) = ""   '相手先のスキーマ
-            wRow.Item(EnmForeignKeyIdCol.refid.ToString) = wDBRow.Item("REF_COL_ID").ToString   '相手先カラムID
+            wRow.Item(C_DB_TAG.Id.ToString) = wDBRow.Item("COL_ID").ToString   'カラムID
+            wRow.Item(C_DB_TAG.RefTableId.ToString) = wDBRow.Item("REF_TABLE_ID").ToString.Replace(iSettings.Dbname.ToUpper, "").Replace(iSettings.Dbname.ToLower, "").Replace("/", "")   '相手先テーブルID
+            wRow.Item(C_DB_TAG.RefSchema.ToString) = ""   '相手先のスキーマ
+            wRow.Item(C_DB_TAG.RefId.ToString) = wDBRow.Item("REF_COL_ID").ToString   '相手先カラムID
             wRet.Rows.Add(wRow)  '行追加
 
             wFkey_bef = wDBRow.Item("FK_ID").ToString
@@ -601,11 +629,11 @@ Module modAccessMySQL
 
         If Not wRet.Rows.Count = 0 Then
             '最終作成分の格納
-            wKey.Add(wFkey_bef.Replace(iSettings.Dbname.ToUpper, "").Replace(iSettings.Dbname.ToLower, "").Replace("/", ""), EnmForeignKeyId.foreignkeyid.ToString)
-            wKey.Add(wDeleteRule_bef, EnmForeignKeyId.deleterule.ToString)
-            wKey.Add(wUpdateRule_bef, EnmForeignKeyId.updaterule.ToString)
-            wKey.Add(wRefRev_bef, EnmForeignKeyId.refrev.ToString)
-            wKey.Add(wRet, EnmForeignKeyId.cols.ToString)
+            wKey.Add(wFkey_bef.Replace(iSettings.Dbname.ToUpper, "").Replace(iSettings.Dbname.ToLower, "").Replace("/", ""), C_DB_TAG.ForeignKeyId.ToString)
+            wKey.Add(wDeleteRule_bef, C_DB_TAG.DeleteRule.ToString)
+            wKey.Add(wUpdateRule_bef, C_DB_TAG.UpdateRule.ToString)
+            wKey.Add(wRefRev_bef, C_DB_TAG.RefRev.ToString)
+            wKey.Add(wRet, C_DB_TAG.Cols.ToString)
             'カラム順に格納
             ReDim Preserve wReturn(cnt)
             wReturn(cnt) = wKey
@@ -673,8 +701,8 @@ Module modAccessMySQL
             wDefinition = wRow.Item("definition").ToString.Replace("`", "").Replace(iSettings.Dbname & ".", "")
         Next
 
-        wReturn.Add(iTableH.Item("objid"), EnmTableId.viewid.ToString)       'ビューのテーブルID
-        wReturn.Add(wDefinition, EnmTableId.viewformula.ToString)       '定義
+        wReturn.Add(iTableH.Item("objid"), C_DB_TAG.ViewId.ToString)       'ビューのテーブルID
+        wReturn.Add(wDefinition, C_DB_TAG.ViewFormula.ToString)       '定義
 
         command.Dispose()
         mAdapter.Dispose()
@@ -714,7 +742,7 @@ Module modAccessMySQL
         End If
 
         '使用テーブル対応
-        wReturn.Add(String.Join(",", wUseTableIds), EnmTableId.viewusetablelist.ToString)   '使用テーブルリスト
+        wReturn.Add(String.Join(",", wUseTableIds), C_DB_TAG.ViewUseTableList.ToString)   '使用テーブルリスト
 
         command.Dispose()
         mAdapter.Dispose()
@@ -793,12 +821,12 @@ Module modAccessMySQL
             ' An event name outside the three enum names leaves sEventNo as the empty string set
             ' above.
             Select Case dr.Item("EVENT_NAME").ToString.ToUpper      'イベント
-                Case EnmTriggerEvent.INSERT.ToString
-                    wReturn(wCnt).sEventNo = EnmTriggerEvent.INSERT
-                Case EnmTriggerEvent.UPDATE.ToString
-                    wReturn(wCnt).sEventNo = EnmTriggerEvent.UPDATE
-                Case EnmTriggerEvent.DELETE.ToString
-                    wReturn(wCnt).sEventNo = EnmTriggerEvent.DELETE
+                Case getEvenName(EnmTrigerEventNo.Insert)
+                    wReturn(wCnt).sEventNo = EnmTrigerEventNo.Insert
+                Case getEvenName(EnmTrigerEventNo.Update)
+                    wReturn(wCnt).sEventNo = EnmTrigerEventNo.Update
+                Case getEvenName(EnmTrigerEventNo.Delete)
+                    wReturn(wCnt).sEventNo = EnmTrigerEventNo.Delete
             End Select
             wReturn(wCnt).sTiming = dr.Item("TIMING").ToString           'タイミング
             ' CInt throws if ACTION_ORDER is empty or not numeric.

@@ -701,9 +701,9 @@ Module modAccessOracle
         ' An event other than a single INSERT, UPDATE or DELETE, such as "INSERT OR UPDATE", gives
         ' a null EVENT_NO, which sorts last, and sEventNo stays empty below.
         wSql += ",CASE TRIGGERING_EVENT"
-        wSql += " WHEN 'INSERT' THEN '" & modCommon.EnmTrigEventType.Ins & "'"
-        wSql += " WHEN 'UPDATE' THEN '" & modCommon.EnmTrigEventType.Upd & "'"
-        wSql += " WHEN 'DELETE' THEN '" & modCommon.EnmTrigEventType.Del & "'"
+        wSql += " WHEN 'INSERT' THEN '" & EnmTrigerEventNo.Insert & "'"
+        wSql += " WHEN 'UPDATE' THEN '" & EnmTrigerEventNo.Update & "'"
+        wSql += " WHEN 'DELETE' THEN '" & EnmTrigerEventNo.Delete & "'"
         wSql += " END EVENT_NO"
         wSql += ",TRIGGERING_EVENT EVENT_NAME"
         wSql += ",TRIGGER_TYPE TIMING"
@@ -738,11 +738,11 @@ Module modAccessOracle
             wTrigger(wNo).sEventNo = ""
             Select Case wR("EVENT_NAME").ToString.ToUpper
                 Case "INSERT"
-                    wTrigger(wNo).sEventNo = modCommon.EnmTrigEventType.Ins
+                    wTrigger(wNo).sEventNo = EnmTrigerEventNo.Insert
                 Case "UPDATE"
-                    wTrigger(wNo).sEventNo = modCommon.EnmTrigEventType.Upd
+                    wTrigger(wNo).sEventNo = EnmTrigerEventNo.Update
                 Case "DELETE"
-                    wTrigger(wNo).sEventNo = modCommon.EnmTrigEventType.Del
+                    wTrigger(wNo).sEventNo = EnmTrigerEventNo.Delete
                 Case Else
             End Select
             wTrigger(wNo).sTiming = wR("TIMING").ToString

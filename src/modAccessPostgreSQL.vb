@@ -600,8 +600,8 @@ L0:
         oIndexInfo = oIdxInfo
 
         Select Case iSettings.Dbtype
-            Case EnmDBType.Oracle
-            Case EnmDBType.MySQL
+            Case EnmDB.Oracle
+            Case EnmDB.MySQL
         End Select
 
         Return True
@@ -780,8 +780,8 @@ L0:
         oForeignKeyInfo = oFkInfo
 
         Select Case iSettings.Dbtype
-            Case EnmDBType.Oracle
-            Case EnmDBType.MySQL
+            Case EnmDB.Oracle
+            Case EnmDB.MySQL
         End Select
 
         Return True
@@ -878,8 +878,8 @@ L0:
         oViewInfo = cResults
 
         Select Case iSettings.Dbtype
-            Case EnmDBType.Oracle
-            Case EnmDBType.MySQL
+            Case EnmDB.Oracle
+            Case EnmDB.MySQL
         End Select
 
         Return True

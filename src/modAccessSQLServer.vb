@@ -689,8 +689,8 @@ Module modAccessSQLServer
         ' enum values are concatenated into the SQL as numeric text, so sSrcType holds that number
         ' as a string.
         sSrcInfoSQL = sSrcInfoSQL & " CASE t1.type"
-        sSrcInfoSQL = sSrcInfoSQL & " WHEN 'P' THEN '" & EnmDBObjectType.Procedure & "'"
-        sSrcInfoSQL = sSrcInfoSQL & " ELSE '" & EnmDBObjectType.Function1 & "'"
+        sSrcInfoSQL = sSrcInfoSQL & " WHEN 'P' THEN '" & EnmDBObjectType.Proc & "'"
+        sSrcInfoSQL = sSrcInfoSQL & " ELSE '" & EnmDBObjectType.Func & "'"
         sSrcInfoSQL = sSrcInfoSQL & " END type"
         sSrcInfoSQL = sSrcInfoSQL & ",t1.name srcid"
         sSrcInfoSQL = sSrcInfoSQL & ",t2.definition src"

@@ -89,7 +89,7 @@ Module modGetData
 
         ' Excel and none have no server, so no tunnel is opened and no connect line is logged for
         ' them.
-        If iSettings.Dbtype <> EnmDB.none And iSettings.Dbtype <> EnmDB.Excel Then
+        If iSettings.Dbtype <> EnmDB.A5M2 And iSettings.Dbtype <> EnmDB.Excel Then
             'SSH接続
             If iSettings.SshSw Then
                 Dim sshClientSetting As Renci.SshNet.ConnectionInfo
@@ -496,7 +496,7 @@ Module modGetData
 
         ' Excel and none connections are not closed here, so conn can still be read below to get
         ' the database number.
-        If iSettings.Dbtype <> EnmDB.none And iSettings.Dbtype <> EnmDB.Excel Then
+        If iSettings.Dbtype <> EnmDB.A5M2 And iSettings.Dbtype <> EnmDB.Excel Then
             'DB接続解除
             writeLog(iLogPath, "db disconnect", True)
             conn.Close()
@@ -509,7 +509,7 @@ Module modGetData
         End If
 
         Dim wDbNo As String
-        If iSettings.Dbtype = EnmDB.none Then
+        If iSettings.Dbtype = EnmDB.A5M2 Then
             wDbNo = conn.DBNumber
         ElseIf iSettings.Dbtype = EnmDB.Excel Then
             wDbNo = getDBTypeWeb(conn)
@@ -572,7 +572,7 @@ Module modGetData
 
 Err:
         'DB接続解除
-        If iSettings.Dbtype <> EnmDB.none And iSettings.Dbtype <> EnmDB.Excel Then
+        If iSettings.Dbtype <> EnmDB.A5M2 And iSettings.Dbtype <> EnmDB.Excel Then
             'DB接続解除
             writeLog(iLogPath, "db disconnect", True)
             ' conn is Nothing when the error came before a connection was made. The tunnel objects

@@ -693,7 +693,7 @@ ExceptionProc:
                     If iTableInfo("primarykeyid") <> "" _
                     And judgeSystemNumberingId(iSettings,
                              iCommonInfo,
-                             iTableColInfo(0)(EnmRecPosNames.id),
+                             iTableInfo("primarykeyid"),
                              EnmSystemIdType.PK,
                              iTableInfo("objid"),
                              sColPKcsv) = False Then
