@@ -11,8 +11,9 @@ Public Class frmMain
         Me.Text = "Database Define " & C_VERSION
 
         ' 出力処理は実行ファイルのフォルダからの相対パスで書くため、カレントフォルダも合わせる
-        pCurrentPath = Application.StartupPath & "\"
-        Directory.SetCurrentDirectory(Application.StartupPath)
+        Dim sExePath As String = Path.GetDirectoryName(GetType(frmMain).Assembly.Location)
+        pCurrentPath = sExePath & "\"
+        Directory.SetCurrentDirectory(sExePath)
 
         ' エクセル存在確認
         Try

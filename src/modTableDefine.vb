@@ -210,25 +210,26 @@ Module modTableDefine
                 File.WriteAllText(iBasePath & ".\..\output\wwwdir\dbdef\js\sqlstatement.js", My.Resources.sqlstatement)
             End If
 
+            ' 画像の保存は GDI+ がパスをそのまま使うため、区切り文字を実行環境のものにする
             If Not File.Exists(iBasePath & ".\..\output\wwwdir\dbdef\images\checked.png") Then
                 Dim pictureChecked As New Bitmap(My.Resources.checked)
-                pictureChecked.Save(iBasePath & ".\..\output\wwwdir\dbdef\images\checked.png")
+                pictureChecked.Save((iBasePath & ".\..\output\wwwdir\dbdef\images\checked.png").Replace("\", Path.DirectorySeparatorChar))
             End If
             If Not File.Exists(iBasePath & ".\..\output\wwwdir\dbdef\images\notchecked.png") Then
                 Dim pictureNotchecked As New Bitmap(My.Resources.notchecked)
-                pictureNotchecked.Save(iBasePath & ".\..\output\wwwdir\dbdef\images\notchecked.png")
+                pictureNotchecked.Save((iBasePath & ".\..\output\wwwdir\dbdef\images\notchecked.png").Replace("\", Path.DirectorySeparatorChar))
             End If
             If Not File.Exists(iBasePath & ".\..\output\wwwdir\dbdef\images\arrows.png") Then
                 Dim pictureArrows As New Bitmap(My.Resources.arrows)
-                pictureArrows.Save(iBasePath & ".\..\output\wwwdir\dbdef\images\arrows.png")
+                pictureArrows.Save((iBasePath & ".\..\output\wwwdir\dbdef\images\arrows.png").Replace("\", Path.DirectorySeparatorChar))
             End If
             If Not File.Exists(iBasePath & ".\..\output\wwwdir\dbdef\images\arrow1.png") Then
                 Dim pictureArrows1 As New Bitmap(My.Resources.arrow1)
-                pictureArrows1.Save(iBasePath & ".\..\output\wwwdir\dbdef\images\arrow1.png")
+                pictureArrows1.Save((iBasePath & ".\..\output\wwwdir\dbdef\images\arrow1.png").Replace("\", Path.DirectorySeparatorChar))
             End If
             If Not File.Exists(iBasePath & ".\..\output\wwwdir\dbdef\images\arrow2.png") Then
                 Dim pictureArrows2 As New Bitmap(My.Resources.arrow2)
-                pictureArrows2.Save(iBasePath & ".\..\output\wwwdir\dbdef\images\arrow2.png")
+                pictureArrows2.Save((iBasePath & ".\..\output\wwwdir\dbdef\images\arrow2.png").Replace("\", Path.DirectorySeparatorChar))
             End If
             If Not File.Exists(iBasePath & ".\..\output\wwwdir\dbdef\images\favicon.ico") Then
                 Dim FavIcon As Icon = My.Resources.favicon
