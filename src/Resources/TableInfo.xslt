@@ -19,14 +19,16 @@
             <th>タグ</th><td><xsl:value-of select="$h/tag[. != 'XXXXXX']"/></td>
             <th>版</th><td><xsl:value-of select="$h/defineVer"/></td></tr>
           <tr><th>コメント</th><td colspan="5"><xsl:value-of select="$h/tablecomment[. != 'XXXXXX']"/></td></tr>
-          <tr><th>主キー</th><td colspan="5"><xsl:value-of select="$h/primarykeyid"/></td></tr>
+          <xsl:if test="$h/primarykeyid != ''"><tr><th>主キー</th><td colspan="5"><xsl:value-of select="$h/primarykeyid"/></td></tr></xsl:if>
         </table>
-        <p class="nav">
-          <xsl:if test="$h/exist_idx = '1'"><a href="../entity_idx/{$u}.html">インデックス</a> </xsl:if>
-          <xsl:if test="$h/exist_fk = '1'"><a href="../entity_fk/{$u}.html">外部キー</a> </xsl:if>
-          <xsl:if test="$h/exist_view = '1'"><a href="../entity_view/{$u}.html">ビューSQL</a> </xsl:if>
-          <xsl:if test="$h/exist_tr = '1'"><a href="../entity_trig/{$u}.html">トリガー</a></xsl:if>
-        </p>
+        <xsl:if test="contains(concat($h/exist_idx, $h/exist_fk, $h/exist_view, $h/exist_tr), '1')">
+          <p class="nav">
+            <xsl:if test="$h/exist_idx = '1'"><a href="../entity_idx/{$u}.html">インデックス</a> </xsl:if>
+            <xsl:if test="$h/exist_fk = '1'"><a href="../entity_fk/{$u}.html">外部キー</a> </xsl:if>
+            <xsl:if test="$h/exist_view = '1'"><a href="../entity_view/{$u}.html">ビューSQL</a> </xsl:if>
+            <xsl:if test="$h/exist_tr = '1'"><a href="../entity_trig/{$u}.html">トリガー</a></xsl:if>
+          </p>
+        </xsl:if>
         <h2>項目</h2>
         <table class="list">
           <tr><th>No</th><th>項目名</th><th>項目ID</th><th>型</th><th>PK</th><th>NULL</th><th>既定値</th><th>コメント</th><th>結合</th><th>コード</th></tr>

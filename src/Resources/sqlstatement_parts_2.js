@@ -1,4 +1,2 @@
-// PostgreSQL：英数字以外を含む識別子だけ " で囲む（囲むと大文字・小文字が区別されるため）
-const C_SQL_QUOTE_S = '"';
-const C_SQL_QUOTE_E = '"';
-const C_SQL_QUOTE_ALWAYS = false;
+// PostgreSQL：小文字の英数字だけの識別子はそのまま、それ以外（大文字・記号を含む）は " で囲む
+function sqlQuote(id) { return /^[a-z_][a-z0-9_$]*$/.test(id) ? id : '"' + id + '"'; }

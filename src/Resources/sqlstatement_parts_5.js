@@ -1,4 +1,2 @@
-// Oracle：英数字以外を含む識別子だけ " で囲む（囲むと大文字・小文字が区別されるため）
-const C_SQL_QUOTE_S = '"';
-const C_SQL_QUOTE_E = '"';
-const C_SQL_QUOTE_ALWAYS = false;
+// Oracle：英数字だけの識別子はそのまま（大文字として扱われる）、記号を含むものは " で囲む
+function sqlQuote(id) { return /^[A-Za-z][A-Za-z0-9_$#]*$/.test(id) ? id : '"' + id + '"'; }

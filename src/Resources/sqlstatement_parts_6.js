@@ -1,4 +1,2 @@
 // SQL Server：識別子は [ ] で囲む
-const C_SQL_QUOTE_S = '[';
-const C_SQL_QUOTE_E = ']';
-const C_SQL_QUOTE_ALWAYS = true;
+function sqlQuote(id) { return '[' + id + ']'; }
