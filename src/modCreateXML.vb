@@ -755,14 +755,13 @@ catch_exception:
                     Next vCollist
                 End If
                 ' With iDataPath set, one line per column is appended there. It holds the table
-                ' number and the elements' InnerXml passed through HtmlEncode again, so a name
-                ' containing &, already &amp; in InnerXml, is logged as &amp;amp;.
+                ' number and the elements' text passed through encodeCSV and HtmlEncode.
                 If iDataPath <> "" Then
                     modCommon.writeLog(iDataPath, "," & "'" & iTablesNo.ToString & "," &
-                                       WebUtility.HtmlEncode(vXmlId.InnerXml) & "," &
-                                       WebUtility.HtmlEncode(vXmlName.InnerXml) & "," &
-                                       WebUtility.HtmlEncode(vXmlType.InnerXml) & "," &
-                                       WebUtility.HtmlEncode(vXmlComment.InnerXml) & "'", False)
+                                       WebUtility.HtmlEncode(encodeCSV(vXmlId.InnerText)) & "," &
+                                       WebUtility.HtmlEncode(encodeCSV(vXmlName.InnerText)) & "," &
+                                       WebUtility.HtmlEncode(encodeCSV(vXmlType.InnerText)) & "," &
+                                       WebUtility.HtmlEncode(encodeCSV(vXmlComment.InnerText)) & "'", False)
                 End If
             Loop
             If TypeOf (vEnum) Is IDisposable Then

@@ -294,7 +294,7 @@ Module modOutputHTML
                                 creDatabaseInfoHTML = False : GoTo BC_EXIT
                             End If
 
-                            wSQL_rend = addTagTableLink(addTagForReservedWord(WebUtility.HtmlEncode(wSQL_src)), wOutObj)
+                            wSQL_rend = addTagTableLink(addTagForReservedWord(wSQL_src), wOutObj)
                             wRegTag = pCurrentPath & ".\..\output\wwwdir\dbdef\entity_view\" & wOutObjRec_1("objid").ToString.ToUpper & ".html"
                             Call writeLog(wRegTag, repHTML(wDBInfoHTML, "view", wSQL_rend), False)
                             ' The view XML must contain viewinfo/header/usetablelist. Otherwise
@@ -308,9 +308,9 @@ Module modOutputHTML
                                 wUseTableStrList = wUseTableStrList & vbCrLf & ",'" & wIdx.ToString & "," & wOutObjRec_1("objid") & "," & wUseTablelist & "'"
                             End If
                             ' HtmlEncode turns "'" into "&#39;", so a field value cannot end the
-                            ' single-quoted JavaScript string.
+                            ' single-quoted JavaScript string. wSQL_src comes already encoded.
                             Call writeLog(wOutFilePath, ",'" & wIdx.ToString & "," & WebUtility.HtmlEncode(wOutObjRec_1("objid")) & "," &
-                            WebUtility.HtmlEncode(encodeCSV(wSQL_src, True)) & ",'", False)
+                            encodeCSV(wSQL_src, True) & ",'", False)
                         End If
 
                     End If
@@ -509,7 +509,7 @@ Module modOutputHTML
                     If creFuncProcXML_HTML(wSRCData, wOutObjRec2_2, wTypCommonInfo, iSettings, iLogPath, wFuncProcInfoXML, wSQL_src_SRCHead, wSQL_src_SRC) = False Then
                         creDatabaseInfoHTML = False
                     End If
-                    ' The plain header and body are joined here, before the next lines replace
+                    ' The already-encoded header and body are joined here, before the next lines replace
                     ' both variables with rendered HTML.
                     wReadCSV_TabReplace = wSQL_src_SRCHead & wSQL_src_SRC
                     Call creTestOutFileXML(wOutObjRec2_2("objtypeno"), wOutObjRec2_2("objid"), wFuncProcInfoXML, "html_")
@@ -523,8 +523,8 @@ Module modOutputHTML
 
                     ' Links in function and procedure source point only to the table list, and
                     ' open in the frame named "main".
-                    wSQL_src_SRCHead = addTagTableLink(addTagForReservedWord(WebUtility.HtmlEncode(wSQL_src_SRCHead)), wOutObj, "main")
-                    wSQL_src_SRC = addTagTableLink(addTagForReservedWord(WebUtility.HtmlEncode(wSQL_src_SRC)), wOutObj, "main")
+                    wSQL_src_SRCHead = addTagTableLink(addTagForReservedWord(wSQL_src_SRCHead), wOutObj, "main")
+                    wSQL_src_SRC = addTagTableLink(addTagForReservedWord(wSQL_src_SRC), wOutObj, "main")
 
                     wDBInfoHTML = repHTML(wDBInfoHTML, "srcheader", wSQL_src_SRCHead)
                     wDBInfoHTML = repHTML(wDBInfoHTML, "src", wSQL_src_SRC)
@@ -541,7 +541,7 @@ Module modOutputHTML
 
                     Call writeLog(wOutFilePath, ",'" & wIdx.ToString & "," &
                         WebUtility.HtmlEncode(wOutObjRec2_2("objid")) & "," &
-                        WebUtility.HtmlEncode(encodeCSV(wReadCSV_TabReplace, True)) & "," &
+                        encodeCSV(wReadCSV_TabReplace, True) & "," &
                         WebUtility.HtmlEncode(encodeCSV(wOutObjRec2_2("objname"), True)) & "," &
                         WebUtility.HtmlEncode(encodeCSV(wOutObjRec2_2("objcomment"), True)) & "," &
                         WebUtility.HtmlEncode(encodeCSV(wOutObjRec2_2("tag"), True)) & ",'", False)
@@ -803,7 +803,8 @@ Err:
                 For wResIdx = 0 To UBound(wReservedWord, 1)
                     wMatches = Regex.Matches(wTargetStr, wHead(wHeadIdx) & wReservedWord(wResIdx) & wTail(wTailIdx))
                     For Each wMatch As Match In wMatches
-                        wIndex = wMatch.Index
+                        ' "^" の一致は -1 とし、先頭の区切り文字での一致（0）と区別する
+                        wIndex = wMatch.Index - If(wHeadIdx = 0, 1, 0)
 
                         wFound = False
                         For wHi = 0 To UBound(wIndexRec, 1)
@@ -850,9 +851,9 @@ Err:
 
         Dim wOutSQL As String = iSQL
         For wIndexRecIdx = 0 To UBound(wIndexRec, 1)
-            ' A match at index 0 comes from the "^" head, where the word itself starts at the
+            ' A match stored at -1 comes from the "^" head, where the word itself starts at the
             ' first character and there is nothing before it.
-            If CInt(wIndexRec(wIndexRecIdx)(0)) = 0 Then
+            If CInt(wIndexRec(wIndexRecIdx)(0)) = -1 Then
                 wFromStr = ""
                 wHitStr = Mid(wOutSQL, 1, wIndexRec(wIndexRecIdx)(1).Length)
             Else

@@ -23,10 +23,15 @@ Friend Module modTestCommon
         Return Path.GetFullPath(Path.Combine(pCurrentPath.TrimEnd("\"c), "..", "output", iSub))
     End Function
 
-    ''' <summary>既定の設定に iEdit を加えて保存し、実行ボタンと同じ処理を行う</summary>
-    Public Function runGenerate(iEdit As SetSettings) As String
+    ''' <summary>既定の設定に iEdit を加えて保存し、実行ボタンと同じ処理を行う
+    ''' （iSubInfoSw が False なら補助情報も初期状態に戻す）</summary>
+    Public Function runGenerate(iEdit As SetSettings, Optional iSubInfoSw As Boolean = False) As String
         getMain()
         File.Delete(pCurrentPath & "DatabaseDefine.xml")
+        If Not iSubInfoSw Then
+            File.Delete(pCurrentPath & "excel\DatabaseDefineSubInfo.xlsx")
+            If Directory.Exists(pCurrentPath & "csv") Then Directory.Delete(pCurrentPath & "csv", True)
+        End If
         AppSettings(pCurrentPath)
         Dim wSettings As TypSettings = getSettingsXML()
         iEdit(wSettings)
