@@ -576,8 +576,9 @@ Module modAccessOracle
             ' after the loop.
             If wOldObjId <> wR("FK_ID").ToString And wOldObjId <> "" Then
                 ' Dbname in upper and lower case and every "/" are removed from the name; with
-                ' Dbname "orcl", "ORCL/FK_EMP" becomes "FK_EMP".
-                wFKeyInfoEach.Add(wOldObjId.Replace(iSettings.Dbname.ToUpper, "").Replace(iSettings.Dbname.ToLower, "").Replace("/", ""), "foreignkeyid")
+                ' Dbname "orcl", "ORCL/FK_EMP" becomes "FK_EMP". An empty Dbname (TNS) is not
+                ' replaced, as Replace("") threw and the table's foreign keys and triggers were lost.
+                wFKeyInfoEach.Add(If(iSettings.Dbname = "", wOldObjId, wOldObjId.Replace(iSettings.Dbname.ToUpper, "").Replace(iSettings.Dbname.ToLower, "")).Replace("/", ""), "foreignkeyid")
                 wFKeyInfoEach.Add(wOldDelRule, "deleterule")
                 wFKeyInfoEach.Add(wOldUpdRule, "updaterule")
                 wFKeyInfoEach.Add(wOldRefRev, "refrev")
@@ -589,10 +590,10 @@ Module modAccessOracle
                 wCols = modGetData.getInitForeignKeyData
             End If
             wRow = wCols.NewRow
-            wRow("tableid") = wR("TABLE_ID").ToString.Replace(iSettings.Dbname.ToUpper, "").Replace(iSettings.Dbname.ToLower, "").Replace("/", "")
+            wRow("tableid") = If(iSettings.Dbname = "", wR("TABLE_ID").ToString, wR("TABLE_ID").ToString.Replace(iSettings.Dbname.ToUpper, "").Replace(iSettings.Dbname.ToLower, "")).Replace("/", "")
             wRow("schema") = ""
             wRow("id") = wR("COL_ID").ToString
-            wRow("reftableid") = wR("REF_TABLE_ID").ToString.Replace(iSettings.Dbname.ToUpper, "").Replace(iSettings.Dbname.ToLower, "").Replace("/", "")
+            wRow("reftableid") = If(iSettings.Dbname = "", wR("REF_TABLE_ID").ToString, wR("REF_TABLE_ID").ToString.Replace(iSettings.Dbname.ToUpper, "").Replace(iSettings.Dbname.ToLower, "")).Replace("/", "")
             wRow("refschema") = ""
             wRow("refid") = wR("REF_COL_ID").ToString
             wCols.Rows.Add(wRow)
@@ -604,7 +605,7 @@ Module modAccessOracle
             wOldRefRev = wR("REFREV").ToString
         Next
         If wCols.Rows.Count > 0 Then
-            wFKeyInfoEach.Add(wOldObjId.Replace(iSettings.Dbname.ToUpper, "").Replace(iSettings.Dbname.ToLower, "").Replace("/", ""), "foreignkeyid")
+            wFKeyInfoEach.Add(If(iSettings.Dbname = "", wOldObjId, wOldObjId.Replace(iSettings.Dbname.ToUpper, "").Replace(iSettings.Dbname.ToLower, "")).Replace("/", ""), "foreignkeyid")
             wFKeyInfoEach.Add(wOldDelRule, "deleterule")
             wFKeyInfoEach.Add(wOldUpdRule, "updaterule")
             wFKeyInfoEach.Add(wOldRefRev, "refrev")
@@ -665,8 +666,10 @@ Module modAccessOracle
         wAdp.Fill(wTable)
         For Each wR As DataRow In wTable.Rows
             ' Only the last row is kept. Backticks and "Dbname." qualifiers are stripped before
-            ' the text is scanned for used tables.
-            wViewDef = wR("definition").ToString.Replace("`", "").Replace(iSettings.Dbname + ".", "")
+            ' the text is scanned for used tables; with an empty Dbname (TNS) no qualifier is stripped,
+            ' as "." alone stripped every dot ("E.EMP_ID" became "EEMP_ID").
+            wViewDef = wR("definition").ToString.Replace("`", "")
+            If iSettings.Dbname <> "" Then wViewDef = wViewDef.Replace(iSettings.Dbname + ".", "")
         Next
         wCmd.Dispose()
         wAdp.Dispose()
