@@ -255,6 +255,64 @@ Partial Public Class frmSettings
     End Sub
 
     ''' <summary>
+    ''' [イベント]DB種別変更：選択した種別が使う入力項目だけを表示し、SSHタブの有効無効を切り替える
+    ''' </summary>
+    Private Sub cmbDBType_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbDBType.SelectedIndexChanged
+        '*** 未選択は -1（どの種別の項目も出さない）
+        Dim iDBType As EnmDB = CType(-1, EnmDB)
+        If cmbDBType.SelectedIndex <> -1 Then iDBType = CType(cmbDBType.SelectedValue, EnmDB)
+
+        '*** サーバー・ポート・DB（SQLServerW は ユーザー・パスワードなし、Oracle(TNS) は TNS・ユーザー・パスワードのみ）
+        Dim blnServer As Boolean = (iDBType = EnmDB.MySQL Or iDBType = EnmDB.PostgreSQL Or iDBType = EnmDB.OracleH Or
+                                    iDBType = EnmDB.SQLServerW Or iDBType = EnmDB.SQLServer)
+        Dim blnUser As Boolean = (blnServer And iDBType <> EnmDB.SQLServerW) Or iDBType = EnmDB.Oracle
+        Dim blnExcel As Boolean = (iDBType = EnmDB.Excel)
+
+        lblServer.Visible = blnServer : txtServer.Visible = blnServer
+        lblPort.Visible = blnServer : nudPort.Visible = blnServer
+        lblDB.Visible = blnServer : txtDBName.Visible = blnServer
+        lblTNS.Visible = (iDBType = EnmDB.Oracle) : txtTNS.Visible = (iDBType = EnmDB.Oracle)
+        lblSchema.Visible = (iDBType = EnmDB.PostgreSQL) : txtSchema.Visible = (iDBType = EnmDB.PostgreSQL) : chkSchema.Visible = (iDBType = EnmDB.PostgreSQL)
+        lblUser.Visible = blnUser : txtUserID.Visible = blnUser
+        lblPass.Visible = blnUser : txtPassword.Visible = blnUser
+        chkSynonym.Visible = (iDBType = EnmDB.Oracle Or iDBType = EnmDB.OracleH)
+
+        '*** A5ER / SQLite ファイル
+        lblERPath.Visible = (iDBType = EnmDB.A5M2) : txtERPath.Visible = (iDBType = EnmDB.A5M2) : btnERSel.Visible = (iDBType = EnmDB.A5M2)
+        chkMySQL8Over.Visible = (iDBType = EnmDB.A5M2)
+        lblSQLitePath.Visible = (iDBType = EnmDB.SQLite) : txtSQLitePath.Visible = (iDBType = EnmDB.SQLite) : btnSQLiteSel.Visible = (iDBType = EnmDB.SQLite)
+
+        '*** Excel定義書（入力DB・クラス・ファイル・チェック）、Excel定義書入力時は追加Excelなし
+        lblExcelDB.Visible = blnExcel : cmbExcelDB.Visible = blnExcel
+        lblInExcelType.Visible = blnExcel : cmbInExcelClass.Visible = blnExcel
+        lblExcelPath.Visible = blnExcel : txtExcelPath.Visible = blnExcel : btnExcelSel.Visible = blnExcel
+        chkExcelDefineCheck.Visible = blnExcel : chkExcelDefineSheetBetweenCheck.Visible = blnExcel
+        chkAddTable.Visible = pExcelExits And Not blnExcel
+        lblAddExcelType.Visible = chkAddTable.Visible : cmbAddExcelClass.Visible = chkAddTable.Visible
+        lblAddExcelPath.Visible = chkAddTable.Visible : txtAddExcelPath.Visible = chkAddTable.Visible : btnAddExcelSel.Visible = chkAddTable.Visible
+        '*** table-col.csv 追加設定はどの種別も使わない
+        chkAddColSheet.Visible = False
+
+        '*** ポート：保存済みの種別なら保存値、それ以外は種別の既定値
+        If blnServer Then
+            If iDBType = pDBType Then
+                nudPort.Value = pPort
+            ElseIf iDBType = EnmDB.MySQL Then
+                nudPort.Value = C_PORT_MYSQL
+            ElseIf iDBType = EnmDB.PostgreSQL Then
+                nudPort.Value = C_PORT_POSTGRESQL
+            ElseIf iDBType = EnmDB.OracleH Then
+                nudPort.Value = C_PORT_ORACLE
+            Else
+                nudPort.Value = C_PORT_SQLSERVER
+            End If
+        End If
+
+        '*** SSHトンネル対応DB種類ならTab有効
+        tabConnect.Enabled = judgeSshConnect(iDBType)
+    End Sub
+
+    ''' <summary>
     ''' [メソッド]設定情報取得
     ''' </summary>
     ''' <returns>設定情報</returns>

@@ -860,7 +860,7 @@ Partial Class frmSettings
         '
         Me.chkSchema.AutoSize = True
         Me.chkSchema.CheckAlign = System.Drawing.ContentAlignment.MiddleRight
-        Me.chkSchema.Location = New System.Drawing.Point(414, 108)
+        Me.chkSchema.Location = New System.Drawing.Point(414, 170)
         Me.chkSchema.Name = "chkSchema"
         Me.chkSchema.Size = New System.Drawing.Size(15, 14)
         Me.chkSchema.TabIndex = 14
@@ -870,7 +870,7 @@ Partial Class frmSettings
         '
         Me.txtSchema.Enabled = False
         Me.txtSchema.Font = New System.Drawing.Font("MS UI Gothic", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
-        Me.txtSchema.Location = New System.Drawing.Point(88, 108)
+        Me.txtSchema.Location = New System.Drawing.Point(88, 167)
         Me.txtSchema.MaxLength = 100
         Me.txtSchema.Name = "txtSchema"
         Me.txtSchema.Size = New System.Drawing.Size(320, 19)
@@ -879,7 +879,7 @@ Partial Class frmSettings
         'lblSchema
         '
         Me.lblSchema.AutoSize = True
-        Me.lblSchema.Location = New System.Drawing.Point(30, 108)
+        Me.lblSchema.Location = New System.Drawing.Point(30, 170)
         Me.lblSchema.Name = "lblSchema"
         Me.lblSchema.Size = New System.Drawing.Size(59, 12)
         Me.lblSchema.TabIndex = 12

@@ -7,7 +7,3 @@ Module modPending
         Throw New NotImplementedException()
     End Function
 End Module
-Partial Class frmSettings
-    Private Sub cmbDBType_SelectedIndexChanged(sender As Object, e As EventArgs)
-    End Sub
-End Class

@@ -22,6 +22,7 @@ cleanup() {
   [ -f "$WORK/pg/postmaster.pid" ] && runuser -u postgres -- /usr/lib/postgresql/*/bin/pg_ctl -D "$WORK/pg" -m fast stop >/dev/null 2>&1
   for p in $pids; do kill "$p" 2>/dev/null; done
   wait 2>/dev/null
+  userdel "$DD_SSH_USER" 2>/dev/null
 }
 trap cleanup EXIT
 
@@ -51,6 +52,29 @@ runuser -u postgres -- psql -q -h "$WORK/pg" -p "$DD_PG_PORT" -U postgres <<SQL
 CREATE USER $DD_DB_USER PASSWORD '$DD_DB_PASSWORD';
 CREATE DATABASE $DD_DB_NAME OWNER $DD_DB_USER;
 SQL
+
+# sshd（SSH.NET は 22 番に接続する）: 専用の設定・ホスト鍵とログインユーザー（パスワードと鍵）
+export DD_SSH_USER=ddssh DD_SSH_PASSWORD=ddssh_pw DD_SSH_KEY=$WORK/ssh/id_ed25519 DD_SSH_KEY_PASSPHRASE=ddssh_key_pw
+export DD_SSH_LOG=$WORK/ssh/sshd.log
+mkdir -p "$WORK/ssh" /run/sshd
+id "$DD_SSH_USER" >/dev/null 2>&1 || useradd -M -d "$WORK/ssh" -s /usr/sbin/nologin "$DD_SSH_USER"
+echo "$DD_SSH_USER:$DD_SSH_PASSWORD" | chpasswd
+# 鍵は SSH.NET 2020.0.2 が読める形（Mono では ECDSA 不可、OpenSSH 形式の暗号化は aes256-cbc のみ）
+ssh-keygen -q -t ed25519 -N '' -f "$WORK/ssh/host_ed25519"
+ssh-keygen -q -t ed25519 -Z aes256-cbc -N "$DD_SSH_KEY_PASSPHRASE" -f "$DD_SSH_KEY"
+cp "$DD_SSH_KEY.pub" "$WORK/ssh/authorized_keys" && chmod 644 "$WORK/ssh/authorized_keys"
+cat >"$WORK/ssh/sshd_config" <<CONF
+ListenAddress 127.0.0.1:22
+HostKey $WORK/ssh/host_ed25519
+PidFile $WORK/ssh/sshd.pid
+AuthorizedKeysFile $WORK/ssh/authorized_keys
+StrictModes no
+AllowUsers $DD_SSH_USER
+AllowTcpForwarding local
+LogLevel DEBUG1
+CONF
+/usr/sbin/sshd -D -f "$WORK/ssh/sshd_config" -E "$DD_SSH_LOG" &
+pids="$pids $!"
 
 # 画面用の仮想ディスプレイ
 Xvfb :${DD_DISPLAY:-97} -screen 0 1280x1024x24 >/dev/null 2>&1 &
