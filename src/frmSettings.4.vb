@@ -287,9 +287,10 @@ Partial Public Class frmSettings
         lblInExcelType.Visible = blnExcel : cmbInExcelClass.Visible = blnExcel
         lblExcelPath.Visible = blnExcel : txtExcelPath.Visible = blnExcel : btnExcelSel.Visible = blnExcel
         chkExcelDefineCheck.Visible = blnExcel : chkExcelDefineSheetBetweenCheck.Visible = blnExcel
-        chkAddTable.Visible = pExcelExits And Not blnExcel
-        lblAddExcelType.Visible = chkAddTable.Visible : cmbAddExcelClass.Visible = chkAddTable.Visible
-        lblAddExcelPath.Visible = chkAddTable.Visible : txtAddExcelPath.Visible = chkAddTable.Visible : btnAddExcelSel.Visible = chkAddTable.Visible
+        Dim blnAddExcel As Boolean = pExcelExits And Not blnExcel
+        chkAddTable.Visible = blnAddExcel
+        lblAddExcelType.Visible = blnAddExcel : cmbAddExcelClass.Visible = blnAddExcel
+        lblAddExcelPath.Visible = blnAddExcel : txtAddExcelPath.Visible = blnAddExcel : btnAddExcelSel.Visible = blnAddExcel
         '*** table-col.csv 追加設定はどの種別も使わない
         chkAddColSheet.Visible = False
 
