@@ -32,45 +32,36 @@ Public Class OracleTest
     Private Sub runOracle(iDbType As EnmDB)
         getMain()
         Dim wDbPath As String = creDictionary()
-        ' 実行後に書き戻される補助情報（csv\table.csv など）は対象表を絞るため、他のテストの分を
-        ' 退けて実行し、終わったら元に戻す
-        Dim wCsv As String = Path.Combine(pCurrentPath.TrimEnd("\"c), "csv")
-        If Directory.Exists(wCsv) Then Directory.Move(wCsv, wCsv & "_keep")
-        Try
-            ' TNS はファイルのパス、直接接続は host:port/dbname の dbname がファイルのパス
-            Dim wMsg As String = runGenerate(Sub(ByRef s As TypSettings)
-                                                 s.Dbtype = iDbType
-                                                 s.Tns = If(iDbType = EnmDB.Oracle, wDbPath, "")
-                                                 s.Host = "localhost"
-                                                 s.Port = 1521
-                                                 s.Dbname = If(iDbType = EnmDB.Oracle, "", wDbPath)
-                                                 s.Userid = "app"
-                                                 s.Password_text = "app"
-                                                 s.TargetView = True
-                                                 s.TargetTrigger = True
-                                                 s.TargetFunc = True
-                                             End Sub)
+        ' TNS はファイルのパス、直接接続は host:port/dbname の dbname がファイルのパス
+        Dim wMsg As String = runGenerate(Sub(ByRef s As TypSettings)
+                                             s.Dbtype = iDbType
+                                             s.Tns = If(iDbType = EnmDB.Oracle, wDbPath, "")
+                                             s.Host = "localhost"
+                                             s.Port = 1521
+                                             s.Dbname = If(iDbType = EnmDB.Oracle, "", wDbPath)
+                                             s.Userid = "app"
+                                             s.Password_text = "app"
+                                             s.TargetView = True
+                                             s.TargetTrigger = True
+                                             s.TargetFunc = True
+                                         End Sub)
 
-            Assert.Equal("処理が完了しました", wMsg)
-            Dim wXml As String = loadOutXml("tablexml", "EMP.xml").OuterXml
-            Assert.Contains("<tablecomment>社員</tablecomment>", wXml)
-            Assert.Contains("<primarykeyid>PK_EMP</primarykeyid>", wXml)
-            ' TNS（Dbname が空）でも外部キーとトリガーが落ちず、ビューの「.」が消えない
-            Assert.Contains("<foreignkeyid>FK_EMP_DEPT</foreignkeyid>", loadOutXml("foreignkeyxml", "EMP.xml").OuterXml)
-            Assert.Contains("<triggerid>TRG_EMP_AI</triggerid>", loadOutXml("triggerxml", "EMP.xml").OuterXml)
-            Dim wDDL As String = readLatestDDL()
-            Assert.Contains("CREATE TABLE EMP_HISTORY", wDDL)
-            Assert.Contains("CONSTRAINT PK_EMP_HISTORY PRIMARY KEY (EMP_ID,START_DATE)", wDDL)
-            Assert.Contains("CREATE INDEX IX_EMP_DEPT", wDDL)
-            Assert.Contains("ALTER TABLE EMP ADD CONSTRAINT FK_EMP_DEPT FOREIGN KEY (DEPT_NO)", wDDL)
-            Assert.Contains("SELECT E.EMP_ID, E.EMP_NAME, D.DEPT_NAME", wDDL)
-            Assert.Contains("CREATE OR REPLACE TRIGGER TRG_EMP_AI", wDDL)
-            Assert.Contains("CREATE OR REPLACE FUNCTION F_DEPT_COUNT", wDDL)
-            Assert.Contains("CREATE OR REPLACE PACKAGE BODY PKG_EMP", wDDL)
-        Finally
-            If Directory.Exists(wCsv) Then Directory.Delete(wCsv, True)
-            If Directory.Exists(wCsv & "_keep") Then Directory.Move(wCsv & "_keep", wCsv)
-        End Try
+        Assert.Equal("処理が完了しました", wMsg)
+        Dim wXml As String = loadOutXml("tablexml", "EMP.xml").OuterXml
+        Assert.Contains("<tablecomment>社員</tablecomment>", wXml)
+        Assert.Contains("<primarykeyid>PK_EMP</primarykeyid>", wXml)
+        ' TNS（Dbname が空）でも外部キーとトリガーが落ちず、ビューの「.」が消えない
+        Assert.Contains("<foreignkeyid>FK_EMP_DEPT</foreignkeyid>", loadOutXml("foreignkeyxml", "EMP.xml").OuterXml)
+        Assert.Contains("<triggerid>TRG_EMP_AI</triggerid>", loadOutXml("triggerxml", "EMP.xml").OuterXml)
+        Dim wDDL As String = readLatestDDL()
+        Assert.Contains("CREATE TABLE EMP_HISTORY", wDDL)
+        Assert.Contains("CONSTRAINT PK_EMP_HISTORY PRIMARY KEY (EMP_ID,START_DATE)", wDDL)
+        Assert.Contains("CREATE INDEX IX_EMP_DEPT", wDDL)
+        Assert.Contains("ALTER TABLE EMP ADD CONSTRAINT FK_EMP_DEPT FOREIGN KEY (DEPT_NO)", wDDL)
+        Assert.Contains("SELECT E.EMP_ID, E.EMP_NAME, D.DEPT_NAME", wDDL)
+        Assert.Contains("CREATE OR REPLACE TRIGGER TRG_EMP_AI", wDDL)
+        Assert.Contains("CREATE OR REPLACE FUNCTION F_DEPT_COUNT", wDDL)
+        Assert.Contains("CREATE OR REPLACE PACKAGE BODY PKG_EMP", wDDL)
     End Sub
 
     <Fact>
