@@ -33,6 +33,10 @@ Friend Module modTestCommon
             If Directory.Exists(pCurrentPath & "csv") Then Directory.Delete(pCurrentPath & "csv", True)
         End If
         AppSettings(pCurrentPath)
+        ' 補助情報の退避は秒単位の名前で、同じ秒の 2 回目は失敗するため前回分を消しておく
+        For Each wFile As String In Directory.GetFiles(outPath("backup/databasedefinesubinfo"))
+            File.Delete(wFile)
+        Next
         Dim wSettings As TypSettings = getSettingsXML()
         iEdit(wSettings)
         setSettingsXML(wSettings)
