@@ -1256,7 +1256,8 @@ ExceptionProc:
 
             If iCommonInfo.DBNumber = EnmDBWeb.PostgreSQL Then
                 'PostgreSQL foreign key
-                sTblSchema = iTableInfo("schema").ToString() & "." & iTableInfo("objid").ToString()
+                ' An empty schema (A5ER input) falls back to public, as the drops do.
+                sTblSchema = If(iTableInfo("schema").ToString() = "", "public", iTableInfo("schema").ToString()) & "." & iTableInfo("objid").ToString()
             Else
                 'Other
                 sTblSchema = iTableInfo("objid").ToString()
@@ -1327,8 +1328,9 @@ ExceptionProc:
                     'Referenced table
                     '---------------------------------------------------------------
                     If iCommonInfo.DBNumber = EnmDBWeb.PostgreSQL Then
-                        ' Only PostgreSQL qualifies the referenced table with its schema.
-                        sRefTable = sRefTableSch & "." & sRefTableRf
+                        ' Only PostgreSQL qualifies the referenced table with its schema;
+                        ' an empty one falls back to public.
+                        sRefTable = If(sRefTableSch = "", "public", sRefTableSch) & "." & sRefTableRf
                     Else
                         sRefTable = sRefTableRf
                     End If
@@ -1554,8 +1556,8 @@ ExceptionProc:
                     sCreTblDDL = sCreTblDDL & sTmpViewDef & ";" & vbCrLf
 
 
-                ' For PostgreSQL, every ; in the formula is moved onto a line of its own, and no ;
-                ' is added when the formula has none.
+                ' For PostgreSQL, every ; in the formula is moved onto a line of its own, and a ;
+                ' line is added when the formula has none (an A5ER query).
                 Case EnmDBWeb.PostgreSQL
                     '2020.06.20 Chg PostgreSQL Table Shcema Name ---------------------
                     If iTableInfo("schema").Trim = "" Then
@@ -1571,6 +1573,7 @@ ExceptionProc:
                     sCreTblDDL = retUpperLower(("CREATE VIEW " & sCreVwSchemaSQL & "." & sViewId & " AS"), iSettings.IdUpperLower) & vbCrLf
                     '2013.02.06 Add E -----------------------------------------------
                     sCreTblDDL = sCreTblDDL & sTmpViewDef.Replace(";", vbCrLf & ";") & vbCrLf
+                    If InStr(sTmpViewDef, ";") = 0 Then sCreTblDDL = sCreTblDDL & ";" & vbCrLf
 
 
                 ' For Oracle, MView rows become CREATE MATERIALIZED VIEW, and the formula is ended
