@@ -1617,8 +1617,8 @@ ExceptionProc:
                     Case EnmDBWeb.PostgreSQL
                         If iTableInfo("objid") <> sTableComment Then
                             ' The COMMENT ON statements name the view without a schema, unlike its
-                            ' CREATE VIEW.
-                            sCreTblDDL = sCreTblDDL & retUpperLower("COMMENT ON TABLE " & sViewId & " IS '", iSettings.IdUpperLower) & sTableComment & "'"
+                            ' CREATE VIEW. PostgreSQL takes COMMENT ON VIEW for a view.
+                            sCreTblDDL = sCreTblDDL & retUpperLower("COMMENT ON VIEW " & sViewId & " IS '", iSettings.IdUpperLower) & sTableComment & "'"
                             sCreTblDDL = sCreTblDDL & vbCrLf & ";" & vbCrLf
                         End If
 

@@ -78,7 +78,7 @@ Public Class A5erTest
         Assert.Contains("member_no   serial8 NOT NULL", wDDL)
         Assert.Contains("ALTER TABLE public.loan ADD CONSTRAINT fk_loan_member FOREIGN KEY (member_no)" & vbCrLf &
                         "  REFERENCES public.member(member_no)", wDDL)
-        Assert.Contains("WHERE l.returned_on IS NULL" & vbCrLf & ";", wDDL)
+        Assert.Contains("WHERE l.returned_on IS NULL" & vbCrLf & ";" & vbCrLf & "COMMENT ON VIEW v_open_loan IS '未返却一覧'", wDDL)
     End Sub
 
     <Fact>
