@@ -111,9 +111,12 @@ Public Class frmMain
         pSubInfo = New clsSubInfo
         overwriteFile(pCurrentPath & ".\..\output\proc_status", C_ON)
 
+        ' データ取得結果（exec_result）は追記されるため、前回分を消してから取得する
+        File.Delete(pCurrentPath & ".\..\output\exec_result")
         wResult = creDatabaseInfoDATA(iSettings, sOutLogPath, wWarnSw)
 
-        If wResult Then
+        ' 対象テーブルがない場合は取得結果が成功にならず、出力しない（警告）
+        If wResult And getExecResult().GetDataSuccess Then
             pSubInfo.UpdObjectCsv()
             If iSettings.OutHTML Then
                 wResult = creDatabaseInfoHTML(iSettings, sOutLogPath)

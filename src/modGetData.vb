@@ -87,7 +87,7 @@ Module modGetData
             Throw New Exception(C_PROCESS_STOP_MSG)
         End If
 
-        ' Excel and none have no server, so no tunnel is opened and no connect line is logged for
+        ' Excel and A5M2 have no server, so no tunnel is opened and no connect line is logged for
         ' them.
         If iSettings.Dbtype <> EnmDB.A5M2 And iSettings.Dbtype <> EnmDB.Excel Then
             'SSH接続
@@ -494,7 +494,7 @@ Module modGetData
             mysqlDistinguishFlg = "0"
         End If
 
-        ' Excel and none connections are not closed here, so conn can still be read below to get
+        ' Excel and A5M2 connections are not closed here, so conn can still be read below to get
         ' the database number.
         If iSettings.Dbtype <> EnmDB.A5M2 And iSettings.Dbtype <> EnmDB.Excel Then
             'DB接続解除
@@ -767,7 +767,7 @@ Err:
     End Function
 
     ''' <summary>
-    ''' Excel and none have no case, so they return True with an empty array and no index XML is
+    ''' Excel and A5M2 have no case, so they return True with an empty array and no index XML is
     ''' written.
     ''' </summary>
     Public Function getIndexInfo(ByRef iConn As Object, iSettings As TypSettings, iTableH As DataRow, iLogPath As String,

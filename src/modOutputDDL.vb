@@ -1931,9 +1931,9 @@ ExceptionProc:
                         sCreTblSQL3 = sCreTblSQL3 & sCreTblSQL2 & vbCrLf & "/" & vbCrLf
 
                         'End of Chg Trigger contents of the trigger while change statement was modified to use the delimiter...
-                        sCreTblSQL = sCreTblSQL & sTriggerDtl
-
                         sTriggerDtl = sTriggerDtl & vbCrLf & "/" & vbCrLf & vbCrLf
+
+                        sCreTblSQL = sCreTblSQL & sTriggerDtl
 
                     Case EnmDBWeb.SQLServer
 

@@ -8,29 +8,15 @@ Public Class A5erTest
 
     ''' <summary>ER 図ファイルを指定して実行する</summary>
     Private Function runA5er(iFile As String, Optional iMySQL8 As Boolean = False) As String
-        ' DDL フォルダ・ログ・CSV のバックアップは秒単位の名前のため、前後の実行と秒をずらす
-        waitNextSecond()
-        ' 実行で書き足される補足情報 CSV（csv\*.csv）は、ほかのテストのため実行後に元に戻す
-        getMain()
-        Dim wCsv As Dictionary(Of String, Byte()) = Directory.GetFiles(pCurrentPath & "csv").ToDictionary(Function(f) f, Function(f) File.ReadAllBytes(f))
-        Dim wMsg As String = runGenerate(Sub(ByRef s As TypSettings)
-                                             s.Dbtype = EnmDB.A5M2
-                                             s.A5ERPath = dataPath(iFile)
-                                             s.A5ERMySQL8OverSw = iMySQL8
-                                             s.TargetView = True
-                                             s.ColNameToComment = True
-                                             s.CreTableCsv = True
-                                         End Sub)
-        For Each wKv In wCsv
-            File.WriteAllBytes(wKv.Key, wKv.Value)
-        Next
-        waitNextSecond()
-        Return wMsg
+        Return runGenerate(Sub(ByRef s As TypSettings)
+                                     s.Dbtype = EnmDB.A5M2
+                                     s.A5ERPath = dataPath(iFile)
+                                     s.A5ERMySQL8OverSw = iMySQL8
+                                     s.TargetView = True
+                                     s.ColNameToComment = True
+                                     s.CreTableCsv = True
+                                 End Sub)
     End Function
-
-    Private Sub waitNextSecond()
-        System.Threading.Thread.Sleep(1010 - Now.Millisecond)
-    End Sub
 
     <Fact>
     Public Sub Execute_A5erMySQL_WritesXmlAndDDL()
@@ -86,7 +72,7 @@ Public Class A5erTest
         Dim wMsg As String = runA5er("a5er_no_entity.a5er")
 
         ' データ取得は「対象テーブルがありません」の警告で終わり、テーブルの XML は書かれない
-        Assert.NotEqual("処理が完了しました", wMsg)
+        Assert.StartsWith("警告があります", wMsg)
         Dim wLog As String = File.ReadAllText(wMsg.Split("　"c).Last.Trim)
         Assert.Contains("対象テーブルがありません", wLog)
         Assert.Empty(Directory.GetFiles(outPath("tablexml")))

@@ -60,6 +60,7 @@ Public Class OracleTest
         Assert.Contains("ALTER TABLE EMP ADD CONSTRAINT FK_EMP_DEPT FOREIGN KEY (DEPT_NO)", wDDL)
         Assert.Contains("SELECT E.EMP_ID, E.EMP_NAME, D.DEPT_NAME", wDDL)
         Assert.Contains("CREATE OR REPLACE TRIGGER TRG_EMP_AI", wDDL)
+        Assert.Matches("END;\s*/", wDDL)
         Assert.Contains("CREATE OR REPLACE FUNCTION F_DEPT_COUNT", wDDL)
         Assert.Contains("CREATE OR REPLACE PACKAGE BODY PKG_EMP", wDDL)
     End Sub

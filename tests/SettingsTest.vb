@@ -164,47 +164,40 @@ Public Class SettingsTest
             End Using
         End Using
         Dim wLogStart As Long = New FileInfo(Environment.GetEnvironmentVariable("DD_SSH_LOG")).Length
-        ' 実行で table.csv に加わる i9_tunnel が他のテストの対象を絞らないよう、最後に元へ戻す
         getMain()
-        Dim wTableCsv As String = Path.Combine(pCurrentPath.TrimEnd("\"c), "csv", "table.csv")
-        Dim wTableCsvBefore As Byte() = File.ReadAllBytes(wTableCsv)
-        Try
-            For Each wOpt As EnmSshOpt In {EnmSshOpt.Password, EnmSshOpt.AuthKey}
-                Dim wPass As String = Environment.GetEnvironmentVariable(If(wOpt = EnmSshOpt.Password, "DD_SSH_PASSWORD", "DD_SSH_KEY_PASSPHRASE"))
-                Using wFrm As frmSettings = openSettings()
-                    setConnection(wFrm, EnmDB.MySQL, pMySQLPort, pDbPass)
-                    wFrm.chkSshTunnel.Checked = True
-                    wFrm.rdoPassword.Checked = (wOpt = EnmSshOpt.Password)
-                    wFrm.rdoAuthKeyFile.Checked = (wOpt = EnmSshOpt.AuthKey)
-                    wFrm.txtSshHost.Text = "127.0.0.1"
-                    wFrm.txtSshUser.Text = Environment.GetEnvironmentVariable("DD_SSH_USER")
-                    wFrm.txtAuthKeyFilePath.Text = Environment.GetEnvironmentVariable("DD_SSH_KEY")
-                    wFrm.txtSshPassword.Text = "wrong_pw"
-                    Assert.Equal("接続に失敗しました", testConnection(wFrm))
-                    wFrm.txtSshPassword.Text = wPass
-                    Assert.Equal("接続に成功しました", testConnection(wFrm))
-                End Using
+        For Each wOpt As EnmSshOpt In {EnmSshOpt.Password, EnmSshOpt.AuthKey}
+            Dim wPass As String = Environment.GetEnvironmentVariable(If(wOpt = EnmSshOpt.Password, "DD_SSH_PASSWORD", "DD_SSH_KEY_PASSPHRASE"))
+            Using wFrm As frmSettings = openSettings()
+                setConnection(wFrm, EnmDB.MySQL, pMySQLPort, pDbPass)
+                wFrm.chkSshTunnel.Checked = True
+                wFrm.rdoPassword.Checked = (wOpt = EnmSshOpt.Password)
+                wFrm.rdoAuthKeyFile.Checked = (wOpt = EnmSshOpt.AuthKey)
+                wFrm.txtSshHost.Text = "127.0.0.1"
+                wFrm.txtSshUser.Text = Environment.GetEnvironmentVariable("DD_SSH_USER")
+                wFrm.txtAuthKeyFilePath.Text = Environment.GetEnvironmentVariable("DD_SSH_KEY")
+                wFrm.txtSshPassword.Text = "wrong_pw"
+                Assert.Equal("接続に失敗しました", testConnection(wFrm))
+                wFrm.txtSshPassword.Text = wPass
+                Assert.Equal("接続に成功しました", testConnection(wFrm))
+            End Using
 
-                Assert.Equal("処理が完了しました", runGenerate(Sub(ByRef s As TypSettings)
-                                                              s.Dbtype = EnmDB.MySQL
-                                                              s.CreTableCsv = True
-                                                              s.Host = "127.0.0.1"
-                                                              s.Port = CUShort(pMySQLPort)
-                                                              s.Dbname = pDbName
-                                                              s.Userid = pDbUser
-                                                              s.Password_text = pDbPass
-                                                              s.SshSw = True
-                                                              s.SshOpt = wOpt
-                                                              s.SshHost = "127.0.0.1"
-                                                              s.SshUser = Environment.GetEnvironmentVariable("DD_SSH_USER")
-                                                              s.SshPassword = wPass
-                                                              s.SshAuthKeyFilePath = Environment.GetEnvironmentVariable("DD_SSH_KEY")
-                                                          End Sub))
-                Assert.Contains("name", loadOutXml("tablexml", "I9_TUNNEL.xml").OuterXml)
-            Next
-        Finally
-            File.WriteAllBytes(wTableCsv, wTableCsvBefore)
-        End Try
+            Assert.Equal("処理が完了しました", runGenerate(Sub(ByRef s As TypSettings)
+                                                          s.Dbtype = EnmDB.MySQL
+                                                          s.CreTableCsv = True
+                                                          s.Host = "127.0.0.1"
+                                                          s.Port = CUShort(pMySQLPort)
+                                                          s.Dbname = pDbName
+                                                          s.Userid = pDbUser
+                                                          s.Password_text = pDbPass
+                                                          s.SshSw = True
+                                                          s.SshOpt = wOpt
+                                                          s.SshHost = "127.0.0.1"
+                                                          s.SshUser = Environment.GetEnvironmentVariable("DD_SSH_USER")
+                                                          s.SshPassword = wPass
+                                                          s.SshAuthKeyFilePath = Environment.GetEnvironmentVariable("DD_SSH_KEY")
+                                                      End Sub))
+            Assert.Contains("name", loadOutXml("tablexml", "I9_TUNNEL.xml").OuterXml)
+        Next
 
         ' sshd が DB への転送を受けた（2 方式 × テスト接続・実行）
         Dim wLog As String

@@ -33,10 +33,8 @@ Friend Module modTestCommon
             If Directory.Exists(pCurrentPath & "csv") Then Directory.Delete(pCurrentPath & "csv", True)
         End If
         AppSettings(pCurrentPath)
-        ' 補助情報の退避は秒単位の名前で、同じ秒の 2 回目は失敗するため前回分を消しておく
-        For Each wFile As String In Directory.GetFiles(outPath("backup/databasedefinesubinfo"))
-            File.Delete(wFile)
-        Next
+        ' DDL フォルダ・ログ・補助情報の退避は秒単位の名前のため、前の実行と秒をずらす
+        Threading.Thread.Sleep(1010 - Now.Millisecond)
         Dim wSettings As TypSettings = getSettingsXML()
         iEdit(wSettings)
         setSettingsXML(wSettings)
