@@ -1029,6 +1029,196 @@ L_ERR:
 
     End Function
 
+    ''' <summary>
+    ''' Excel定義書の接続情報を取得(Excel入力定義)
+    ''' </summary>
+    ''' <param name="iSettings">TypSettings : 各種設定情報</param>
+    ''' <param name="conn">Collection(Out) : 接続情報(Tables : テーブルIDごとのシート情報, DBType : 出力DB)</param>
+    ''' <param name="oVersion">string(Out) : バージョン</param>
+    ''' <param name="oDBTypeName">string(Out) : DB種類名</param>
+    ''' <param name="oWarnSw">boolean(Out) : 警告有無</param>
+    ''' <param name="iLogPath">string : ログファイルパス</param>
+    ''' <returns>True:正常終了/False:異常終了</returns>
+    ''' <remarks></remarks>
+    Public Function getConnectionExcel(iSettings As TypSettings, ByRef conn As Object, ByRef oVersion As String,
+                                       ByRef oDBTypeName As String, ByRef oWarnSw As Boolean, iLogPath As String) As Boolean
+        getConnectionExcel = False
+
+        Dim sTables As New Collection                   'テーブル定義(テーブルIDごと)
+        Dim sConn As New Collection                     '接続情報
+
+        If Not getExcelDefineTables(iSettings, iSettings.ExcelDefinePath, iSettings.ExcelDefineType, iLogPath, sTables, oWarnSw) Then
+            Exit Function
+        End If
+
+        sConn.Add(sTables, "Tables")
+        sConn.Add(iSettings.ExcelDbtype, "DBType")
+        conn = sConn
+        oVersion = ""
+        oDBTypeName = getDBWebName(iSettings.ExcelDbtype)
+
+        getConnectionExcel = True
+    End Function
+
+    ''' <summary>
+    ''' 追加Excel定義書の取得
+    ''' </summary>
+    ''' <param name="iSettings">TypSettings : 各種設定情報</param>
+    ''' <param name="excelAddTables">Collection(Out) : Tables : テーブルIDごとのシート情報, TableList : テーブルリスト(addtableflg "1")</param>
+    ''' <param name="warnSw">boolean(Out) : 警告有無</param>
+    ''' <param name="iLogPath">string : ログファイルパス</param>
+    ''' <returns>True:正常終了/False:異常終了</returns>
+    ''' <remarks></remarks>
+    Public Function getAddExcelDefine(iSettings As TypSettings, ByRef excelAddTables As Collection, ByRef warnSw As Boolean,
+                                      iLogPath As String) As Boolean
+        getAddExcelDefine = False
+
+        Dim sTables As New Collection                   'テーブル定義(テーブルIDごと)
+        Dim sAddTables As New Collection                '追加Excel定義情報
+        Dim sTableList As DataTable = Nothing           'テーブルリスト
+
+        If Not getExcelDefineTables(iSettings, iSettings.AddExcelDefinePath, iSettings.AddExcelDefineType, iLogPath, sTables, warnSw) Then
+            Exit Function
+        End If
+
+        sAddTables.Add(sTables, "Tables")
+        getTableListExcel(sAddTables, iSettings, sTableList)
+        '追加テーブルとして読み込む
+        For Each sRow As DataRow In sTableList.Rows
+            sRow.Item("addtableflg") = "1"
+        Next
+        sAddTables.Add(sTableList, "TableList")
+        excelAddTables = sAddTables
+
+        getAddExcelDefine = True
+    End Function
+
+    ''' <summary>
+    ''' Excel定義書の詳細シートを読み込む
+    ''' </summary>
+    ''' <param name="iSettings">TypSettings : 各種設定情報</param>
+    ''' <param name="iExcelPath">string : Excel定義書パス</param>
+    ''' <param name="iExcelType">EnmInExcel : 定義書区分(A4横/A4縦/A5M2)</param>
+    ''' <param name="iLogPath">string : ログファイルパス</param>
+    ''' <param name="oTables">Collection(Out) : テーブルIDごとのシート情報(getSheetData)</param>
+    ''' <param name="oWarnSw">boolean(Out) : 警告有無</param>
+    ''' <returns>True:正常終了/False:異常終了</returns>
+    ''' <remarks></remarks>
+    Private Function getExcelDefineTables(iSettings As TypSettings, iExcelPath As String, iExcelType As EnmInExcel,
+                                          iLogPath As String, oTables As Collection, ByRef oWarnSw As Boolean) As Boolean
+        getExcelDefineTables = False
+
+        Dim ImpExcel As New Excel.Application
+        Dim Books As Excel.Workbooks = Nothing
+        Dim WorkBook As Excel.Workbook = Nothing
+        Dim sSheet As Excel.Worksheet = Nothing
+        Dim sSheetList() As String = {}                 '全シート
+        Dim sTargetSheets() As String = {}              '除外後シート
+        Dim ExcludeSheets As Object = {}
+        Dim sExcludeSheetNames As String = ""
+        Dim sFindA5M2() As String = {"テーブル情報", "エンティティ情報", "論理テーブル名", "物理テーブル名", "論理名", "物理名", "カラム情報"}
+        Dim sFindExcel() As String = {"テーブル定義書", "項目名", "初期値", "更新者", "説明"}
+        Dim findWord() As String = sFindExcel
+        Dim sCellInfo As TypCellInfo = getCellInfo(iExcelType)
+        Dim sTableData As Collection                    'シート情報
+        Dim sTableId As String
+        Dim sWarnInfo As Object = Nothing
+        Dim WarnRcd As TypeWarnning
+        Dim WarnRcdList As New List(Of TypeWarnning)    '警告情報
+        Dim ColInfo As TypTableColInfo
+        Dim ColInfoList As New List(Of TypTableColInfo) '全シートのカラム情報
+
+        If iExcelType = EnmInExcel.A5M2 Then
+            findWord = sFindA5M2
+        End If
+
+        Try
+            ImpExcel.DisplayAlerts = False
+            Books = ImpExcel.Workbooks
+            WorkBook = Books.Open(iExcelPath)
+
+            getSheetList(WorkBook, sSheetList)
+            Call creExclusionTables(iSettings, ExcludeSheets, sExcludeSheetNames)
+            exclusionSheet(sSheetList, ExcludeSheets, findWord, sTargetSheets)
+
+            For Each sSheetName As String In sTargetSheets
+                sSheet = WorkBook.Worksheets(sSheetName)
+                If detailSheetJudge(sSheet, findWord, ExcludeSheets) Then
+                    sTableData = New Collection
+                    If getSheetData(sSheet, iExcelType, iSettings.ExcelDefineCheckSw, sCellInfo, iLogPath, sTableData, sWarnInfo) Then
+                        WarnRcdList.AddRange(sWarnInfo)
+                        sTableId = sTableData("tableinfo")("tableid")
+                        'テーブルIDのないシートは取り込めないため、チェック指定がなくても警告する
+                        If sTableId = "" Or (iSettings.ExcelDefineCheckSw And chkPhysicalId(sTableId) = False) Then
+                            WarnRcd = New TypeWarnning
+                            WarnRcd.WarnCd = If(sTableId = "", enmImpWarnCode.RequiredTbl, enmImpWarnCode.CharTypeTbl)
+                            WarnRcd.SheetName = sSheetName
+                            WarnRcd.Memo = sTableId
+                            WarnRcd.CellPosition = sCellInfo.TableId
+                            WarnRcd.sSortKey = WarnRcd.SheetName & " " & CStr(WarnRcd.WarnCd)
+                            WarnRcdList.Add(WarnRcd)
+                        End If
+                        If sTableId <> "" Then
+                            oTables.Add(sTableData, sTableId)
+                            'シート間チェック用のカラム情報
+                            For Each sRow As DataRow In sTableData("tableinfo")("tableinfo").Rows
+                                ColInfo = New TypTableColInfo
+                                ColInfo.sSheetName = sSheetName
+                                ColInfo.sTableId = sTableId
+                                ColInfo.sColId = sRow.Item("id")
+                                ColInfo.sColName = sRow.Item("name")
+                                ColInfo.sColType = sRow.Item("type")
+                                ColInfo.sSortKey = ColInfo.sColId
+                                ColInfo.lColNo = CLng(sRow.Item("no"))
+                                ColInfoList.Add(ColInfo)
+                            Next
+                        End If
+                    Else
+                        oWarnSw = True
+                    End If
+                End If
+                releaseExcelObject(sSheet)
+            Next
+
+            ' chkBetweenSheets は同一IDが隣り合う並びを前提とする
+            If iSettings.ExcelDefineBetweenSheetCheckSw Then
+                If chkBetweenSheets(ColInfoList.OrderBy(Function(c) c.sSortKey).ToArray(), iLogPath, sCellInfo, sWarnInfo) Then
+                    WarnRcdList.AddRange(sWarnInfo)
+                End If
+            End If
+
+            '警告をログに出力(シート、コード順)
+            For Each WarnRcd In WarnRcdList.OrderBy(Function(w) w.sSortKey)
+                writeLog(iLogPath, "  warning : " & WarnRcd.getMessage() & " : " & WarnRcd.SheetName & "!" & WarnRcd.CellPosition &
+                         If(WarnRcd.RelatedSheet <> "", " / " & WarnRcd.RelatedSheet & "!" & WarnRcd.RelatedCellPos, "") &
+                         " : " & WarnRcd.Memo, True)
+                oWarnSw = True
+            Next
+
+            getExcelDefineTables = True
+
+        Catch ex As Exception       'エラー処理
+            writeLog(iLogPath, "excel define read exception : " & ex.Message, True)
+            oWarnSw = True
+        Finally
+            releaseExcelObject(sSheet)
+            If WorkBook IsNot Nothing Then
+                WorkBook.Close(False)
+            End If
+            If Books IsNot Nothing Then
+                Books.Close()
+            End If
+            releaseExcelObject(WorkBook)
+            releaseExcelObject(Books)
+            ImpExcel.DisplayAlerts = True
+            ImpExcel.Quit()
+            releaseExcelObject(ImpExcel)
+            GC.Collect()    'ガベージコレクション
+            GC.WaitForPendingFinalizers()
+            GC.Collect()
+        End Try
+    End Function
+
 #Region "副情報出力用関数"
 
     ''' <summary>
