@@ -728,10 +728,11 @@ Module modAccessExcel
 
         ' tempId starts as "", so the first entry always takes the Else branch and opens the first
         ' group.
-        For cmpLoop = 0 To iTables.Count - 1
+        ' mended: 最後のIDグループも比較するため、末尾の次(cmpLoop = Count)までまわしてグループを閉じる
+        For cmpLoop = 0 To iTables.Count
             ' Grouping relies on iTables being ordered by sColId, so that equal IDs sit next to
             ' each other. Blank IDs never join a group; each blank starts a new group of one.
-            If tempId = iTables(cmpLoop).sColId And iTables(cmpLoop).sColId <> "" Then  'Idブレイク判定
+            If cmpLoop < iTables.Count AndAlso (tempId = iTables(cmpLoop).sColId And iTables(cmpLoop).sColId <> "") Then  'Idブレイク判定
                 ReDim Preserve SameIdList(SameIdCnt)
                 SameIdList(SameIdCnt) = iTables(cmpLoop)
                 SameIdCnt += 1
@@ -779,6 +780,7 @@ Module modAccessExcel
                     Next
                 End If
 
+                If cmpLoop = iTables.Count Then Exit For
                 tempId = iTables(cmpLoop).sColId
                 SameIdCnt = 0
                 ' ReDim Preserve to a single element drops the previous group and keeps the

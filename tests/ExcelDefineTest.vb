@@ -89,9 +89,8 @@ Public Class ExcelDefineTest
                                          End Sub)
 
         Assert.Equal("処理が完了しました", wMsg)
-        Dim wXml As String = loadOutXml("tablexml", "T_ITEM.xml").OuterXml
-        Assert.Contains("item_name", wXml)
-        Assert.Contains("商品", wXml)
+        Assert.Contains("item_name", loadOutXml("tablexml", "T_ITEM.xml").OuterXml)
+        Assert.Contains("<objname>商品</objname>", loadOutXml("commonxml", "commoninfo.xml").OuterXml)
         Assert.Contains("order_id", loadOutXml("tablexml", "T_ORDER.xml").OuterXml)
         Assert.Contains("CREATE TABLE", readLatestDDL().ToUpper)
         Assert.Contains("T_ITEM", readLatestDDL().ToUpper)
@@ -103,7 +102,8 @@ Public Class ExcelDefineTest
     <Fact>
     Public Sub Execute_ExcelDefineWithChecks_ReportsMissingIdAndDuplicate()
         Dim wBookPath As String = writeDefineBook("dd_excel_define_check.xlsx", EnmInExcel.A4H,
-            defSheet("T_BAD", "不正", {"コード", "code", "INT", "Yes", "1"}, {"名称", "", "VARCHAR(10)", "", ""}, {"コード2", "code", "INT", "", ""}))
+            defSheet("T_BAD", "不正", {"コード", "code", "INT", "Yes", "1"}, {"名称", "", "VARCHAR(10)", "", ""}, {"コード2", "code", "INT", "", ""}),
+            defSheet("T_OTHER", "別", {"コード", "code", "VARCHAR(10)", "Yes", "1"}))
 
         Dim wMsg As String = runGenerate(Sub(ByRef s As TypSettings)
                                              s.Dbtype = EnmDB.Excel
@@ -118,6 +118,7 @@ Public Class ExcelDefineTest
         Dim wLog As String = latestLog()
         Assert.Contains("必須 : T_BAD_sheet!C8", wLog)
         Assert.Contains("同一Idカラム : T_BAD_sheet!C7", wLog)
+        Assert.Contains("同一Id.データタイプ違い", wLog)
         Assert.Contains("code", loadOutXml("tablexml", "T_BAD.xml").OuterXml)
     End Sub
 
