@@ -1,5 +1,4 @@
 ' Excel定義書: Excel定義書からの生成(J10)、追加Excel(J11)、定義チェックの警告
-Imports System.Data.SQLite
 Imports ClosedXML.Excel
 
 Public Class ExcelDefineTest
@@ -124,14 +123,7 @@ Public Class ExcelDefineTest
 
     <Fact>
     Public Sub Execute_SQLiteWithAddExcel_AddsWorkbookTables()
-        Dim wDbPath As String = Path.Combine(Path.GetTempPath(), "dd_add_excel_test.db")
-        File.Delete(wDbPath)
-        Using wCon As New SQLiteConnection("Data Source=" & wDbPath)
-            wCon.Open()
-            Using wCmd As New SQLiteCommand("CREATE TABLE customer (id INTEGER PRIMARY KEY, name TEXT NOT NULL);", wCon)
-                wCmd.ExecuteNonQuery()
-            End Using
-        End Using
+        Dim wDbPath As String = creSQLite("dd_add_excel_test.db", "CREATE TABLE customer (id INTEGER PRIMARY KEY, name TEXT NOT NULL);")
         Dim wBookPath As String = ordersBook("dd_add_excel.xlsx", EnmInExcel.A4V)
 
         Dim wMsg As String = runGenerate(Sub(ByRef s As TypSettings)

@@ -1,5 +1,4 @@
 ' メイン画面: 起動と実行（SQLite ファイル）
-Imports System.Data.SQLite
 
 Public Class MainTest
 
@@ -14,14 +13,7 @@ Public Class MainTest
 
     <Fact>
     Public Sub Execute_SQLiteFile_WritesXmlAndDDL()
-        Dim wDbPath As String = Path.Combine(Path.GetTempPath(), "dd_main_test.db")
-        File.Delete(wDbPath)
-        Using wCon As New SQLiteConnection("Data Source=" & wDbPath)
-            wCon.Open()
-            Using wCmd As New SQLiteCommand("CREATE TABLE customer (id INTEGER PRIMARY KEY, name TEXT NOT NULL);", wCon)
-                wCmd.ExecuteNonQuery()
-            End Using
-        End Using
+        Dim wDbPath As String = creSQLite("dd_main_test.db", "CREATE TABLE customer (id INTEGER PRIMARY KEY, name TEXT NOT NULL);")
 
         Dim wMsg As String = runGenerate(Sub(ByRef s As TypSettings)
                                              s.Dbtype = EnmDB.SQLite

@@ -44,6 +44,19 @@ Friend Module modTestCommon
         Return pMain.execGenerate(wSettings)
     End Function
 
+    ''' <summary>一時フォルダに SQLite ファイル iName を作り直して iSql を実行し、そのパスを返す</summary>
+    Public Function creSQLite(iName As String, iSql As String) As String
+        Dim wDbPath As String = Path.Combine(Path.GetTempPath(), iName)
+        File.Delete(wDbPath)
+        Using wCon As New System.Data.SQLite.SQLiteConnection("Data Source=" & wDbPath)
+            wCon.Open()
+            Using wCmd As New System.Data.SQLite.SQLiteCommand(iSql, wCon)
+                wCmd.ExecuteNonQuery()
+            End Using
+        End Using
+        Return wDbPath
+    End Function
+
     ''' <summary>出力 XML（output\iFolder\iFile）</summary>
     Public Function loadOutXml(iFolder As String, iFile As String) As XmlDocument
         Dim wDoc As New XmlDocument
