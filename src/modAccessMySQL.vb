@@ -394,9 +394,10 @@ Module modAccessMySQL
         wSql &= " and T1.COLUMN_NAME = T2.COLUMN_NAME"
         wSql &= " where T1.INDEX_NAME <> 'PRIMARY'"
         wSql &= " and T1.TABLE_SCHEMA = @dbname"
-        wSql &= " and T1.TABLE_NAME in (@tableid_u, "    '大文字のテーブル
-        wSql &= "@tableid_l, "                 '小文字のテーブル
-        wSql &= "@tableid)"                          'テーブルそのまま
+        ' MariaDB の INFORMATION_SCHEMA は TABLE_NAME in (...) の先頭の値しか見ないため、or で並べる
+        wSql &= " and (T1.TABLE_NAME = @tableid_u"    '大文字のテーブル
+        wSql &= " or T1.TABLE_NAME = @tableid_l"      '小文字のテーブル
+        wSql &= " or T1.TABLE_NAME = @tableid)"       'テーブルそのまま
 
         ' pTableIdForeign is spliced into the SQL text, not bound, so it must already hold one of
         ' the enum names set at connect time. Foreign key IDs are stored as "dbname/keyname". This
@@ -790,9 +791,10 @@ Module modAccessMySQL
         wSql &= " FROM INFORMATION_SCHEMA.TRIGGERS"
         wSql &= " WHERE TRIGGER_SCHEMA=@dbname"
 
-        wSql &= " AND EVENT_OBJECT_TABLE in (@tableid_u, "    '大文字のテーブル
-        wSql &= "@tableid_l, "                 '小文字のテーブル
-        wSql &= "@tableid)"                          'テーブルそのまま
+        ' MariaDB の INFORMATION_SCHEMA は in (...) の先頭の値しか見ないため、or で並べる
+        wSql &= " AND (EVENT_OBJECT_TABLE = @tableid_u"    '大文字のテーブル
+        wSql &= " or EVENT_OBJECT_TABLE = @tableid_l"      '小文字のテーブル
+        wSql &= " or EVENT_OBJECT_TABLE = @tableid)"       'テーブルそのまま
 
         wSql &= " ORDER BY"
         wSql &= " EVENT_NO"

@@ -145,8 +145,8 @@ Module modAccessSQLite
             row.Item("name") = ""
             row.Item("type") = oDr.Item("type").ToString
 
-            'PK
-            If oDr.Item("pk").ToString = "1" Then
+            'PK（pk は主キー内の位置。複合キーは 2 以降もある）
+            If oDr.Item("pk").ToString <> "0" Then
                 row.Item("pk") = "PK"
 
                 'AUTOINCREMENTの設定がある場合には、デフォルト値として再設定

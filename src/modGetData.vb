@@ -445,6 +445,9 @@ Module modGetData
                         Continue For
                     End If
                     writeLog(iLogPath, "    " & wTable("objid") & ":foreign key xml file create", True)
+                    ' 共通情報の外部キー存在フラグを立てる
+                    wSQLDr = tableList.Select("objid = '" & wTable("objid").ToString.Replace("'", "''") & "'")
+                    If wSQLDr.Length > 0 Then wSQLDr(0)("exist_fk") = "1"
                 Else
                     writeLog(iLogPath, "    " & wTable("objid") & ":foreign key none", True)
                 End If

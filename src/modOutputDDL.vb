@@ -1873,9 +1873,10 @@ ExceptionProc:
                         sCreTblSQL3 = sCreTblSQL3 & sCreTblSQL2 & vbCrLf & ";" & vbCrLf
 
                         'End of Chg Trigger contents of the trigger while change statement was modified to use the delimiter...
-                        sCreTblSQL = sCreTblSQL & sTriggerDtl
-
+                        ' 区切り文字で囲んでから出力に加える（加えた後で囲むと区切りのない文が続く）
                         sTriggerDtl = "DELIMITER //" & vbCrLf & sTriggerDtl & vbCrLf & "//" & vbCrLf & "DELIMITER ;" & vbCrLf & vbCrLf
+
+                        sCreTblSQL = sCreTblSQL & sTriggerDtl
 
                     Case EnmDBWeb.PostgreSQL
 

@@ -1122,7 +1122,7 @@ Exit Function
 
 Exception:
 
-    lErrCountSubInfo = UBound(oSubInfoErr, 1)
+    lErrCountSubInfo = UBound(oSubInfoErr, 1) + 1
     ReDim Preserve oSubInfoErr(lErrCountSubInfo)
 
     oSubInfoErr(lErrCountSubInfo).CsvType = "table.csv"

@@ -1,0 +1,247 @@
+' データベースからの出力: MariaDB / PostgreSQL / SQLite、補足情報（CSV）、除外テーブル
+Imports System.Data.SQLite
+Imports System.Text.RegularExpressions
+Imports MySqlConnector
+Imports Npgsql
+
+Public Class DbSourceTest
+
+    Private Shared ReadOnly pUser As String = If(Environment.GetEnvironmentVariable("DD_DB_USER"), "ddtest")
+    Private Shared ReadOnly pPass As String = If(Environment.GetEnvironmentVariable("DD_DB_PASSWORD"), "ddtest_pw")
+    Private Shared ReadOnly pDbName As String = If(Environment.GetEnvironmentVariable("DD_DB_NAME"), "ddtest")
+
+    ' MariaDB のテスト用スキーマ（主キー・複合キー・索引・外部キー・ビュー・トリガー・関数・プロシージャ・コメント）
+    Private Shared ReadOnly pMySQLDDL As String() = {
+        "DROP VIEW IF EXISTS v_orders", "DROP TABLE IF EXISTS orders", "DROP TABLE IF EXISTS order_log", "DROP TABLE IF EXISTS customer",
+        "DROP FUNCTION IF EXISTS fn_total", "DROP PROCEDURE IF EXISTS pr_clear",
+        "CREATE TABLE customer (id INT NOT NULL AUTO_INCREMENT PRIMARY KEY COMMENT '顧客ID', name VARCHAR(50) NOT NULL COMMENT '顧客名', email VARCHAR(100), INDEX idx_customer_name (name)) COMMENT='顧客'",
+        "CREATE TABLE orders (order_id INT NOT NULL, line_no INT NOT NULL, customer_id INT NOT NULL COMMENT '注文者', amount DECIMAL(10,2) DEFAULT 0, PRIMARY KEY (order_id, line_no), CONSTRAINT fk_orders_customer FOREIGN KEY (customer_id) REFERENCES customer (id) ON DELETE CASCADE) COMMENT='注文'",
+        "CREATE TABLE order_log (log_id INT NOT NULL AUTO_INCREMENT PRIMARY KEY, order_id INT NOT NULL)",
+        "CREATE VIEW v_orders AS SELECT o.order_id, c.name FROM orders o JOIN customer c ON c.id = o.customer_id",
+        "CREATE TRIGGER tr_orders_ins AFTER INSERT ON orders FOR EACH ROW INSERT INTO order_log (order_id) VALUES (NEW.order_id)",
+        "CREATE FUNCTION fn_total(p_id INT) RETURNS DECIMAL(10,2) READS SQL DATA RETURN (SELECT SUM(amount) FROM orders WHERE customer_id = p_id)",
+        "CREATE PROCEDURE pr_clear() BEGIN DELETE FROM order_log; END"}
+
+    ' PostgreSQL のテスト用スキーマ（iSchema に作成）
+    Private Shared Function getPgDDL(iSchema As String) As String
+        Return "DROP SCHEMA IF EXISTS sales CASCADE; DROP VIEW IF EXISTS public.v_orders; DROP TABLE IF EXISTS public.orders, public.order_log, public.customer;" &
+            "DROP FUNCTION IF EXISTS public.fn_total, public.fn_log CASCADE; DROP PROCEDURE IF EXISTS public.pr_clear;" &
+            "CREATE SCHEMA IF NOT EXISTS " & iSchema & "; SET search_path TO " & iSchema & ";" &
+            "CREATE TABLE customer (id serial PRIMARY KEY, name varchar(50) NOT NULL, email varchar(100));" &
+            "CREATE INDEX idx_customer_name ON customer (name);" &
+            "CREATE TABLE orders (order_id int NOT NULL, line_no int NOT NULL, customer_id int NOT NULL REFERENCES customer (id) ON DELETE CASCADE, amount numeric(10,2) DEFAULT 0, PRIMARY KEY (order_id, line_no));" &
+            "CREATE TABLE order_log (log_id serial PRIMARY KEY, order_id int NOT NULL);" &
+            "COMMENT ON TABLE customer IS '顧客'; COMMENT ON COLUMN customer.name IS '顧客名'; COMMENT ON TABLE orders IS '注文'; COMMENT ON COLUMN orders.customer_id IS '注文者';" &
+            "CREATE VIEW v_orders AS SELECT o.order_id, c.name FROM orders o JOIN customer c ON c.id = o.customer_id;" &
+            "CREATE FUNCTION fn_log() RETURNS trigger LANGUAGE plpgsql AS $$ BEGIN INSERT INTO order_log (order_id) VALUES (NEW.order_id); RETURN NEW; END $$;" &
+            "CREATE TRIGGER tr_orders_ins AFTER INSERT ON orders FOR EACH ROW EXECUTE FUNCTION fn_log();" &
+            "CREATE FUNCTION fn_total(p_id int) RETURNS numeric LANGUAGE sql AS $$ SELECT sum(amount) FROM orders WHERE customer_id = p_id $$;" &
+            "CREATE PROCEDURE pr_clear() LANGUAGE sql AS $$ DELETE FROM order_log $$;"
+    End Function
+
+    ' SQLite のテスト用スキーマ
+    Private Const C_SQLITE_DDL As String =
+        "CREATE TABLE customer (id INTEGER PRIMARY KEY AUTOINCREMENT, name TEXT NOT NULL, email TEXT);" &
+        "CREATE INDEX idx_customer_name ON customer (name);" &
+        "CREATE TABLE orders (order_id INTEGER NOT NULL, line_no INTEGER NOT NULL, customer_id INTEGER NOT NULL REFERENCES customer (id) ON DELETE CASCADE, amount NUMERIC DEFAULT 0, PRIMARY KEY (order_id, line_no));" &
+        "CREATE TABLE order_log (log_id INTEGER PRIMARY KEY, order_id INTEGER NOT NULL);" &
+        "CREATE VIEW v_orders AS SELECT o.order_id, c.name FROM orders o JOIN customer c ON c.id = o.customer_id;" &
+        "CREATE TRIGGER tr_orders_ins AFTER INSERT ON orders BEGIN INSERT INTO order_log (order_id) VALUES (NEW.order_id); END;"
+
+    '--------------------------------------------------------------------------------
+    '    MariaDB（DB種別 MySQL）
+    '--------------------------------------------------------------------------------
+    <Fact>
+    Public Sub Execute_MariaDB_WritesSchemaObjects()
+        Using wCon As New MySqlConnection(getMySQLConnStr())
+            wCon.Open()
+            For Each wSql In pMySQLDDL
+                Using wCmd As New MySqlCommand(wSql, wCon)
+                    wCmd.ExecuteNonQuery()
+                End Using
+            Next
+        End Using
+
+        Dim wMsg As String = runWithCsvCleared(Sub(ByRef s As TypSettings)
+                                                   setServer(s, EnmDB.MySQL, CUShort(getEnv("DD_MYSQL_PORT", "33306")))
+                                               End Sub)
+
+        Assert.Equal("処理が完了しました", wMsg)
+        assertSchemaOutputs(True)
+        Assert.Contains("MariaDB", loadOutXml("commonxml", "commoninfo.xml").OuterXml)
+        Dim wDDL As String = readLatestDDL()
+        Assert.Contains("AUTO_INCREMENT", wDDL.ToUpper)
+        Assert.Matches("DELIMITER //\s+CREATE TRIGGER tr_orders_ins", wDDL)
+    End Sub
+
+    '--------------------------------------------------------------------------------
+    '    PostgreSQL（スキーマ指定なし / あり）
+    '--------------------------------------------------------------------------------
+    <Theory>
+    <InlineData(False)>
+    <InlineData(True)>
+    Public Sub Execute_PostgreSQL_WritesSchemaObjects(iSchemaSw As Boolean)
+        Dim wSchema As String = If(iSchemaSw, "sales", "public")
+        Using wCon As New NpgsqlConnection(getPgConnStr())
+            wCon.Open()
+            Using wCmd As New NpgsqlCommand(getPgDDL(wSchema), wCon)
+                wCmd.ExecuteNonQuery()
+            End Using
+        End Using
+
+        Dim wMsg As String = runWithCsvCleared(Sub(ByRef s As TypSettings)
+                                                   setServer(s, EnmDB.PostgreSQL, CUShort(getEnv("DD_PG_PORT", "55432")))
+                                                   s.SchemaSw = iSchemaSw
+                                                   s.Schema = If(iSchemaSw, wSchema, "")
+                                               End Sub)
+
+        Assert.Equal("処理が完了しました", wMsg)
+        assertSchemaOutputs(True)
+        Assert.Contains("PostgreSQL", loadOutXml("commonxml", "commoninfo.xml").OuterXml)
+        Dim wDDL As String = readLatestDDL()
+        Assert.Contains("SERIAL", wDDL.ToUpper)
+        Assert.Contains("CREATE TABLE " & wSchema & ".orders", wDDL)
+    End Sub
+
+    '--------------------------------------------------------------------------------
+    '    SQLite
+    '--------------------------------------------------------------------------------
+    <Fact>
+    Public Sub Execute_SQLite_WritesSchemaObjects()
+        Dim wMsg As String = runWithCsvCleared(Sub(ByRef s As TypSettings)
+                                                   s.Dbtype = EnmDB.SQLite
+                                                   s.SQLitePath = creSQLiteFile()
+                                                   setTargets(s)
+                                               End Sub)
+
+        Assert.Equal("処理が完了しました", wMsg)
+        assertSchemaOutputs(False)
+        Assert.Contains("AUTOINCREMENT", readLatestDDL().ToUpper)
+    End Sub
+
+    '--------------------------------------------------------------------------------
+    '    補足情報（CSV）: table.csv / table-col.csv の名称・コメントが出力に反映され、新しいオブジェクトが書き戻される
+    '--------------------------------------------------------------------------------
+    <Fact>
+    Public Sub Execute_SubInfoCsv_MergesAndWritesBack()
+        Dim wCsv As String = clearCsv()
+        File.WriteAllText(Path.Combine(wCsv, "table.csv"), "orders,受注明細,CSVのコメント,TAG1" & vbCrLf, Text.Encoding.UTF8)
+        File.WriteAllText(Path.Combine(wCsv, "table-col.csv"), "orders,amount,金額,CSVの列コメント" & vbCrLf, Text.Encoding.UTF8)
+
+        Dim wMsg As String = runGenerate(Sub(ByRef s As TypSettings)
+                                             s.Dbtype = EnmDB.SQLite
+                                             s.SQLitePath = creSQLiteFile()
+                                             s.CreTableCsv = True
+                                             setTargets(s)
+                                         End Sub)
+
+        Assert.Equal("処理が完了しました", wMsg)
+        Assert.Contains("CSVのコメント", loadOutXml("tablexml", "ORDERS.xml").OuterXml)
+        Dim wHtml As String = File.ReadAllText(Path.Combine(outPath("wwwdir"), "dbdef", "entity", "ORDERS.html"))
+        For Each wText In {"受注明細", "CSVのコメント", "TAG1", "金額", "CSVの列コメント"}
+            Assert.Contains(wText, wHtml)
+        Next
+        Dim wTableCsv As String = File.ReadAllText(Path.Combine(wCsv, "table.csv"))
+        Assert.Contains("orders,受注明細,CSVのコメント,TAG1", wTableCsv)
+        Assert.Contains("customer,", wTableCsv)
+    End Sub
+
+    '--------------------------------------------------------------------------------
+    '    除外テーブル（* を含む）
+    '--------------------------------------------------------------------------------
+    <Fact>
+    Public Sub Execute_ExclusionTables_DropsMatchingTables()
+        Dim wMsg As String = runWithCsvCleared(Sub(ByRef s As TypSettings)
+                                                   s.Dbtype = EnmDB.SQLite
+                                                   s.SQLitePath = creSQLiteFile()
+                                                   s.ExclusionTables = "order_*"
+                                                   setTargets(s)
+                                               End Sub)
+
+        Assert.Equal("処理が完了しました", wMsg)
+        Assert.False(File.Exists(Path.Combine(outPath("tablexml"), "ORDER_LOG.xml")))
+        Assert.True(File.Exists(Path.Combine(outPath("tablexml"), "ORDERS.xml")))
+        Assert.DoesNotContain("order_log", loadOutXml("commonxml", "commoninfo.xml").OuterXml)
+    End Sub
+
+    '--------------------------------------------------------------------------------
+    '    共通処理
+    '--------------------------------------------------------------------------------
+    ''' <summary>テーブル・列・キー・索引・外部キー・ビュー・トリガー（サーバは関数も）が出力にあること</summary>
+    Private Sub assertSchemaOutputs(iServer As Boolean)
+        Dim wOrders As String = loadOutXml("tablexml", "ORDERS.xml").OuterXml
+        Assert.Contains("customer_id", wOrders)
+        Assert.Contains("<exist_fk>1</exist_fk>", loadOutXml("commonxml", "commoninfo.xml").OuterXml)
+        Assert.Equal(2, Regex.Matches(wOrders, "<pk>PK</pk>").Count)
+        Assert.Contains("idx_customer_name", loadOutXml("indexxml", "CUSTOMER.xml").OuterXml)
+        Assert.Contains("customer", loadOutXml("foreignkeyxml", "ORDERS.xml").OuterXml)
+        Assert.Contains("order_id", loadOutXml("viewxml", "V_ORDERS.xml").OuterXml)
+        Assert.Contains("tr_orders_ins", loadOutXml("triggerxml", "ORDERS.xml").OuterXml)
+        If iServer Then
+            Assert.Contains("注文", wOrders)
+            Assert.Contains("fn_total", String.Join("", Directory.GetFiles(outPath("srcxml")).Select(Function(f) File.ReadAllText(f))))
+        End If
+    End Sub
+
+    ''' <summary>補足情報 CSV を消して実行する</summary>
+    Private Function runWithCsvCleared(iEdit As SetSettings) As String
+        clearCsv()
+        Return runGenerate(Sub(ByRef s As TypSettings)
+                               iEdit(s)
+                               setTargets(s)
+                           End Sub)
+    End Function
+
+    ''' <summary>補足情報を CSV 形式にし、csv フォルダを空にする</summary>
+    Private Function clearCsv() As String
+        getMain()
+        pExcelExits = False
+        Dim wCsv As String = Path.Combine(pCurrentPath, "csv")
+        ' 書き戻し前の退避ファイルは秒単位の名前のため、続けて実行すると重なる。前回分を消しておく
+        For Each wFile In Directory.GetFiles(wCsv, "*.csv").Concat(Directory.GetFiles(outPath("backup")))
+            File.Delete(wFile)
+        Next
+        Return wCsv
+    End Function
+
+    Private Sub setTargets(ByRef oSettings As TypSettings)
+        oSettings.TargetView = True
+        oSettings.TargetTrigger = True
+        oSettings.TargetFunc = True
+    End Sub
+
+    Private Sub setServer(ByRef oSettings As TypSettings, iDbType As EnmDB, iPort As UShort)
+        oSettings.Dbtype = iDbType
+        oSettings.Host = "127.0.0.1"
+        oSettings.Port = iPort
+        oSettings.Dbname = pDbName
+        oSettings.Userid = pUser
+        oSettings.Password_text = pPass
+    End Sub
+
+    Private Function creSQLiteFile() As String
+        Dim wDbPath As String = Path.Combine(Path.GetTempPath(), "dd_source_test.db")
+        SQLiteConnection.ClearAllPools()
+        File.Delete(wDbPath)
+        Using wCon As New SQLiteConnection("Data Source=" & wDbPath)
+            wCon.Open()
+            Using wCmd As New SQLiteCommand(C_SQLITE_DDL, wCon)
+                wCmd.ExecuteNonQuery()
+            End Using
+        End Using
+        Return wDbPath
+    End Function
+
+    Private Function getEnv(iName As String, iDefault As String) As String
+        Return If(Environment.GetEnvironmentVariable(iName), iDefault)
+    End Function
+
+    Private Function getMySQLConnStr() As String
+        Return "Server=127.0.0.1;Port=" & getEnv("DD_MYSQL_PORT", "33306") & ";Database=" & pDbName & ";User Id=" & pUser & ";Password=" & pPass
+    End Function
+
+    Private Function getPgConnStr() As String
+        Return "Host=127.0.0.1;Port=" & getEnv("DD_PG_PORT", "55432") & ";Database=" & pDbName & ";Username=" & pUser & ";Password=" & pPass
+    End Function
+
+End Class
