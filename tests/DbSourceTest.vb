@@ -6,9 +6,9 @@ Imports Npgsql
 
 Public Class DbSourceTest
 
-    Private Shared ReadOnly pUser As String = If(Environment.GetEnvironmentVariable("DD_DB_USER"), "ddtest")
-    Private Shared ReadOnly pPass As String = If(Environment.GetEnvironmentVariable("DD_DB_PASSWORD"), "ddtest_pw")
-    Private Shared ReadOnly pDbName As String = If(Environment.GetEnvironmentVariable("DD_DB_NAME"), "ddtest")
+    Private Shared ReadOnly pUser As String = getEnv("DD_DB_USER", "ddtest")
+    Private Shared ReadOnly pPass As String = getEnv("DD_DB_PASSWORD", "ddtest_pw")
+    Private Shared ReadOnly pDbName As String = getEnv("DD_DB_NAME", "ddtest")
 
     ' MariaDB のテスト用スキーマ（主キー・複合キー・索引・外部キー・ビュー・トリガー・関数・プロシージャ・コメント）
     Private Shared ReadOnly pMySQLDDL As String() = {
@@ -22,7 +22,16 @@ Public Class DbSourceTest
         "CREATE FUNCTION fn_total(p_id INT) RETURNS DECIMAL(10,2) READS SQL DATA RETURN (SELECT SUM(amount) FROM orders WHERE customer_id = p_id)",
         "CREATE PROCEDURE pr_clear() BEGIN DELETE FROM order_log; END"}
 
-    ' PostgreSQL のテスト用スキーマ（iSchema に作成）
+    ' SQLite のテスト用スキーマ
+    Private Const C_SQLITE_DDL As String =
+        "CREATE TABLE customer (id INTEGER PRIMARY KEY AUTOINCREMENT, name TEXT NOT NULL, email TEXT);" &
+        "CREATE INDEX idx_customer_name ON customer (name);" &
+        "CREATE TABLE orders (order_id INTEGER NOT NULL, line_no INTEGER NOT NULL, customer_id INTEGER NOT NULL REFERENCES customer (id) ON DELETE CASCADE, amount NUMERIC DEFAULT 0, PRIMARY KEY (order_id, line_no));" &
+        "CREATE TABLE order_log (log_id INTEGER PRIMARY KEY, order_id INTEGER NOT NULL);" &
+        "CREATE VIEW v_orders AS SELECT o.order_id, c.name FROM orders o JOIN customer c ON c.id = o.customer_id;" &
+        "CREATE TRIGGER tr_orders_ins AFTER INSERT ON orders BEGIN INSERT INTO order_log (order_id) VALUES (NEW.order_id); END;"
+
+    ''' <summary>PostgreSQL のテスト用スキーマ（前回分を消して iSchema に作成）</summary>
     Private Shared Function getPgDDL(iSchema As String) As String
         Return "DROP SCHEMA IF EXISTS sales CASCADE; DROP VIEW IF EXISTS public.v_orders; DROP TABLE IF EXISTS public.orders, public.order_log, public.customer;" &
             "DROP FUNCTION IF EXISTS public.fn_total, public.fn_log CASCADE; DROP PROCEDURE IF EXISTS public.pr_clear;" &
@@ -39,21 +48,13 @@ Public Class DbSourceTest
             "CREATE PROCEDURE pr_clear() LANGUAGE sql AS $$ DELETE FROM order_log $$;"
     End Function
 
-    ' SQLite のテスト用スキーマ
-    Private Const C_SQLITE_DDL As String =
-        "CREATE TABLE customer (id INTEGER PRIMARY KEY AUTOINCREMENT, name TEXT NOT NULL, email TEXT);" &
-        "CREATE INDEX idx_customer_name ON customer (name);" &
-        "CREATE TABLE orders (order_id INTEGER NOT NULL, line_no INTEGER NOT NULL, customer_id INTEGER NOT NULL REFERENCES customer (id) ON DELETE CASCADE, amount NUMERIC DEFAULT 0, PRIMARY KEY (order_id, line_no));" &
-        "CREATE TABLE order_log (log_id INTEGER PRIMARY KEY, order_id INTEGER NOT NULL);" &
-        "CREATE VIEW v_orders AS SELECT o.order_id, c.name FROM orders o JOIN customer c ON c.id = o.customer_id;" &
-        "CREATE TRIGGER tr_orders_ins AFTER INSERT ON orders BEGIN INSERT INTO order_log (order_id) VALUES (NEW.order_id); END;"
-
     '--------------------------------------------------------------------------------
     '    MariaDB（DB種別 MySQL）
     '--------------------------------------------------------------------------------
     <Fact>
     Public Sub Execute_MariaDB_WritesSchemaObjects()
-        Using wCon As New MySqlConnection(getMySQLConnStr())
+        Dim wPort As String = getEnv("DD_MYSQL_PORT", "33306")
+        Using wCon As New MySqlConnection("Server=127.0.0.1;Port=" & wPort & ";Database=" & pDbName & ";User Id=" & pUser & ";Password=" & pPass)
             wCon.Open()
             For Each wSql In pMySQLDDL
                 Using wCmd As New MySqlCommand(wSql, wCon)
@@ -62,9 +63,7 @@ Public Class DbSourceTest
             Next
         End Using
 
-        Dim wMsg As String = runWithCsvCleared(Sub(ByRef s As TypSettings)
-                                                   setServer(s, EnmDB.MySQL, CUShort(getEnv("DD_MYSQL_PORT", "33306")))
-                                               End Sub)
+        Dim wMsg As String = run(Sub(ByRef s As TypSettings) setServer(s, EnmDB.MySQL, wPort))
 
         Assert.Equal("処理が完了しました", wMsg)
         assertSchemaOutputs(True)
@@ -81,19 +80,20 @@ Public Class DbSourceTest
     <InlineData(False)>
     <InlineData(True)>
     Public Sub Execute_PostgreSQL_WritesSchemaObjects(iSchemaSw As Boolean)
+        Dim wPort As String = getEnv("DD_PG_PORT", "55432")
         Dim wSchema As String = If(iSchemaSw, "sales", "public")
-        Using wCon As New NpgsqlConnection(getPgConnStr())
+        Using wCon As New NpgsqlConnection("Host=127.0.0.1;Port=" & wPort & ";Database=" & pDbName & ";Username=" & pUser & ";Password=" & pPass)
             wCon.Open()
             Using wCmd As New NpgsqlCommand(getPgDDL(wSchema), wCon)
                 wCmd.ExecuteNonQuery()
             End Using
         End Using
 
-        Dim wMsg As String = runWithCsvCleared(Sub(ByRef s As TypSettings)
-                                                   setServer(s, EnmDB.PostgreSQL, CUShort(getEnv("DD_PG_PORT", "55432")))
-                                                   s.SchemaSw = iSchemaSw
-                                                   s.Schema = If(iSchemaSw, wSchema, "")
-                                               End Sub)
+        Dim wMsg As String = run(Sub(ByRef s As TypSettings)
+                                     setServer(s, EnmDB.PostgreSQL, wPort)
+                                     s.SchemaSw = iSchemaSw
+                                     s.Schema = If(iSchemaSw, wSchema, "")
+                                 End Sub)
 
         Assert.Equal("処理が完了しました", wMsg)
         assertSchemaOutputs(True)
@@ -108,11 +108,10 @@ Public Class DbSourceTest
     '--------------------------------------------------------------------------------
     <Fact>
     Public Sub Execute_SQLite_WritesSchemaObjects()
-        Dim wMsg As String = runWithCsvCleared(Sub(ByRef s As TypSettings)
-                                                   s.Dbtype = EnmDB.SQLite
-                                                   s.SQLitePath = creSQLiteFile()
-                                                   setTargets(s)
-                                               End Sub)
+        Dim wMsg As String = run(Sub(ByRef s As TypSettings)
+                                     s.Dbtype = EnmDB.SQLite
+                                     s.SQLitePath = creSQLiteFile()
+                                 End Sub)
 
         Assert.Equal("処理が完了しました", wMsg)
         assertSchemaOutputs(False)
@@ -120,30 +119,41 @@ Public Class DbSourceTest
     End Sub
 
     '--------------------------------------------------------------------------------
-    '    補足情報（CSV）: table.csv / table-col.csv の名称・コメントが出力に反映され、新しいオブジェクトが書き戻される
+    '    補足情報（CSV）: table.csv / table-col.csv の名称・コメント・タグが出力に反映され、
+    '    出力_CSV がオンなら見つかったオブジェクトが table.csv に書き戻される
     '--------------------------------------------------------------------------------
     <Fact>
     Public Sub Execute_SubInfoCsv_MergesAndWritesBack()
-        Dim wCsv As String = clearCsv()
-        File.WriteAllText(Path.Combine(wCsv, "table.csv"), "orders,受注明細,CSVのコメント,TAG1" & vbCrLf, Text.Encoding.UTF8)
-        File.WriteAllText(Path.Combine(wCsv, "table-col.csv"), "orders,amount,金額,CSVの列コメント" & vbCrLf, Text.Encoding.UTF8)
+        getMain()
+        Dim wExcelExits As Boolean = pExcelExits
+        pExcelExits = False
+        Try
+            Dim wCsv As String = Path.Combine(pCurrentPath, "csv")
+            Directory.CreateDirectory(wCsv)
+            For Each wFile In Directory.GetFiles(wCsv, "*.csv")
+                File.Delete(wFile)
+            Next
+            File.WriteAllText(Path.Combine(wCsv, "table.csv"), "orders,受注明細,CSVのコメント,TAG1" & vbCrLf)
+            File.WriteAllText(Path.Combine(wCsv, "table-col.csv"), "orders,amount,金額,CSVの列コメント" & vbCrLf)
 
-        Dim wMsg As String = runGenerate(Sub(ByRef s As TypSettings)
-                                             s.Dbtype = EnmDB.SQLite
-                                             s.SQLitePath = creSQLiteFile()
-                                             s.CreTableCsv = True
-                                             setTargets(s)
-                                         End Sub)
+            Dim wMsg As String = run(Sub(ByRef s As TypSettings)
+                                         s.Dbtype = EnmDB.SQLite
+                                         s.SQLitePath = creSQLiteFile()
+                                         s.CreTableCsv = True
+                                     End Sub, True)
 
-        Assert.Equal("処理が完了しました", wMsg)
-        Assert.Contains("CSVのコメント", loadOutXml("tablexml", "ORDERS.xml").OuterXml)
-        Dim wHtml As String = File.ReadAllText(Path.Combine(outPath("wwwdir"), "dbdef", "entity", "ORDERS.html"))
-        For Each wText In {"受注明細", "CSVのコメント", "TAG1", "金額", "CSVの列コメント"}
-            Assert.Contains(wText, wHtml)
-        Next
-        Dim wTableCsv As String = File.ReadAllText(Path.Combine(wCsv, "table.csv"))
-        Assert.Contains("orders,受注明細,CSVのコメント,TAG1", wTableCsv)
-        Assert.Contains("customer,", wTableCsv)
+            Assert.Equal("処理が完了しました", wMsg)
+            Assert.Contains("CSVのコメント", loadOutXml("tablexml", "ORDERS.xml").OuterXml)
+            Dim wHtml As String = File.ReadAllText(Path.Combine(outPath("wwwdir"), "dbdef", "entity", "ORDERS.html"))
+            For Each wText In {"受注明細", "CSVのコメント", "TAG1", "金額", "CSVの列コメント"}
+                Assert.Contains(wText, wHtml)
+            Next
+            Dim wTableCsv As String = File.ReadAllText(Path.Combine(wCsv, "table.csv"))
+            Assert.Contains("orders,受注明細,CSVのコメント,TAG1", wTableCsv)
+            Assert.Contains("customer,", wTableCsv)
+        Finally
+            pExcelExits = wExcelExits
+        End Try
     End Sub
 
     '--------------------------------------------------------------------------------
@@ -151,12 +161,11 @@ Public Class DbSourceTest
     '--------------------------------------------------------------------------------
     <Fact>
     Public Sub Execute_ExclusionTables_DropsMatchingTables()
-        Dim wMsg As String = runWithCsvCleared(Sub(ByRef s As TypSettings)
-                                                   s.Dbtype = EnmDB.SQLite
-                                                   s.SQLitePath = creSQLiteFile()
-                                                   s.ExclusionTables = "order_*"
-                                                   setTargets(s)
-                                               End Sub)
+        Dim wMsg As String = run(Sub(ByRef s As TypSettings)
+                                     s.Dbtype = EnmDB.SQLite
+                                     s.SQLitePath = creSQLiteFile()
+                                     s.ExclusionTables = "order_*"
+                                 End Sub)
 
         Assert.Equal("処理が完了しました", wMsg)
         Assert.False(File.Exists(Path.Combine(outPath("tablexml"), "ORDER_LOG.xml")))
@@ -167,60 +176,49 @@ Public Class DbSourceTest
     '--------------------------------------------------------------------------------
     '    共通処理
     '--------------------------------------------------------------------------------
-    ''' <summary>テーブル・列・キー・索引・外部キー・ビュー・トリガー（サーバは関数も）が出力にあること</summary>
+    ''' <summary>列・複合主キー・索引・外部キー・ビュー・トリガー（サーバはコメントと関数も）が出力にあること</summary>
     Private Sub assertSchemaOutputs(iServer As Boolean)
         Dim wOrders As String = loadOutXml("tablexml", "ORDERS.xml").OuterXml
         Assert.Contains("customer_id", wOrders)
-        Assert.Contains("<exist_fk>1</exist_fk>", loadOutXml("commonxml", "commoninfo.xml").OuterXml)
         Assert.Equal(2, Regex.Matches(wOrders, "<pk>PK</pk>").Count)
+        Assert.Contains("<exist_fk>1</exist_fk>", loadOutXml("commonxml", "commoninfo.xml").OuterXml)
         Assert.Contains("idx_customer_name", loadOutXml("indexxml", "CUSTOMER.xml").OuterXml)
         Assert.Contains("customer", loadOutXml("foreignkeyxml", "ORDERS.xml").OuterXml)
         Assert.Contains("order_id", loadOutXml("viewxml", "V_ORDERS.xml").OuterXml)
         Assert.Contains("tr_orders_ins", loadOutXml("triggerxml", "ORDERS.xml").OuterXml)
         If iServer Then
             Assert.Contains("注文", wOrders)
-            Assert.Contains("fn_total", String.Join("", Directory.GetFiles(outPath("srcxml")).Select(Function(f) File.ReadAllText(f))))
+            Assert.Contains("fn_total", loadOutXml("srcxml", "FN_TOTAL.xml").OuterXml)
+            Assert.Contains("pr_clear", loadOutXml("srcxml", "PR_CLEAR.xml").OuterXml)
         End If
     End Sub
 
-    ''' <summary>補足情報 CSV を消して実行する</summary>
-    Private Function runWithCsvCleared(iEdit As SetSettings) As String
-        clearCsv()
-        Return runGenerate(Sub(ByRef s As TypSettings)
-                               iEdit(s)
-                               setTargets(s)
-                           End Sub)
-    End Function
-
-    ''' <summary>補足情報を CSV 形式にし、csv フォルダを空にする</summary>
-    Private Function clearCsv() As String
+    ''' <summary>ビュー・トリガー・関数も対象にして実行する</summary>
+    Private Function run(iEdit As SetSettings, Optional iSubInfoSw As Boolean = False) As String
         getMain()
-        pExcelExits = False
-        Dim wCsv As String = Path.Combine(pCurrentPath, "csv")
-        ' 書き戻し前の退避ファイルは秒単位の名前のため、続けて実行すると重なる。前回分を消しておく
-        For Each wFile In Directory.GetFiles(wCsv, "*.csv").Concat(Directory.GetFiles(outPath("backup")))
+        ' 補足情報を書き戻す前の退避ファイルは秒単位の名前のため、続けて実行すると重なる。前回分を消しておく
+        For Each wFile In Directory.GetFiles(outPath("backup"))
             File.Delete(wFile)
         Next
-        Return wCsv
+        Return runGenerate(Sub(ByRef s As TypSettings)
+                               iEdit(s)
+                               s.TargetView = True
+                               s.TargetTrigger = True
+                               s.TargetFunc = True
+                           End Sub, iSubInfoSw)
     End Function
 
-    Private Sub setTargets(ByRef oSettings As TypSettings)
-        oSettings.TargetView = True
-        oSettings.TargetTrigger = True
-        oSettings.TargetFunc = True
-    End Sub
-
-    Private Sub setServer(ByRef oSettings As TypSettings, iDbType As EnmDB, iPort As UShort)
+    Private Sub setServer(ByRef oSettings As TypSettings, iDbType As EnmDB, iPort As String)
         oSettings.Dbtype = iDbType
         oSettings.Host = "127.0.0.1"
-        oSettings.Port = iPort
+        oSettings.Port = CUShort(iPort)
         oSettings.Dbname = pDbName
         oSettings.Userid = pUser
         oSettings.Password_text = pPass
     End Sub
 
     Private Function creSQLiteFile() As String
-        Dim wDbPath As String = Path.Combine(Path.GetTempPath(), "dd_source_test.db")
+        Dim wDbPath As String = Path.Combine(Path.GetDirectoryName(GetType(DbSourceTest).Assembly.Location), "dd_source_test.db")
         SQLiteConnection.ClearAllPools()
         File.Delete(wDbPath)
         Using wCon As New SQLiteConnection("Data Source=" & wDbPath)
@@ -232,16 +230,8 @@ Public Class DbSourceTest
         Return wDbPath
     End Function
 
-    Private Function getEnv(iName As String, iDefault As String) As String
+    Private Shared Function getEnv(iName As String, iDefault As String) As String
         Return If(Environment.GetEnvironmentVariable(iName), iDefault)
-    End Function
-
-    Private Function getMySQLConnStr() As String
-        Return "Server=127.0.0.1;Port=" & getEnv("DD_MYSQL_PORT", "33306") & ";Database=" & pDbName & ";User Id=" & pUser & ";Password=" & pPass
-    End Function
-
-    Private Function getPgConnStr() As String
-        Return "Host=127.0.0.1;Port=" & getEnv("DD_PG_PORT", "55432") & ";Database=" & pDbName & ";Username=" & pUser & ";Password=" & pPass
     End Function
 
 End Class
