@@ -1,5 +1,4 @@
 ' データベースからの出力: MariaDB / PostgreSQL / SQLite、補足情報（CSV）、除外テーブル
-Imports System.Data.SQLite
 Imports System.Text.RegularExpressions
 Imports MySqlConnector
 Imports Npgsql
@@ -110,7 +109,7 @@ Public Class DbSourceTest
     Public Sub Execute_SQLite_WritesSchemaObjects()
         Dim wMsg As String = run(Sub(ByRef s As TypSettings)
                                      s.Dbtype = EnmDB.SQLite
-                                     s.SQLitePath = creSQLiteFile()
+                                     s.SQLitePath = creSQLite("dd_source_test.db", C_SQLITE_DDL)
                                  End Sub)
 
         Assert.Equal("処理が完了しました", wMsg)
@@ -138,7 +137,7 @@ Public Class DbSourceTest
 
             Dim wMsg As String = run(Sub(ByRef s As TypSettings)
                                          s.Dbtype = EnmDB.SQLite
-                                         s.SQLitePath = creSQLiteFile()
+                                         s.SQLitePath = creSQLite("dd_source_test.db", C_SQLITE_DDL)
                                          s.CreTableCsv = True
                                      End Sub, True)
 
@@ -163,7 +162,7 @@ Public Class DbSourceTest
     Public Sub Execute_ExclusionTables_DropsMatchingTables()
         Dim wMsg As String = run(Sub(ByRef s As TypSettings)
                                      s.Dbtype = EnmDB.SQLite
-                                     s.SQLitePath = creSQLiteFile()
+                                     s.SQLitePath = creSQLite("dd_source_test.db", C_SQLITE_DDL)
                                      s.ExclusionTables = "order_*"
                                  End Sub)
 
@@ -196,42 +195,12 @@ Public Class DbSourceTest
     ''' <summary>ビュー・トリガー・関数も対象にして実行する</summary>
     Private Function run(iEdit As SetSettings, Optional iSubInfoSw As Boolean = False) As String
         getMain()
-        ' 補足情報を書き戻す前の退避ファイルは秒単位の名前のため、続けて実行すると重なる。前回分を消しておく
-        For Each wFile In Directory.GetFiles(outPath("backup"))
-            File.Delete(wFile)
-        Next
         Return runGenerate(Sub(ByRef s As TypSettings)
                                iEdit(s)
                                s.TargetView = True
                                s.TargetTrigger = True
                                s.TargetFunc = True
                            End Sub, iSubInfoSw)
-    End Function
-
-    Private Sub setServer(ByRef oSettings As TypSettings, iDbType As EnmDB, iPort As String)
-        oSettings.Dbtype = iDbType
-        oSettings.Host = "127.0.0.1"
-        oSettings.Port = CUShort(iPort)
-        oSettings.Dbname = pDbName
-        oSettings.Userid = pUser
-        oSettings.Password_text = pPass
-    End Sub
-
-    Private Function creSQLiteFile() As String
-        Dim wDbPath As String = Path.Combine(Path.GetDirectoryName(GetType(DbSourceTest).Assembly.Location), "dd_source_test.db")
-        SQLiteConnection.ClearAllPools()
-        File.Delete(wDbPath)
-        Using wCon As New SQLiteConnection("Data Source=" & wDbPath)
-            wCon.Open()
-            Using wCmd As New SQLiteCommand(C_SQLITE_DDL, wCon)
-                wCmd.ExecuteNonQuery()
-            End Using
-        End Using
-        Return wDbPath
-    End Function
-
-    Private Shared Function getEnv(iName As String, iDefault As String) As String
-        Return If(Environment.GetEnvironmentVariable(iName), iDefault)
     End Function
 
 End Class

@@ -4,31 +4,15 @@ Imports Npgsql
 
 Public Class HtmlOutputTest
 
-    Private Shared Function env(iName As String, iDefault As String) As String
-        Return If(Environment.GetEnvironmentVariable(iName), iDefault)
-    End Function
-
-    Private Shared Sub setServer(ByRef s As TypSettings, iDB As EnmDB, iPort As String)
-        s.Dbtype = iDB
-        s.Host = "127.0.0.1"
-        s.Port = CUShort(iPort)
-        s.Dbname = env("DD_DB_NAME", "ddtest")
-        s.Userid = env("DD_DB_USER", "ddtest")
-        s.Password_text = env("DD_DB_PASSWORD", "ddtest_pw")
-        s.TargetView = True
-        s.TargetFunc = True
-        s.ExclusionTables = ""
-    End Sub
-
     Private Shared Function page(iSub As String) As String
         Return File.ReadAllText(Path.Combine(outPath("wwwdir"), "dbdef", iSub))
     End Function
 
     <Fact>
     Public Sub Site_MariaDB_PagesAndRecords()
-        Dim wPort As String = env("DD_MYSQL_PORT", "33306")
-        Using wCon As New MySqlConnection("Server=127.0.0.1;Port=" & wPort & ";Database=" & env("DD_DB_NAME", "ddtest") &
-                                          ";User Id=" & env("DD_DB_USER", "ddtest") & ";Password=" & env("DD_DB_PASSWORD", "ddtest_pw"))
+        Dim wPort As String = getEnv("DD_MYSQL_PORT", "33306")
+        Using wCon As New MySqlConnection("Server=127.0.0.1;Port=" & wPort & ";Database=" & getEnv("DD_DB_NAME", "ddtest") &
+                                          ";User Id=" & getEnv("DD_DB_USER", "ddtest") & ";Password=" & getEnv("DD_DB_PASSWORD", "ddtest_pw"))
             wCon.Open()
             For Each wSql As String In {
                 "DROP VIEW IF EXISTS h_v", "DROP FUNCTION IF EXISTS h_f", "DROP TABLE IF EXISTS h_item",
@@ -41,7 +25,11 @@ Public Class HtmlOutputTest
             Next
         End Using
 
-        Dim wMsg As String = runGenerate(Sub(ByRef s As TypSettings) setServer(s, EnmDB.MySQL, wPort))
+        Dim wMsg As String = runGenerate(Sub(ByRef s As TypSettings)
+                                                 setServer(s, EnmDB.MySQL, wPort)
+                                                 s.TargetView = True
+                                                 s.TargetFunc = True
+                                             End Sub)
 
         Assert.Equal("処理が完了しました", wMsg)
         Assert.Contains("h_item", page("js/tables.js"))
@@ -56,9 +44,9 @@ Public Class HtmlOutputTest
 
     <Fact>
     Public Sub Site_PostgreSQLView_MarksReservedWordAtStart()
-        Dim wPort As String = env("DD_PG_PORT", "55432")
-        Using wCon As New NpgsqlConnection("Host=127.0.0.1;Port=" & wPort & ";Database=" & env("DD_DB_NAME", "ddtest") &
-                                           ";Username=" & env("DD_DB_USER", "ddtest") & ";Password=" & env("DD_DB_PASSWORD", "ddtest_pw"))
+        Dim wPort As String = getEnv("DD_PG_PORT", "55432")
+        Using wCon As New NpgsqlConnection("Host=127.0.0.1;Port=" & wPort & ";Database=" & getEnv("DD_DB_NAME", "ddtest") &
+                                           ";Username=" & getEnv("DD_DB_USER", "ddtest") & ";Password=" & getEnv("DD_DB_PASSWORD", "ddtest_pw"))
             wCon.Open()
             Using wCmd As New NpgsqlCommand("DROP VIEW IF EXISTS h_pv; DROP TABLE IF EXISTS h_pt; " &
                                             "CREATE TABLE h_pt (id int PRIMARY KEY); CREATE VIEW h_pv AS SELECT id FROM h_pt;", wCon)
@@ -66,7 +54,10 @@ Public Class HtmlOutputTest
             End Using
         End Using
 
-        Dim wMsg As String = runGenerate(Sub(ByRef s As TypSettings) setServer(s, EnmDB.PostgreSQL, wPort))
+        Dim wMsg As String = runGenerate(Sub(ByRef s As TypSettings)
+                                                 setServer(s, EnmDB.PostgreSQL, wPort)
+                                                 s.TargetView = True
+                                             End Sub)
 
         Assert.Equal("処理が完了しました", wMsg)
         ' PostgreSQL のビュー定義は空白で始まる: 先頭の SELECT がそのまま予約語になる

@@ -44,6 +44,21 @@ Friend Module modTestCommon
         Return pMain.execGenerate(wSettings)
     End Function
 
+    ''' <summary>環境変数（テストスクリプトが設定する接続先など）。未設定は iDefault</summary>
+    Public Function getEnv(iName As String, iDefault As String) As String
+        Return If(Environment.GetEnvironmentVariable(iName), iDefault)
+    End Function
+
+    ''' <summary>テスト用のサーバ（ループバック）への接続設定</summary>
+    Public Sub setServer(ByRef oSettings As TypSettings, iDbType As EnmDB, iPort As String)
+        oSettings.Dbtype = iDbType
+        oSettings.Host = "127.0.0.1"
+        oSettings.Port = CUShort(iPort)
+        oSettings.Dbname = getEnv("DD_DB_NAME", "ddtest")
+        oSettings.Userid = getEnv("DD_DB_USER", "ddtest")
+        oSettings.Password_text = getEnv("DD_DB_PASSWORD", "ddtest_pw")
+    End Sub
+
     ''' <summary>一時フォルダに SQLite ファイル iName を作り直して iSql を実行し、そのパスを返す</summary>
     Public Function creSQLite(iName As String, iSql As String) As String
         Dim wDbPath As String = Path.Combine(Path.GetTempPath(), iName)
