@@ -33,6 +33,14 @@ Module modMain
                 fOK = True
             End Try
 
+            ' Mono の名前付きMutexはプロセス間で共有されないため、一時フォルダのファイルのロックでも多重起動を確認する
+            Dim lockFile As New IO.FileStream(IO.Path.Combine(IO.Path.GetTempPath(), mutexName), IO.FileMode.OpenOrCreate, IO.FileAccess.ReadWrite, IO.FileShare.ReadWrite)
+            Try
+                lockFile.Lock(0, 1)
+            Catch ex As IO.IOException
+                fOK = False
+            End Try
+
             ' Mutexの取得に失敗した場合は多重起動に判断
             If fOK = False Then
                 ' 起動を拒否
