@@ -93,6 +93,10 @@ Public Class ExcelOutputTest
                 .Cell("D3").Value = "氏名"
                 .Cell("E3").Value = "漢字の氏名"
             End With
+            With wBook.Worksheet("col.csv")
+                .Cell("B3").Value = "invoice_no"
+                .Cell("C3").Value = "請求番号"
+            End With
             wBook.Save()
         End Using
         Dim wDbPath As String = creSQLite("dd_excel_sub.db",
@@ -118,6 +122,7 @@ Public Class ExcelOutputTest
             Assert.Equal("顧客の一覧表", wSheet.Cell("B4").GetString())
             Assert.Equal("氏名", wSheet.Cell("B8").GetString())
             Assert.Equal("漢字の氏名", wSheet.Cell("H8").GetString())
+            Assert.Equal("請求番号", wBook.Worksheet(wList.Cell(4, "C").GetString()).Cell("B7").GetString())
         End Using
         Dim wHtml As String = String.Join(vbLf, Directory.GetFiles(outPath("wwwdir"), "*", SearchOption.AllDirectories).
                                           Where(Function(f) f.EndsWith(".html") Or f.EndsWith(".js")).Select(Function(f) File.ReadAllText(f)))
