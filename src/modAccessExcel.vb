@@ -1544,7 +1544,7 @@ L_ERR:          'エラー処理
         Exit Function
 
 L_ERR:          'エラー処理
-        WorkBook.Close(False)
+        If Not WorkBook Is Nothing Then WorkBook.Close(False)
         releaseExcelObject(BookWorksheet)
         releaseExcelObject(BookWorksheets)
         releaseExcelObject(WorkBook)

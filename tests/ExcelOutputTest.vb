@@ -3,23 +3,6 @@ Imports System.Data.SQLite
 Imports ClosedXML.Excel
 
 Public Class ExcelOutputTest
-    Implements IDisposable
-
-    Private ReadOnly pSubPath As String
-
-    ''' <summary>補助情報ブックを空のテンプレートから始める（前のテストの書戻しを持ち込まない）</summary>
-    Public Sub New()
-        getMain()
-        pSubPath = pCurrentPath & "excel" & Path.DirectorySeparatorChar & "DatabaseDefineSubInfo.xlsx"
-        File.Delete(pSubPath)
-        AppSettings(pCurrentPath)
-    End Sub
-
-    ''' <summary>書き戻されたブックを後のテストに残さない</summary>
-    Public Sub Dispose() Implements IDisposable.Dispose
-        File.Delete(pSubPath)
-        AppSettings(pCurrentPath)
-    End Sub
 
     ''' <summary>テスト用 SQLite ファイルを作る</summary>
     Private Function creSQLite(iFile As String, iSql As String) As String
@@ -39,6 +22,7 @@ Public Class ExcelOutputTest
         Dim wDbPath As String = creSQLite("dd_excel_out.db",
             "CREATE TABLE customer (id INTEGER PRIMARY KEY, name TEXT NOT NULL);" &
             "CREATE TABLE orders (order_no INTEGER PRIMARY KEY, customer_id INTEGER, memo TEXT DEFAULT 'x');")
+        getMain()
         Dim wOut As String = Path.Combine(outPath("excel"), "DatabaseDefine.xlsx")
         File.Delete(wOut)
 
@@ -80,7 +64,11 @@ Public Class ExcelOutputTest
 
     <Fact>
     Public Sub Execute_SubInfoWorkbook_ReachesOutputsAndGetsNewTables()
-        Using wBook As New XLWorkbook(pSubPath)
+        getMain()
+        Dim wSubPath As String = pCurrentPath & "excel" & Path.DirectorySeparatorChar & "DatabaseDefineSubInfo.xlsx"
+        File.Delete(wSubPath)
+        AppSettings(pCurrentPath)
+        Using wBook As New XLWorkbook(wSubPath)
             With wBook.Worksheet("table.csv")
                 .Cell("B3").Value = "customer"
                 .Cell("C3").Value = "顧客"
@@ -109,7 +97,7 @@ Public Class ExcelOutputTest
                                              s.SQLitePath = wDbPath
                                              s.OutEXCEL = True
                                              s.CreTableCsv = True
-                                         End Sub)
+                                         End Sub, True)
 
         Assert.Equal("処理が完了しました", wMsg)
         Using wBook As New XLWorkbook(Path.Combine(outPath("excel"), "DatabaseDefine.xlsx"))
@@ -131,12 +119,43 @@ Public Class ExcelOutputTest
         Assert.Contains("顧客系", wHtml)
 
         ' 新しいテーブルは補助情報ブックに書き戻され、書き戻し前のブックはバックアップされる
-        Using wBook As New XLWorkbook(pSubPath)
+        Using wBook As New XLWorkbook(wSubPath)
             Dim wIds As String() = wBook.Worksheet("table.csv").Column("B").CellsUsed().Select(Function(c) c.GetString().ToUpper).ToArray()
             Assert.Contains("INVOICE", wIds)
             Assert.Equal("顧客の一覧表", wBook.Worksheet("table.csv").Cell("D3").GetString())
         End Using
         Assert.Equal(wBackups + 1, bakCount())
+    End Sub
+
+    <Fact>
+    Public Sub Execute_SubInfoBackupNameTaken_GenerateCompletesWithoutWriteBack()
+        ' 同じ秒のバックアップが既にあると書戻しは失敗するが、実行は最後まで進む
+        Dim wDbPath As String = creSQLite("dd_excel_bak.db", "CREATE TABLE shipment (id INTEGER PRIMARY KEY);")
+        getMain()
+        Dim wDir As String = outPath(Path.Combine("backup", "databasedefinesubinfo"))
+        Directory.CreateDirectory(wDir)
+        Dim wTaken As New List(Of String)
+        For wSec As Integer = 0 To 59
+            Dim wFile As String = Path.Combine(wDir, "DatabaseDefineSubInfo_" & Now.AddSeconds(wSec).ToString("yyyyMMdd_HHmmss") & ".xlsx")
+            If Not File.Exists(wFile) Then
+                File.WriteAllText(wFile, "")
+                wTaken.Add(wFile)
+            End If
+        Next
+        Try
+            Dim wMsg As String = runGenerate(Sub(ByRef s As TypSettings)
+                                                 s.Dbtype = EnmDB.SQLite
+                                                 s.SQLitePath = wDbPath
+                                                 s.OutEXCEL = True
+                                             End Sub)
+
+            Assert.Equal("処理が完了しました", wMsg)
+            Using wBook As New XLWorkbook(pCurrentPath & "excel" & Path.DirectorySeparatorChar & "DatabaseDefineSubInfo.xlsx")
+                Assert.True(wBook.Worksheet("table.csv").Cell("B3").IsEmpty)
+            End Using
+        Finally
+            wTaken.ForEach(Sub(f) File.Delete(f))
+        End Try
     End Sub
 
     Private Function bakCount() As Integer
