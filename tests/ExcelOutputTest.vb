@@ -91,6 +91,8 @@ Public Class ExcelOutputTest
             "CREATE TABLE customer (id INTEGER PRIMARY KEY, name TEXT NOT NULL);" &
             "CREATE TABLE invoice (invoice_no INTEGER PRIMARY KEY);")
         Dim wBackups As Integer = bakCount()
+        ' バックアップ名は秒単位のため、前のテストの実行と同じ秒にならないよう待つ
+        Threading.Thread.Sleep(1000)
 
         Dim wMsg As String = runGenerate(Sub(ByRef s As TypSettings)
                                              s.Dbtype = EnmDB.SQLite
