@@ -1,21 +1,7 @@
 ' Excel 出力（定義書ブック）と補助情報ブック（excel\DatabaseDefineSubInfo.xlsx）の読込・書戻し
-Imports System.Data.SQLite
 Imports ClosedXML.Excel
 
 Public Class ExcelOutputTest
-
-    ''' <summary>テスト用 SQLite ファイルを作る</summary>
-    Private Function creSQLite(iFile As String, iSql As String) As String
-        Dim wDbPath As String = Path.Combine(Path.GetTempPath(), iFile)
-        File.Delete(wDbPath)
-        Using wCon As New SQLiteConnection("Data Source=" & wDbPath)
-            wCon.Open()
-            Using wCmd As New SQLiteCommand(iSql, wCon)
-                wCmd.ExecuteNonQuery()
-            End Using
-        End Using
-        Return wDbPath
-    End Function
 
     <Fact>
     Public Sub Execute_ExcelOn_WritesCoverListAndTableSheets()
@@ -91,8 +77,6 @@ Public Class ExcelOutputTest
             "CREATE TABLE customer (id INTEGER PRIMARY KEY, name TEXT NOT NULL);" &
             "CREATE TABLE invoice (invoice_no INTEGER PRIMARY KEY);")
         Dim wBackups As Integer = bakCount()
-        ' バックアップ名は秒単位のため、前のテストの実行と同じ秒にならないよう待つ
-        Threading.Thread.Sleep(1000)
 
         Dim wMsg As String = runGenerate(Sub(ByRef s As TypSettings)
                                              s.Dbtype = EnmDB.SQLite
