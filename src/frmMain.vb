@@ -59,10 +59,16 @@ Public Class frmMain
 
     End Sub
 
+    '--------------------------------------------------------------------------------
+    '    Function : 実行処理（バックグラウンド）
+    '--------------------------------------------------------------------------------
     Private Sub bgwExecute_DoWork(sender As Object, e As DoWorkEventArgs) Handles bgwExecute.DoWork
         e.Result = execGenerate(e.Argument)
     End Sub
 
+    '--------------------------------------------------------------------------------
+    '    Function : 実行終了（ボタンを戻し、結果を表示）
+    '--------------------------------------------------------------------------------
     Private Sub bgwExecute_RunWorkerCompleted(sender As Object, e As RunWorkerCompletedEventArgs) Handles bgwExecute.RunWorkerCompleted
 
         btnSettings.Enabled = True

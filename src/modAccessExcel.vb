@@ -728,7 +728,7 @@ Module modAccessExcel
 
         ' tempId starts as "", so the first entry always takes the Else branch and opens the first
         ' group.
-        ' mended: 最後のIDグループも比較するため、末尾の次(cmpLoop = Count)までまわしてグループを閉じる
+        ' 末尾の次(cmpLoop = Count)までまわし、最後のIDグループも閉じて比較する
         For cmpLoop = 0 To iTables.Count
             ' Grouping relies on iTables being ordered by sColId, so that equal IDs sit next to
             ' each other. Blank IDs never join a group; each blank starts a new group of one.

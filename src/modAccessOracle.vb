@@ -576,8 +576,8 @@ Module modAccessOracle
             ' after the loop.
             If wOldObjId <> wR("FK_ID").ToString And wOldObjId <> "" Then
                 ' Dbname in upper and lower case and every "/" are removed from the name; with
-                ' Dbname "orcl", "ORCL/FK_EMP" becomes "FK_EMP". An empty Dbname (TNS) is not
-                ' replaced, as Replace("") threw and the table's foreign keys and triggers were lost.
+                ' Dbname "orcl", "ORCL/FK_EMP" becomes "FK_EMP". An empty Dbname (TNS) removes
+                ' only the "/".
                 wFKeyInfoEach.Add(If(iSettings.Dbname = "", wOldObjId, wOldObjId.Replace(iSettings.Dbname.ToUpper, "").Replace(iSettings.Dbname.ToLower, "")).Replace("/", ""), "foreignkeyid")
                 wFKeyInfoEach.Add(wOldDelRule, "deleterule")
                 wFKeyInfoEach.Add(wOldUpdRule, "updaterule")
@@ -666,8 +666,7 @@ Module modAccessOracle
         wAdp.Fill(wTable)
         For Each wR As DataRow In wTable.Rows
             ' Only the last row is kept. Backticks and "Dbname." qualifiers are stripped before
-            ' the text is scanned for used tables; with an empty Dbname (TNS) no qualifier is stripped,
-            ' as "." alone stripped every dot ("E.EMP_ID" became "EEMP_ID").
+            ' the text is scanned for used tables; an empty Dbname (TNS) strips no qualifier.
             wViewDef = wR("definition").ToString.Replace("`", "")
             If iSettings.Dbname <> "" Then wViewDef = wViewDef.Replace(iSettings.Dbname + ".", "")
         Next

@@ -1876,7 +1876,7 @@ ExceptionProc:
                         sCreTblSQL3 = sCreTblSQL3 & sCreTblSQL2 & vbCrLf & ";" & vbCrLf
 
                         'End of Chg Trigger contents of the trigger while change statement was modified to use the delimiter...
-                        ' 区切り文字で囲んでから出力に加える（加えた後で囲むと区切りのない文が続く）
+                        ' 区切り文字で囲んでから出力に加える
                         sTriggerDtl = "DELIMITER //" & vbCrLf & sTriggerDtl & vbCrLf & "//" & vbCrLf & "DELIMITER ;" & vbCrLf & vbCrLf
 
                         sCreTblSQL = sCreTblSQL & sTriggerDtl

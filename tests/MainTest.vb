@@ -1,4 +1,5 @@
-' メイン画面: 起動と実行（SQLite ファイル）
+' メイン画面: 起動と中止
+Imports System.Windows.Forms
 
 Public Class MainTest
 
@@ -12,18 +13,38 @@ Public Class MainTest
     End Sub
 
     <Fact>
-    Public Sub Execute_SQLiteFile_WritesXmlAndDDL()
-        Dim wDbPath As String = creSQLite("dd_main_test.db", "CREATE TABLE customer (id INTEGER PRIMARY KEY, name TEXT NOT NULL);")
+    Public Sub Stop_DuringExecute_EndsRunEarly()
+        Dim wSql As String = String.Concat(Enumerable.Range(1, 400).Select(Function(i) "CREATE TABLE stop_t" & i & " (id INTEGER PRIMARY KEY);"))
+        Dim wDbPath As String = creSQLite("dd_main_stop.db", wSql)
+        Dim wMain As frmMain = getMain()
+        File.Delete(pCurrentPath & "DatabaseDefine.xml")
+        AppSettings(pCurrentPath)
+        Dim wSettings As TypSettings = getSettingsXML()
+        wSettings.Dbtype = EnmDB.SQLite
+        wSettings.SQLitePath = wDbPath
+        setSettingsXML(wSettings)
+        Dim wStatus As String = Path.Combine(outPath(""), "proc_status")
+        File.Delete(wStatus)
 
-        Dim wMsg As String = runGenerate(Sub(ByRef s As TypSettings)
-                                             s.Dbtype = EnmDB.SQLite
-                                             s.SQLitePath = wDbPath
-                                         End Sub)
+        ' 実行が始まって処理ステータスが書かれたら中止を押し、終了のメッセージまで待つ
+        ' （実行終了の通知はメッセージループで受けるため、xunit の同期コンテキストを画面のものに替える）
+        Dim wContext As Threading.SynchronizationContext = Threading.SynchronizationContext.Current
+        Threading.SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext)
+        Dim wMsgs As List(Of String) = answerMessages(DialogResult.OK,
+            Sub()
+                wMain.btnExecute.PerformClick()
+                Do Until File.Exists(wStatus)
+                    Application.DoEvents()
+                Loop
+                wMain.btnStop.PerformClick()
+                Do Until wMain.btnExecute.Enabled
+                    Application.DoEvents()
+                Loop
+            End Sub)
+        Threading.SynchronizationContext.SetSynchronizationContext(wContext)
 
-        Assert.Equal("処理が完了しました", wMsg)
-        Dim wXml As XmlDocument = loadOutXml("tablexml", "CUSTOMER.xml")
-        Assert.Contains("name", wXml.OuterXml)
-        Assert.Contains("CREATE TABLE", readLatestDDL().ToUpper)
+        Assert.Equal(C_PROCESS_STOP_MSG, Assert.Single(wMsgs))
+        Assert.InRange(Directory.GetFiles(outPath("tablexml")).Length, 0, 399)
     End Sub
 
 End Class

@@ -1,5 +1,4 @@
 ' 設定画面: DB種別ごとの表示、保存チェック、保存と再表示、テスト接続、SSHトンネル（テスト接続と実行）
-Imports System.Reflection
 Imports System.Windows.Forms
 Imports MySqlConnector
 
@@ -21,24 +20,6 @@ Public Class SettingsTest
         Dim wFrm As New frmSettings
         wFrm.Show()
         Return wFrm
-    End Function
-
-    ''' <summary>iAction の間に出たメッセージボックスを iAnswer で閉じ、その本文を返す</summary>
-    Private Function answerMessages(iAnswer As DialogResult, iAction As Action) As List(Of String)
-        Dim wMsgs As New List(Of String)
-        Dim wTimer As New Timer With {.Interval = 200}
-        AddHandler wTimer.Tick,
-            Sub()
-                For Each wBox As Form In Application.OpenForms.Cast(Of Form).Where(Function(f) f.GetType.Name = "MessageBoxForm" And f.DialogResult = DialogResult.None).ToList
-                    ' Mono の MessageBox は本文を msgbox_text に持つ
-                    wMsgs.Add(CStr(wBox.GetType.GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(wBox)))
-                    wBox.DialogResult = iAnswer
-                Next
-            End Sub
-        wTimer.Start()
-        iAction()
-        wTimer.Stop()
-        Return wMsgs
     End Function
 
     ''' <summary>テスト接続ボタンを押し、出たメッセージを返す</summary>

@@ -1,4 +1,5 @@
 ' テスト共通: メイン画面をロードし、設定画面で保存したのと同じ設定ファイルから実行処理を走らせる
+Imports System.Reflection
 Imports System.Windows.Forms
 
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
@@ -16,6 +17,24 @@ Friend Module modTestCommon
             pMain.Show()
         End If
         Return pMain
+    End Function
+
+    ''' <summary>iAction の間に出たメッセージボックスを iAnswer で閉じ、その本文を返す</summary>
+    Public Function answerMessages(iAnswer As DialogResult, iAction As Action) As List(Of String)
+        Dim wMsgs As New List(Of String)
+        Dim wTimer As New Timer With {.Interval = 200}
+        AddHandler wTimer.Tick,
+            Sub()
+                For Each wBox As Form In Application.OpenForms.Cast(Of Form).Where(Function(f) f.GetType.Name = "MessageBoxForm" And f.DialogResult = DialogResult.None).ToList
+                    ' Mono の MessageBox は本文を msgbox_text に持つ
+                    wMsgs.Add(CStr(wBox.GetType.GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(wBox)))
+                    wBox.DialogResult = iAnswer
+                Next
+            End Sub
+        wTimer.Start()
+        iAction()
+        wTimer.Stop()
+        Return wMsgs
     End Function
 
     ''' <summary>出力フォルダ（output\iSub）の絶対パス</summary>

@@ -83,11 +83,10 @@ Namespace Global.Oracle.ManagedDataAccess.Client
                 Next
                 wSql = wSql.Substring(0, wOrder.Index + wOrder.Length) & String.Join(",", wItems)
             End If
-            ' ROWNUM による件数の制限（ROWNUM = n / <= n / < n）は条件を 1 = 1 にして LIMIT にする
-            Dim wRowNum As Match = Regex.Match(wSql, "\bROWNUM\s*(<=|=|<)\s*(\d+)", RegexOptions.IgnoreCase)
+            ' ROWNUM による件数の制限（ROWNUM = n）は条件を 1 = 1 にして LIMIT にする
+            Dim wRowNum As Match = Regex.Match(wSql, "\bROWNUM\s*=\s*(\d+)", RegexOptions.IgnoreCase)
             If wRowNum.Success Then
-                Dim wLimit As Integer = CInt(wRowNum.Groups(2).Value) - If(wRowNum.Groups(1).Value = "<", 1, 0)
-                wSql = wSql.Substring(0, wRowNum.Index) & "1 = 1" & wSql.Substring(wRowNum.Index + wRowNum.Length) & " LIMIT " & wLimit
+                wSql = wSql.Substring(0, wRowNum.Index) & "1 = 1" & wSql.Substring(wRowNum.Index + wRowNum.Length) & " LIMIT " & wRowNum.Groups(1).Value
             End If
             ' :name を ? にする。BindByName なら名前で、そうでなければ出てくる順に Add の順で値を当てる
             Dim wValues As New List(Of Object)

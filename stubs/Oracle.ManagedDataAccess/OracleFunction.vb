@@ -33,7 +33,7 @@ Namespace Global.Oracle.ManagedDataAccess.Client
     End Class
 
     ''' <summary>
-    ''' TO_CHAR(数値, [書式]): 書式は 9 / 0 / . の数値書式。先頭に符号の 1 桁を取り、'99' で 3 は ' 3' になる。
+    ''' TO_CHAR(数値, [書式]): 書式は 9 の数値書式。先頭に符号の 1 桁を取り、'99' で 3 は ' 3' になる。
     ''' 桁があふれると # で埋める。
     ''' </summary>
     Friend Class clsOracleToChar
@@ -48,17 +48,9 @@ Namespace Global.Oracle.ManagedDataAccess.Client
             End If
             Dim wFmt As String = iArgs(1).ToString
             Dim wValue As Decimal = Convert.ToDecimal(iArgs(0), CultureInfo.InvariantCulture)
-            Dim wDot As Integer = wFmt.IndexOf("."c)
-            Dim wIntLen As Integer = If(wDot < 0, wFmt.Length, wDot)
-            Dim wText As String = Math.Abs(wValue).ToString("F" & If(wDot < 0, 0, wFmt.Length - wDot - 1), CultureInfo.InvariantCulture)
-            Dim wDigits As Integer = If(wText.IndexOf("."c) < 0, wText.Length, wText.IndexOf("."c))
-            If wDigits > wIntLen Then
+            Dim wText As String = Math.Abs(wValue).ToString("F0", CultureInfo.InvariantCulture)
+            If wText.Length > wFmt.Length Then
                 Return New String("#"c, wFmt.Length + 1)
-            End If
-            ' 書式の整数部で最初の 0 から後ろの桁は 0 で埋める
-            Dim wZero As Integer = wFmt.IndexOf("0"c)
-            If wZero >= 0 And wZero < wIntLen Then
-                wText = New String("0"c, Math.Max(0, wIntLen - wZero - wDigits)) & wText
             End If
             Return (If(wValue < 0, "-", "") & wText).PadLeft(wFmt.Length + 1)
         End Function
