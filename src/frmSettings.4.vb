@@ -291,8 +291,8 @@ Partial Public Class frmSettings
         chkAddTable.Visible = blnAddExcel
         lblAddExcelType.Visible = blnAddExcel : cmbAddExcelClass.Visible = blnAddExcel
         lblAddExcelPath.Visible = blnAddExcel : txtAddExcelPath.Visible = blnAddExcel : btnAddExcelSel.Visible = blnAddExcel
-        '*** table-col.csv 追加設定はどの種別も使わない
-        chkAddColSheet.Visible = False
+        '*** table-col.csv 追加設定は SQLite だけが使う
+        chkAddColSheet.Visible = (iDBType = EnmDB.SQLite)
 
         '*** ポート：保存済みの種別なら保存値、それ以外は種別の既定値
         If blnServer Then

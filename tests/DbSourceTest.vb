@@ -119,7 +119,7 @@ Public Class DbSourceTest
 
     '--------------------------------------------------------------------------------
     '    補足情報（CSV）: table.csv / table-col.csv の名称・コメント・タグが出力に反映され、
-    '    出力_CSV がオンなら見つかったオブジェクトが table.csv に書き戻される
+    '    出力_CSV がオンなら見つかったオブジェクトが table.csv に、table-col.csv 追加がオンなら列が table-col.csv に書き戻される
     '--------------------------------------------------------------------------------
     <Fact>
     Public Sub Execute_SubInfoCsv_MergesAndWritesBack()
@@ -139,6 +139,7 @@ Public Class DbSourceTest
                                          s.Dbtype = EnmDB.SQLite
                                          s.SQLitePath = creSQLite("dd_source_test.db", C_SQLITE_DDL)
                                          s.CreTableCsv = True
+                                         s.AddTableColSw = True
                                      End Sub, True)
 
             Assert.Equal("処理が完了しました", wMsg)
@@ -150,6 +151,9 @@ Public Class DbSourceTest
             Dim wTableCsv As String = File.ReadAllText(Path.Combine(wCsv, "table.csv"))
             Assert.Contains("orders,受注明細,CSVのコメント,TAG1", wTableCsv)
             Assert.Contains("customer,", wTableCsv)
+            Dim wTableColCsv As String = File.ReadAllText(Path.Combine(wCsv, "table-col.csv"))
+            Assert.Contains("orders,amount,金額,CSVの列コメント", wTableColCsv)
+            Assert.Contains("customer,email,", wTableColCsv)
         Finally
             pExcelExits = wExcelExits
         End Try

@@ -109,6 +109,8 @@ Public Class ExcelOutputTest
             Dim wIds As String() = wBook.Worksheet("table.csv").Column("B").CellsUsed().Select(Function(c) c.GetString().ToUpper).ToArray()
             Assert.Contains("INVOICE", wIds)
             Assert.Equal("顧客の一覧表", wBook.Worksheet("table.csv").Cell("D3").GetString())
+            ' table-col.csv 追加がオフなら列は書き戻されない
+            Assert.True(wBook.Worksheet("table-col.csv").Cell("B4").IsEmpty)
         End Using
         Assert.Equal(wBackups + 1, bakCount())
     End Sub

@@ -44,12 +44,12 @@ Public Class SettingsTest
             Assert.True(wFrm.txtServer.Visible And wFrm.nudPort.Visible And wFrm.txtDBName.Visible And wFrm.txtSchema.Visible And
                         wFrm.txtUserID.Visible And wFrm.txtPassword.Visible)
             Assert.False(wFrm.txtTNS.Visible Or wFrm.txtERPath.Visible Or wFrm.chkMySQL8Over.Visible Or wFrm.txtSQLitePath.Visible Or
-                         wFrm.txtExcelPath.Visible Or wFrm.cmbExcelDB.Visible Or wFrm.cmbInExcelClass.Visible)
+                         wFrm.txtExcelPath.Visible Or wFrm.cmbExcelDB.Visible Or wFrm.cmbInExcelClass.Visible Or wFrm.chkAddColSheet.Visible)
             Assert.Equal(CDec(C_PORT_POSTGRESQL), wFrm.nudPort.Value)
             Assert.True(wFrm.tabConnect.Enabled)
 
             wFrm.cmbDBType.SelectedValue = CInt(EnmDB.SQLite)
-            Assert.True(wFrm.txtSQLitePath.Visible And wFrm.btnSQLiteSel.Visible)
+            Assert.True(wFrm.txtSQLitePath.Visible And wFrm.btnSQLiteSel.Visible And wFrm.chkAddColSheet.Visible)
             Assert.False(wFrm.txtServer.Visible Or wFrm.nudPort.Visible Or wFrm.txtDBName.Visible Or wFrm.txtSchema.Visible Or
                          wFrm.txtUserID.Visible Or wFrm.txtPassword.Visible Or wFrm.txtTNS.Visible Or wFrm.txtERPath.Visible)
             Assert.False(wFrm.tabConnect.Enabled)
