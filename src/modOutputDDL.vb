@@ -616,11 +616,12 @@ ExceptionProc:
         Dim sTableComment As String = decodeWord(iTableInfo("objname"), EnmOutType.EXCEL).Replace("'", "\'")
         '2018.07.06 Add E -------------------------------------------------------------
 
-        Select Case iCommonInfo.DBNumber
+        Select Case True
 
-            Case EnmDBWeb.SQLite
+            Case iCommonInfo.DBNumber = EnmDBWeb.SQLite And iTableInfo("createddl") <> ""
                 ' For SQLite the exported createddl is used verbatim, so no column rows are read
-                ' and no comments are added; only a ; line is appended.
+                ' and no comments are added; only a ; line is appended. A table without one (read
+                ' from an Excel definition workbook) is built from its columns below.
                 sCreTblDDL = decodeWord(iTableInfo("createddl"), EnmOutType.EXCEL) & vbCrLf & ";" & vbCrLf
 
             Case Else
@@ -772,6 +773,11 @@ ExceptionProc:
                             Next
                         End If
 
+                    Case EnmDBWeb.SQLite
+
+                        'end code
+                        TmpRetStr = TmpRetStr & vbCrLf & ";" & vbCrLf
+
                     Case EnmDBWeb.SQLServer
 
                         'end code
@@ -831,7 +837,7 @@ ExceptionProc:
     ) As String
 
         ' Builds one column line: the padded id and type, any identity or DEFAULT clause, NOT NULL
-        ' and, for MySQL, an inline COMMENT. It is reached only from the non-SQLite branch of
+        ' and, for MySQL, an inline COMMENT. It is reached only from the column-built branch of
         ' createTableDDL.
         Dim sColId, sColName, sColType, sColNull, sColPK, sColDefault As String
         Dim sColTypeColSQL As String = ""
@@ -881,7 +887,7 @@ ExceptionProc:
 
                 End If
 
-            Case EnmDBWeb.PostgreSQL
+            Case EnmDBWeb.PostgreSQL, EnmDBWeb.SQLite
 
                 If sColDefault <> "" Then
                     sColTypeColSQL = retUpperLower(sColTypeColSQL & " DEFAULT ", iSettings.IdUpperLower) & sColDefault

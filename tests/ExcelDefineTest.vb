@@ -3,7 +3,7 @@ Imports ClosedXML.Excel
 
 Public Class ExcelDefineTest
 
-    ''' <summary>定義書の 1 シート分（カラムは 名前, ID, 型, NotNull, PK）</summary>
+    ''' <summary>定義書の 1 シート分（カラムは 名前, ID, 型, NotNull, PK[, 初期値（A4横/A4縦のみ）]）</summary>
     Private Class clsDefSheet
         Public TableId As String
         Public TableName As String
@@ -50,6 +50,7 @@ Public Class ExcelDefineTest
                     Else
                         wSh.Cell(wRow, 5).Value = wCol(3)
                         wSh.Cell(wRow, 6).Value = wCol(4)
+                        If wCol.Length > 5 Then wSh.Cell(wRow, 7).Value = wCol(5)
                     End If
                     wRow += 1
                 Next
@@ -63,7 +64,7 @@ Public Class ExcelDefineTest
     Private Shared Function ordersBook(iFile As String, iType As EnmInExcel) As String
         Return writeDefineBook(iFile, iType,
             defSheet("T_ORDER", "受注", {"受注ID", "order_id", "INT", "Yes", "1"}, {"顧客名", "customer_name", "VARCHAR(40)", "", ""}),
-            defSheet("T_ITEM", "商品", {"商品ID", "item_id", "INT", "Yes", "1"}, {"商品名", "item_name", "VARCHAR(60)", "Yes", ""}, {"単価", "price", "DECIMAL(10,2)", "", ""}))
+            defSheet("T_ITEM", "商品", {"商品ID", "item_id", "INT", "Yes", "1"}, {"商品名", "item_name", "VARCHAR(60)", "Yes", ""}, {"単価", "price", "DECIMAL(10,2)", "", "", "0"}))
     End Function
 
     Private Shared Function latestLog() As String
@@ -71,18 +72,19 @@ Public Class ExcelDefineTest
     End Function
 
     <Theory>
-    <InlineData(1)>
-    <InlineData(2)>
-    <InlineData(3)>
-    Public Sub Execute_ExcelDefine_WritesTablesDDLAndWorkbook(iTypeNo As Integer)
+    <InlineData(1, 1)>
+    <InlineData(2, 3)>
+    <InlineData(3, 1)>
+    Public Sub Execute_ExcelDefine_WritesTablesDDLAndWorkbook(iTypeNo As Integer, iDbWebNo As Integer)
         Dim iType As EnmInExcel = CType(iTypeNo, EnmInExcel)     ' A4横 / A4縦 / A5M2
+        Dim iDbWeb As EnmDBWeb = CType(iDbWebNo, EnmDBWeb)       ' MySQL / SQLite
         Dim wBookPath As String = ordersBook("dd_excel_define_" & CInt(iType) & ".xlsx", iType)
 
         Dim wMsg As String = runGenerate(Sub(ByRef s As TypSettings)
                                              s.Dbtype = EnmDB.Excel
                                              s.ExcelDefinePath = wBookPath
                                              s.ExcelDefineType = iType
-                                             s.ExcelDbtype = EnmDBWeb.MySQL
+                                             s.ExcelDbtype = iDbWeb
                                              s.OutHTML = True
                                              s.OutEXCEL = True
                                          End Sub)
@@ -96,6 +98,18 @@ Public Class ExcelDefineTest
         Using wOut As New XLWorkbook(Path.Combine(outPath("excel"), "DatabaseDefine.xlsx"))
             Assert.Contains(wOut.Worksheets, Function(w) w.Name.ToUpper = "T_ORDER")
         End Using
+        If iDbWeb = EnmDBWeb.SQLite Then
+            ' SQLite の CREATE TABLE は列から組み立てられ、SQLite がそのまま実行できる
+            Dim wDir As String = Directory.GetDirectories(outPath("ddl")).OrderBy(Function(d) d).Last()
+            Using wCon As New System.Data.SQLite.SQLiteConnection("Data Source=:memory:")
+                wCon.Open()
+                Using wCmd As New System.Data.SQLite.SQLiteCommand(File.ReadAllText(Directory.GetFiles(wDir, "*CREATE_TABLE*").Single()), wCon)
+                    wCmd.ExecuteNonQuery()
+                    wCmd.CommandText = "SELECT group_concat(name || ':' || ""notnull"" || ':' || pk || ':' || ifnull(dflt_value, ''), ',') FROM pragma_table_info('T_ITEM')"
+                    Assert.Equal("item_id:1:1:,item_name:1:0:,price:0:0:0", wCmd.ExecuteScalar())
+                End Using
+            End Using
+        End If
     End Sub
 
     <Fact>
@@ -140,6 +154,10 @@ Public Class ExcelDefineTest
         Dim wCommon As String = loadOutXml("commonxml", "commoninfo.xml").OuterXml
         Assert.Contains("customer", wCommon)
         Assert.Contains("T_ORDER", wCommon)
+        ' 追加したテーブルは列から、SQLite のテーブルはファイルの文のまま CREATE TABLE になる
+        Dim wDDL As String = readLatestDDL()
+        Assert.Contains("CREATE TABLE T_ITEM", wDDL)
+        Assert.Contains("CREATE TABLE customer (id INTEGER PRIMARY KEY, name TEXT NOT NULL)", wDDL)
     End Sub
 
     <Fact>
