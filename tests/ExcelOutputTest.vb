@@ -73,6 +73,10 @@ Public Class ExcelOutputTest
             End With
             wBook.Save()
         End Using
+        ' 他のプログラム（openpyxl など）で保存したブックと同じく、「なし」の塗りつぶしを種類なしで書く
+        Using wDoc = DocumentFormat.OpenXml.Packaging.SpreadsheetDocument.Open(wSubPath, True)
+            wDoc.WorkbookPart.WorkbookStylesPart.Stylesheet.Fills.Descendants(Of DocumentFormat.OpenXml.Spreadsheet.PatternFill)().First().PatternType = Nothing
+        End Using
         Dim wDbPath As String = creSQLite("dd_excel_sub.db",
             "CREATE TABLE customer (id INTEGER PRIMARY KEY, name TEXT NOT NULL);" &
             "CREATE TABLE invoice (invoice_no INTEGER PRIMARY KEY);")

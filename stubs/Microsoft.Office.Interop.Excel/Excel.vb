@@ -54,11 +54,28 @@ Namespace Global.Microsoft.Office.Interop.Excel
         End Function
 
         Public Function Open(Filename As String) As Workbook
-            Dim wBytes As Byte() = File.ReadAllBytes(FullPath(Filename))
+            Dim wBytes As Byte() = FillPatterns(File.ReadAllBytes(FullPath(Filename)))
             Dim wBook As New Workbook(Me, New XLWorkbook(New MemoryStream(wBytes)))
             wBook.XmlMaps.Load(wBytes)
             mList.Add(wBook)
             Return wBook
+        End Function
+
+        ''' <summary>
+        ''' 種類のない塗りつぶし(他のプログラムが書く &lt;patternFill/&gt;)を「なし」にする。
+        ''' ClosedXML はこれがあるブックを保存できない
+        ''' </summary>
+        Private Shared Function FillPatterns(iBytes As Byte()) As Byte()
+            Dim wStream As New MemoryStream
+            wStream.Write(iBytes, 0, iBytes.Length)
+            Using wDoc = SpreadsheetDocument.Open(wStream, True)
+                Dim wFills = wDoc.WorkbookPart.WorkbookStylesPart?.Stylesheet.Fills
+                If wFills Is Nothing Then Return iBytes
+                For Each wFill In wFills.Descendants(Of X.PatternFill)().Where(Function(f) f.PatternType Is Nothing).ToList()
+                    wFill.PatternType = X.PatternValues.None
+                Next
+            End Using
+            Return wStream.ToArray()
         End Function
 
         ''' <summary>シート1枚の新しいブック</summary>
