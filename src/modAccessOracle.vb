@@ -74,7 +74,7 @@ Module modAccessOracle
         wSql += " inner join USER_MVIEW_COMMENTS T12"
         wSql += " on T11.MVIEW_NAME = T12.MVIEW_NAME"
         ' Synonym rows carry the target owner in SCHEMA and the target name in ORG_TABLE_ID; the
-        ' detail lookups use that name instead of the synonym's.
+        ' detail lookups use that owner and name instead of the synonym's.
         If iSettings.SynonymsSw Then
             '--Table Synonyms
             wSql += " union "
@@ -87,19 +87,24 @@ Module modAccessOracle
             wSql += " from USER_SYNONYMS T5"
             wSql += " inner join ALL_TABLES T6"
             wSql += " on T5.TABLE_NAME = T6.TABLE_NAME"
+            wSql += " and T5.TABLE_OWNER = T6.OWNER"
             wSql += " inner join ALL_TAB_COMMENTS T7"
             wSql += " on T5.TABLE_NAME = T7.TABLE_NAME"
+            wSql += " and T5.TABLE_OWNER = T7.OWNER"
             wSql += " left join ("
             wSql += " select"
             wSql += " T19.TABLE_NAME"
+            wSql += ",T19.OWNER"
             wSql += ",T20.CONSTRAINT_NAME PK_ID"
             wSql += " from ALL_CONS_COLUMNS T19"
             wSql += " inner join ALL_CONSTRAINTS T20"
             wSql += " on T19.TABLE_NAME = T20.TABLE_NAME"
+            wSql += " and T19.OWNER = T20.OWNER"
             wSql += " and T19.CONSTRAINT_NAME = T20.CONSTRAINT_NAME"
             wSql += " and T20.CONSTRAINT_TYPE = 'P'"
             wSql += " ) T21"
             wSql += " on T5.TABLE_NAME = T21.TABLE_NAME"
+            wSql += " and T5.TABLE_OWNER = T21.OWNER"
             '--View Synonyms
             wSql += " union "
             wSql += "select T8.SYNONYM_NAME TABLE_ID"
@@ -111,8 +116,10 @@ Module modAccessOracle
             wSql += " from USER_SYNONYMS T8"
             wSql += " inner join ALL_VIEWS T9"
             wSql += " on T8.TABLE_NAME = T9.VIEW_NAME"
+            wSql += " and T8.TABLE_OWNER = T9.OWNER"
             wSql += " inner join ALL_TAB_COMMENTS T10"
             wSql += " on T8.TABLE_NAME = T10.TABLE_NAME"
+            wSql += " and T8.TABLE_OWNER = T10.OWNER"
             '--MView Synonyms
             wSql += " union "
             wSql += "select T13.SYNONYM_NAME TABLE_ID"
@@ -124,8 +131,10 @@ Module modAccessOracle
             wSql += " from USER_SYNONYMS T13"
             wSql += " inner join ALL_MVIEWS T14"
             wSql += " on T13.TABLE_NAME = T14.MVIEW_NAME"
+            wSql += " and T13.TABLE_OWNER = T14.OWNER"
             wSql += " inner join ALL_MVIEW_COMMENTS T15"
             wSql += " on T13.TABLE_NAME = T15.MVIEW_NAME"
+            wSql += " and T13.TABLE_OWNER = T15.OWNER"
         End If
         wSql += ") T0"
         '--/* order */
