@@ -212,6 +212,7 @@ Module modAccessOracle
         End If
         ' The name is matched in both upper and lower case.
         wSql += " WHERE TABLE_NAME in (:tidu,:tidl)"
+        If modTableDefine.judgeSynonym(iTableH("objtypeno")) Then wSql += " AND OWNER = :towner"
         Dim wAdp As New Oracle.ManagedDataAccess.Client.OracleDataAdapter
         Dim wcmd As New Oracle.ManagedDataAccess.Client.OracleCommand
         Dim wTable As New DataTable
@@ -222,6 +223,8 @@ Module modAccessOracle
         wcmd.BindByName = True
         wcmd.Parameters.Add("tidu", wTableId.ToUpper)
         wcmd.Parameters.Add("tidl", wTableId.ToLower)
+        ' シノニムは参照先の所有者（schema）でも絞る
+        If modTableDefine.judgeSynonym(iTableH("objtypeno")) Then wcmd.Parameters.Add("towner", iTableH("schema").ToString)
         wcmd.CommandText = wSql
         wAdp.SelectCommand = wcmd
         wAdp.Fill(wTable)
@@ -283,6 +286,7 @@ Module modAccessOracle
         wSql += " and T2.CONSTRAINT_NAME = T3.CONSTRAINT_NAME"
         wSql += " and T3.CONSTRAINT_TYPE = 'P'"
         wSql += " where T2.TABLE_NAME in (:tidu,:tidl)"
+        If modTableDefine.judgeSynonym(iTableH("objtypeno")) Then wSql += " and T2.OWNER = :towner and T3.OWNER = :towner"
         wSql += ") T4"
         wSql += " on T1.TABLE_NAME = T4.TABLE_NAME"
         wSql += " and T1.COLUMN_NAME = T4.COLUMN_NAME"
@@ -293,6 +297,7 @@ Module modAccessOracle
         End If
         wSql += " on T1.TABLE_NAME = T5.TABLE_NAME"
         wSql += " and T1.COLUMN_NAME = T5.COLUMN_NAME"
+        If modTableDefine.judgeSynonym(iTableH("objtypeno")) Then wSql += " and T5.OWNER = :towner"
         If wIsIdentity Then
             If modTableDefine.judgeSynonym(iTableH("objtypeno")) Then
                 wSql += " left join ALL_TAB_IDENTITY_COLS T6"
@@ -301,13 +306,15 @@ Module modAccessOracle
             End If
             wSql += " on T1.TABLE_NAME = T6.TABLE_NAME"
             wSql += " and T1.COLUMN_NAME = T6.COLUMN_NAME"
+            If modTableDefine.judgeSynonym(iTableH("objtypeno")) Then wSql += " and T6.OWNER = :towner"
         End If
         wSql += " where T1.TABLE_NAME in (:tidu,:tidl)"
+        If modTableDefine.judgeSynonym(iTableH("objtypeno")) Then wSql += " and T1.OWNER = :towner"
         wSql += " order by T1.COLUMN_ID"
 
-        ' The command still holds the :tidu and :tidl parameters bound for the length query, and
-        ' this query reuses them, so clearing Parameters before this point would leave its binds
-        ' unset.
+        ' The command still holds the :tidu and :tidl parameters (and :towner for a synonym) bound
+        ' for the length query, and this query reuses them, so clearing Parameters before this
+        ' point would leave its binds unset.
         wcmd.Connection = iCon
         wcmd.CommandText = wSql
         wAdp.SelectCommand = wcmd
@@ -397,7 +404,9 @@ Module modAccessOracle
         End If
         wSql += " ON T1.TABLE_NAME = T3.TABLE_NAME"
         wSql += " AND T2.COLUMN_NAME = T3.COLUMN_NAME"
+        If modTableDefine.judgeSynonym(iTableH("objtypeno")) Then wSql += " AND T3.OWNER = :towner"
         wSql += " WHERE T1.TABLE_NAME IN (:tidl,:tidu)"
+        If modTableDefine.judgeSynonym(iTableH("objtypeno")) Then wSql += " AND T1.TABLE_OWNER = :towner AND T2.INDEX_OWNER = T1.OWNER"
         ' Leaves out only the index whose name equals the table's primary key constraint, whose
         ' columns are already marked PK in the column list; a key index under another name is
         ' still listed.
@@ -423,6 +432,7 @@ Module modAccessOracle
         wCmd.BindByName = True
         wCmd.Parameters.Add("tidl", wTableId.ToLower)
         wCmd.Parameters.Add("tidu", wTableId.ToUpper)
+        If modTableDefine.judgeSynonym(iTableH("objtypeno")) Then wCmd.Parameters.Add("towner", iTableH("schema").ToString)
         wCmd.CommandText = wSql
         wAdp.SelectCommand = wCmd
         wAdp.Fill(wTable)
@@ -524,6 +534,7 @@ Module modAccessOracle
         ' (A,B) on PK (X,Y) gives A-X and B-Y.
         wSql += " AND T2.POSITION = T4.POSITION"
         wSql += " WHERE T1.TABLE_NAME IN (:tidl,:tidu)"
+        If modTableDefine.judgeSynonym(iTableH("objtypeno")) Then wSql += " AND T1.OWNER = :towner AND T2.OWNER = T1.OWNER AND T3.OWNER = T1.R_OWNER AND T4.OWNER = T3.OWNER"
 
         wSql += " UNION ALL"
         wSql += " SELECT T5.CONSTRAINT_NAME"
@@ -559,6 +570,7 @@ Module modAccessOracle
         wSql += " AND T7.CONSTRAINT_NAME = T8.CONSTRAINT_NAME"
         wSql += " AND T6.POSITION = T8.POSITION"
         wSql += " WHERE T7.TABLE_NAME IN (:tidl,:tidu)"
+        If modTableDefine.judgeSynonym(iTableH("objtypeno")) Then wSql += " AND T7.OWNER = :towner AND T8.OWNER = T7.OWNER AND T5.R_OWNER = T7.OWNER AND T6.OWNER = T5.OWNER"
 
         wSql += " ) T0"
         wSql += " ORDER BY"
@@ -573,6 +585,7 @@ Module modAccessOracle
         wCmd.BindByName = True
         wCmd.Parameters.Add("tidl", wTableId.ToLower)
         wCmd.Parameters.Add("tidu", wTableId.ToUpper)
+        If modTableDefine.judgeSynonym(iTableH("objtypeno")) Then wCmd.Parameters.Add("towner", iTableH("schema").ToString)
         wCmd.CommandText = wSql
         wAdp.SelectCommand = wCmd
         wAdp.Fill(wTable)
@@ -660,6 +673,7 @@ Module modAccessOracle
             End If
             wSql += " where MVIEW_NAME in (:tidu, :tidl)"
         End If
+        If modTableDefine.judgeSynonym(iTableH("objtypeno")) Then wSql += " and OWNER = :towner"
 
         Dim wCmd As New Oracle.ManagedDataAccess.Client.OracleCommand
         Dim wAdp As New Oracle.ManagedDataAccess.Client.OracleDataAdapter
@@ -668,6 +682,7 @@ Module modAccessOracle
         wCmd.BindByName = True
         wCmd.Parameters.Add("tidu", wTableId.ToUpper)
         wCmd.Parameters.Add("tidl", wTableId.ToLower)
+        If modTableDefine.judgeSynonym(iTableH("objtypeno")) Then wCmd.Parameters.Add("towner", iTableH("schema").ToString)
         wCmd.CommandText = wSql
         wAdp.SelectCommand = wCmd
         ' TEXT and QUERY are LONG columns; -1 fetches each value in full.
@@ -726,6 +741,7 @@ Module modAccessOracle
             wSql += " FROM USER_TRIGGERS"
         End If
         wSql += " WHERE TABLE_NAME in (:tidu,:tidl)"
+        If modTableDefine.judgeSynonym(iTableH("objtypeno")) Then wSql += " AND TABLE_OWNER = :towner"
         wSql += " ORDER BY"
         wSql += " EVENT_NO"
 
@@ -736,6 +752,7 @@ Module modAccessOracle
         wCmd.BindByName = True
         wCmd.Parameters.Add("tidu", wTableId.ToUpper)
         wCmd.Parameters.Add("tidl", wTableId.ToLower)
+        If modTableDefine.judgeSynonym(iTableH("objtypeno")) Then wCmd.Parameters.Add("towner", iTableH("schema").ToString)
         wCmd.CommandText = wSql
         wAdp.SelectCommand = wCmd
         ' TRIGGER_BODY is a LONG column; -1 fetches each value in full.
