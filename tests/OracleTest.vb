@@ -44,6 +44,7 @@ Public Class OracleTest
                                              s.TargetView = True
                                              s.TargetTrigger = True
                                              s.TargetFunc = True
+                                             s.SynonymsSw = True
                                          End Sub)
 
         Assert.Equal("処理が完了しました", wMsg)
@@ -63,6 +64,11 @@ Public Class OracleTest
         Assert.Matches("END;\s*/", wDDL)
         Assert.Contains("CREATE OR REPLACE FUNCTION F_DEPT_COUNT", wDDL)
         Assert.Contains("CREATE OR REPLACE PACKAGE BODY PKG_EMP", wDDL)
+        ' シノニムは参照先の所有者の表だけを読み、別スキーマの同名の表の列やコメントを混ぜず、一度だけ載る
+        Dim wSyn As XmlDocument = loadOutXml("tablexml", "SYN_SOMETABLE.xml")
+        Assert.Equal("参照先の表", wSyn.SelectSingleNode("//tablecomment").InnerText)
+        Assert.Equal("ID,A_NAME", String.Join(",", wSyn.SelectNodes("//detail/id").Cast(Of XmlNode).Select(Function(n) n.InnerText)))
+        Assert.Equal(1, loadOutXml("commonxml", "commoninfo.xml").SelectNodes("//objid[.='SYN_SOMETABLE']").Count)
     End Sub
 
     <Fact>
