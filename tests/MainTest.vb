@@ -18,22 +18,26 @@ Public Class MainTest
         Dim wDbPath As String = creSQLite("dd_main_stop.db", wSql)
         Dim wMain As frmMain = getMain()
         File.Delete(pCurrentPath & "DatabaseDefine.xml")
+        ' 補助情報も初期状態に戻し、400 の表をすべて対象にする
+        File.Delete(pCurrentPath & "excel\DatabaseDefineSubInfo.xlsx")
+        If Directory.Exists(pCurrentPath & "csv") Then Directory.Delete(pCurrentPath & "csv", True)
         AppSettings(pCurrentPath)
         Dim wSettings As TypSettings = getSettingsXML()
         wSettings.Dbtype = EnmDB.SQLite
         wSettings.SQLitePath = wDbPath
         setSettingsXML(wSettings)
-        Dim wStatus As String = Path.Combine(outPath(""), "proc_status")
-        File.Delete(wStatus)
+        For Each wFile In Directory.GetFiles(outPath("tablexml"))
+            File.Delete(wFile)
+        Next
 
-        ' 実行が始まって処理ステータスが書かれたら中止を押し、終了のメッセージまで待つ
+        ' 実行が始まって表の XML が書かれ始めたら中止を押し、終了のメッセージまで待つ
         ' （実行終了の通知はメッセージループで受けるため、xunit の同期コンテキストを画面のものに替える）
         Dim wContext As Threading.SynchronizationContext = Threading.SynchronizationContext.Current
         Threading.SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext)
         Dim wMsgs As List(Of String) = answerMessages(DialogResult.OK,
             Sub()
                 wMain.btnExecute.PerformClick()
-                Do Until File.Exists(wStatus)
+                Do Until Directory.GetFiles(outPath("tablexml")).Length > 0
                     Application.DoEvents()
                 Loop
                 wMain.btnStop.PerformClick()
