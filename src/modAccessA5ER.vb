@@ -153,7 +153,7 @@ Module modAccessA5ER
                             dataA5er.DBTypeName = "SQL Server"
                     End Select
 
-                ElseIf (section = C_A5ER_SEC_ENTITY Or section = C_A5ER_SEC_VIEW) And line.IndexOf(C_A5ER_KEY_TBL_ID) > -1 Then
+                ElseIf (section = C_A5ER_SEC_ENTITY Or section = C_A5ER_SEC_VIEW) And line.StartsWith(C_A5ER_KEY_TBL_ID & "=") Then
                     '----------------------------------
                     ' エンティティもしくはビューのID
                     '----------------------------------
@@ -169,16 +169,18 @@ Module modAccessA5ER
                         unitInfo.ObjectType = EnmDBObjectType.View
                     End If
 
-                ElseIf (section = C_A5ER_SEC_ENTITY Or section = C_A5ER_SEC_VIEW) And line.IndexOf(C_A5ER_KEY_TBL_NAME_COM) > -1 Then
+                ElseIf (section = C_A5ER_SEC_ENTITY Or section = C_A5ER_SEC_VIEW) And line.StartsWith(C_A5ER_KEY_TBL_NAME_COM & "=") Then
                     '----------------------------------
                     ' エンティティもしくはビューの名称(物理名が設定されていない場合は論理名称)
                     '----------------------------------
 
                 Else
 
-                    ' Keys are searched for anywhere in the line, not only before "=", so the
-                    ' order of these branches decides which one takes a line.
-                    If (section = C_A5ER_SEC_ENTITY Or section = C_A5ER_SEC_VIEW) And line.IndexOf(C_A5ER_KEY_TBL_NAME) > -1 Then
+                    ' The entity and view keys must start the line, so a field or query that
+                    ' contains such a word is not taken for them. The other keys are searched for
+                    ' anywhere in the line, so the order of these branches decides which one
+                    ' takes a line.
+                    If (section = C_A5ER_SEC_ENTITY Or section = C_A5ER_SEC_VIEW) And line.StartsWith(C_A5ER_KEY_TBL_NAME & "=") Then
                         '----------------------------------
                         ' エンティティもしくはビューの名称
                         '----------------------------------
@@ -186,14 +188,14 @@ Module modAccessA5ER
                         picData = encodeSpecialWordA5ER(Mid(line, equalPos + 2, Len(line) - equalPos - 1).Replace("""", ""), False)
                         unitInfo.Name = picData
 
-                    ElseIf (section = C_A5ER_SEC_ENTITY Or section = C_A5ER_SEC_VIEW) And line.IndexOf(C_A5ER_KEY_TBL_COMMENT) > -1 Then
+                    ElseIf (section = C_A5ER_SEC_ENTITY Or section = C_A5ER_SEC_VIEW) And line.StartsWith(C_A5ER_KEY_TBL_COMMENT & "=") Then
 
                         ' エンティティもしくはビューのコメント
                         equalPos = line.IndexOf("=")
                         picData = encodeSpecialWordA5ER(Mid(line, equalPos + 2, Len(line) - equalPos - 1).Replace("""", ""), False)
                         unitInfo.Comment = picData
 
-                    ElseIf (section = C_A5ER_SEC_ENTITY Or section = C_A5ER_SEC_VIEW) And line.IndexOf(C_A5ER_KEY_TBL_TAG) > -1 Then
+                    ElseIf (section = C_A5ER_SEC_ENTITY Or section = C_A5ER_SEC_VIEW) And line.StartsWith(C_A5ER_KEY_TBL_TAG & "=") Then
 
                         ' エンティティもしくはビューのタグ
                         equalPos = line.IndexOf("=")

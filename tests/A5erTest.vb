@@ -59,6 +59,10 @@ Public Class A5erTest
     <Fact>
     Public Sub Execute_A5erPostgreSQL_WritesPublicSchemaDDL()
         Assert.Equal("処理が完了しました", runA5er("a5er_library_pg.a5er"))
+        ' Comment という名前の列は列のまま、エンティティのコメントはそのまま
+        Dim wMember As XmlDocument = loadOutXml("tablexml", "MEMBER.xml")
+        Assert.Equal("text", wMember.SelectSingleNode("//detail[id='Comment']/type").InnerText)
+        Assert.Equal("図書館の利用者", wMember.SelectSingleNode("//tablecomment").InnerText)
 
         Dim wDDL As String = readLatestDDL()
         Assert.Contains("member_no   serial8 NOT NULL", wDDL)
