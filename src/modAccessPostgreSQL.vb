@@ -217,10 +217,10 @@ Module modAccessPostgreSQL
         strSQL += " when T1.data_type = 'integer' then T1.data_type"
         strSQL += " when T1.data_type = 'smallint' then T1.data_type"
         strSQL += " when T1.data_type = 'bigint' then T1.data_type"
-        ' A numeric column is shown with precision and scale, e.g. numeric(10,2). Types with a
-        ' character_maximum_length are shown like "character varying(50)", and anything else by
-        ' its plain name.
-        strSQL += " when T1.data_type = 'numeric' then T1.data_type||'('||T1.numeric_precision||','||T1.numeric_scale||')'"
+        ' A numeric column with a precision is shown with precision and scale, e.g. numeric(10,2).
+        ' Types with a character_maximum_length are shown like "character varying(50)", and
+        ' anything else, plain numeric included, by its plain name.
+        strSQL += " when T1.data_type = 'numeric' and T1.numeric_precision is not null then T1.data_type||'('||T1.numeric_precision||','||T1.numeric_scale||')'"
         strSQL += " else"
         strSQL += "   case when T1.character_maximum_length is not null then T1.data_type||'('||T1.character_maximum_length||')'"
         strSQL += "        else T1.data_type"
@@ -338,7 +338,7 @@ Module modAccessPostgreSQL
             strSQL += " when T1.data_type = 'integer' then T1.data_type"
             strSQL += " when T1.data_type = 'smallint' then T1.data_type"
             strSQL += " when T1.data_type = 'bigint' then T1.data_type"
-            strSQL += " when T1.data_type = 'numeric' then T1.data_type||'('||T1.numeric_precision||','||T1.numeric_scale||')'"
+            strSQL += " when T1.data_type = 'numeric' and T1.numeric_precision is not null then T1.data_type||'('||T1.numeric_precision||','||T1.numeric_scale||')'"
             strSQL += " else"
             strSQL += "   case when T1.character_maximum_length is not null then T1.data_type||'('||T1.character_maximum_length||')'"
             strSQL += "        else T1.data_type"

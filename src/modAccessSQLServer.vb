@@ -65,6 +65,7 @@ Module modAccessSQLServer
         sTableInfoSQL = sTableInfoSQL & " and t2.minor_id = 0"
         sTableInfoSQL = sTableInfoSQL & " left join sys.key_constraints t5"
         sTableInfoSQL = sTableInfoSQL & " on t1.object_id = t5.parent_object_id"
+        sTableInfoSQL = sTableInfoSQL & " and t5.type = 'PK'"
         ' union, not union all, removes rows that are duplicated across both halves.
         sTableInfoSQL = sTableInfoSQL & " union"
         sTableInfoSQL = sTableInfoSQL & " select"
@@ -132,15 +133,15 @@ Module modAccessSQLServer
         oCol.Add(iTableH!primarykeyid, "primarykeyid")
 
         sTableInfoSQL = "select t2.name col_id"
-        ' char and varchar show their length, and decimal and numeric show precision and scale;
-        ' for example, precision 10 and scale 2 become "decimal(10,2)". Other types show the bare
-        ' type name.
-        sTableInfoSQL = sTableInfoSQL & ",case when t3.name = 'char' or t3.name = 'varchar' then t3.name + '(' + LTrim(Str(t2.max_length)) + ')' when t3.name = 'decimal' or t3.name = 'numeric' then t3.name + '(' + LTrim(Str(t2.precision)) + ',' + LTrim(Str(t2.scale)) + ')' else t3.name end data_type"
+        ' char and varchar show their length (max for -1), and decimal and numeric show precision
+        ' and scale; for example, precision 10 and scale 2 become "decimal(10,2)". Other types show
+        ' the bare type name.
+        sTableInfoSQL = sTableInfoSQL & ",case when t3.name = 'char' or t3.name = 'varchar' then t3.name + '(' + case when t2.max_length = -1 then 'max' else LTrim(Str(t2.max_length)) end + ')' when t3.name = 'decimal' or t3.name = 'numeric' then t3.name + '(' + LTrim(Str(t2.precision)) + ',' + LTrim(Str(t2.scale)) + ')' else t3.name end data_type"
         ' Identity columns read as "IDENTITY(seed,increment)", for example "IDENTITY(1,1)". Other
         ' columns read as "".
         sTableInfoSQL = sTableInfoSQL & ",case when t8.name is null then '' else 'IDENTITY(' + convert(varchar,t8.seed_value) + ',' + convert(varchar,t8.increment_value) + ')' end identity_info"
         sTableInfoSQL = sTableInfoSQL & ",case when t2.is_nullable = 1 then 'YES' else 'NO' end nullable"
-        ' '*' marks a column that belongs to the index of a key constraint on the table.
+        ' '*' marks a column that belongs to the index of the table's primary key constraint.
         sTableInfoSQL = sTableInfoSQL & ",case when t5.key_ordinal is null then '' else '*' end pri"
         ' Column defaults are stored wrapped in one pair of parentheses, so the first and last
         ' characters are cut: "(0)" becomes "0" and "(getdate())" becomes "getdate()". A column
@@ -154,6 +155,7 @@ Module modAccessSQLServer
         sTableInfoSQL = sTableInfoSQL & " on t2.user_type_id = t3.user_type_id"
         sTableInfoSQL = sTableInfoSQL & " left join sys.key_constraints t4"
         sTableInfoSQL = sTableInfoSQL & " on t1.object_id = t4.parent_object_id"
+        sTableInfoSQL = sTableInfoSQL & " and t4.type = 'PK'"
         sTableInfoSQL = sTableInfoSQL & " left join sys.index_columns t5"
         sTableInfoSQL = sTableInfoSQL & " on t4.parent_object_id = t5.object_id"
         sTableInfoSQL = sTableInfoSQL & " and t4.unique_index_id = t5.index_id"
@@ -228,7 +230,7 @@ Module modAccessSQLServer
         If oDt.Rows.Count = 0 Then
             'For view
             sTableInfoSQL = "select t2.name col_id"
-            sTableInfoSQL = sTableInfoSQL & ",case when t3.name = 'char' or t3.name = 'varchar' then t3.name + '(' + LTrim(Str(t2.max_length)) + ')' when t3.name = 'decimal' or t3.name = 'numeric' then t3.name + '(' + LTrim(Str(t2.precision)) + ',' + LTrim(Str(t2.scale)) + ')' else t3.name end data_type"
+            sTableInfoSQL = sTableInfoSQL & ",case when t3.name = 'char' or t3.name = 'varchar' then t3.name + '(' + case when t2.max_length = -1 then 'max' else LTrim(Str(t2.max_length)) end + ')' when t3.name = 'decimal' or t3.name = 'numeric' then t3.name + '(' + LTrim(Str(t2.precision)) + ',' + LTrim(Str(t2.scale)) + ')' else t3.name end data_type"
             sTableInfoSQL = sTableInfoSQL & ",case when t2.is_nullable = 1 then 'YES' else 'NO' end nullable"
             sTableInfoSQL = sTableInfoSQL & ",case when t5.key_ordinal is null then '' else '*' end pri"
             sTableInfoSQL = sTableInfoSQL & ",Substring(t6.definition, 2, Len(t6.definition) - 2) def_val"

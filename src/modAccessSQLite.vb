@@ -492,7 +492,8 @@ Module modAccessSQLite
 
             WKFDBTrigger(iLoopCnt).sCreateDDL = wkRow.Item("TRIGGER_DDL").ToString
 
-            WKFDBTrigger(iLoopCnt).sUseTableIds = String.Join(",", modTableDefine.getUseTables(iSettings, WKFDBTrigger(iLoopCnt).sSource, iTableList))
+            ' sSource is left empty for SQLite, so the used tables are searched in the trigger DDL.
+            WKFDBTrigger(iLoopCnt).sUseTableIds = String.Join(",", modTableDefine.getUseTables(iSettings, WKFDBTrigger(iLoopCnt).sCreateDDL, iTableList))
 
             iLoopCnt = iLoopCnt + 1
 
