@@ -1990,6 +1990,10 @@ L0:
         Exit Function
 
 L0:
+        ' エラー時も DB 接続と SSH トンネルを閉じる
+        If TypeOf sqlCon Is IDisposable Then sqlCon.Dispose()
+        If fportc IsNot Nothing Then fportc.Stop()
+        If objclient IsNot Nothing Then objclient.Disconnect()
         Return False
 
     End Function

@@ -122,10 +122,10 @@ Module modGetData
             writeLog(iLogPath, "db connect", True)
         End If
 
-        'DB接続
+        'DB接続（失敗時は Err で SSH トンネルを閉じる）
         If Not getConnection(iSettings, iLogPath, conn, dbVersion, dbTypeName, warnSw) Then
             oWarnSw = True
-            Return False
+            GoTo Err
         End If
 
         'ステータスチェック
@@ -151,7 +151,10 @@ Module modGetData
             Throw New Exception(C_PROCESS_STOP_MSG)
         End If
         tableListComp = getInitTableList()
-        getTableList(conn, iSettings, iLogPath, tableListComp)
+        If Not getTableList(conn, iSettings, iLogPath, tableListComp) Then
+            oWarnSw = True
+            GoTo Err
+        End If
 
         'ステータスチェック
         If getProcStatus() = "0" Then
@@ -169,10 +172,13 @@ Module modGetData
         '0件の場合、処理終了
         If tableListTgt.Rows.Count = 0 Then
             ' An empty target list ends the run as success with a warning. No common XML is
-            ' written and exec_result keeps its "0" line.
+            ' written and exec_result keeps its "0" line. The connection and the tunnel are
+            ' closed first.
             writeLog(iLogPath, wSection & " : 対象テーブルがありません", True)
             writeLog(iLogPath, wSection & " ----- end -----", True)
             oWarnSw = True
+            If conn IsNot Nothing And iSettings.Dbtype <> EnmDB.A5M2 And iSettings.Dbtype <> EnmDB.Excel Then conn.Close()
+            If forwardedPortLocal IsNot Nothing Then forwardedPortLocal.Stop() : sshClient.Disconnect()
             Return True
         End If
 
@@ -594,7 +600,8 @@ Err:
             End If
         End If
 
-        writeLog(iLogPath, wSection & " exception : " & Err.Number & " : " & Err.Description, True)
+        ' 接続・一覧取得の失敗（GoTo Err）はそれぞれの関数がログを書いている
+        If Err.Number <> 0 Then writeLog(iLogPath, wSection & " exception : " & Err.Number & " : " & Err.Description, True)
         Return False
     End Function
 

@@ -35,11 +35,11 @@ Public Class DbSourceTest
         Return "DROP SCHEMA IF EXISTS sales CASCADE; DROP VIEW IF EXISTS public.v_orders; DROP TABLE IF EXISTS public.orders, public.order_log, public.customer;" &
             "DROP FUNCTION IF EXISTS public.fn_total, public.fn_log CASCADE; DROP PROCEDURE IF EXISTS public.pr_clear;" &
             "CREATE SCHEMA IF NOT EXISTS " & iSchema & "; SET search_path TO " & iSchema & ";" &
-            "CREATE TABLE customer (id serial PRIMARY KEY, name varchar(50) NOT NULL, email varchar(100));" &
+            "CREATE TABLE customer (id serial PRIMARY KEY, name varchar(50) NOT NULL, email varchar(100), rate numeric);" &
             "CREATE INDEX idx_customer_name ON customer (name);" &
             "CREATE TABLE orders (order_id int NOT NULL, line_no int NOT NULL, customer_id int NOT NULL REFERENCES customer (id) ON DELETE CASCADE, amount numeric(10,2) DEFAULT 0, PRIMARY KEY (order_id, line_no));" &
             "CREATE TABLE order_log (log_id serial PRIMARY KEY, order_id int NOT NULL);" &
-            "COMMENT ON TABLE customer IS '顧客'; COMMENT ON COLUMN customer.name IS '顧客名'; COMMENT ON TABLE orders IS '注文'; COMMENT ON COLUMN orders.customer_id IS '注文者';" &
+            "COMMENT ON TABLE customer IS '顧客'; COMMENT ON COLUMN customer.name IS '顧客名'; COMMENT ON TABLE orders IS '注文'; COMMENT ON COLUMN orders.customer_id IS '注文者'; COMMENT ON COLUMN customer.email IS '顧客''メール';" &
             "CREATE VIEW v_orders AS SELECT o.order_id, c.name FROM orders o JOIN customer c ON c.id = o.customer_id;" &
             "CREATE FUNCTION fn_log() RETURNS trigger LANGUAGE plpgsql AS $$ BEGIN INSERT INTO order_log (order_id) VALUES (NEW.order_id); RETURN NEW; END $$;" &
             "CREATE TRIGGER tr_orders_ins AFTER INSERT ON orders FOR EACH ROW EXECUTE FUNCTION fn_log();" &
@@ -92,6 +92,8 @@ Public Class DbSourceTest
                                      setServer(s, EnmDB.PostgreSQL, wPort)
                                      s.SchemaSw = iSchemaSw
                                      s.Schema = If(iSchemaSw, wSchema, "")
+                                     s.ColComentToName = True
+                                     s.ColNameToComment = True
                                  End Sub)
 
         Assert.Equal("処理が完了しました", wMsg)
@@ -100,6 +102,9 @@ Public Class DbSourceTest
         Dim wDDL As String = readLatestDDL()
         Assert.Contains("SERIAL", wDDL.ToUpper)
         Assert.Contains("CREATE TABLE " & wSchema & ".orders", wDDL)
+        ' 精度なしの numeric も型名が出て、名前の ' は DDL の文字列で '' になる
+        Assert.Equal("numeric", loadOutXml("tablexml", "CUSTOMER.xml").SelectSingleNode("//detail[id='rate']/type").InnerText)
+        Assert.Contains("COMMENT ON COLUMN " & wSchema & ".customer.email IS '顧客''メール'", wDDL)
     End Sub
 
     '--------------------------------------------------------------------------------
@@ -115,6 +120,18 @@ Public Class DbSourceTest
         Assert.Equal("処理が完了しました", wMsg)
         assertSchemaOutputs(False)
         Assert.Contains("AUTOINCREMENT", readLatestDDL().ToUpper)
+        Assert.Contains("order_log", loadOutXml("triggerxml", "ORDERS.xml").SelectSingleNode("//usetablelist").InnerText.ToLower)
+    End Sub
+
+    <Fact>
+    Public Sub Execute_SQLiteNotADatabase_ReportsError()
+        Dim wDbPath As String = Path.Combine(Path.GetTempPath(), "dd_not_a_database.db")
+        File.WriteAllText(wDbPath, "not a database")
+
+        Assert.StartsWith("エラーが発生しました", run(Sub(ByRef s As TypSettings)
+                                                     s.Dbtype = EnmDB.SQLite
+                                                     s.SQLitePath = wDbPath
+                                                 End Sub))
     End Sub
 
     '--------------------------------------------------------------------------------
@@ -134,6 +151,8 @@ Public Class DbSourceTest
             Next
             File.WriteAllText(Path.Combine(wCsv, "table.csv"), "orders,受注明細,CSVのコメント,TAG1" & vbCrLf)
             File.WriteAllText(Path.Combine(wCsv, "table-col.csv"), "orders,amount,金額,CSVの列コメント" & vbCrLf)
+            File.WriteAllText(Path.Combine(wCsv, "code.csv"), "C01,区分,A&B,値AB" & vbCrLf)
+            File.WriteAllText(Path.Combine(wCsv, "table-col-code.csv"), "orders,amount,C01" & vbCrLf)
 
             Dim wMsg As String = run(Sub(ByRef s As TypSettings)
                                          s.Dbtype = EnmDB.SQLite
@@ -145,7 +164,7 @@ Public Class DbSourceTest
             Assert.Equal("処理が完了しました", wMsg)
             Assert.Contains("CSVのコメント", loadOutXml("tablexml", "ORDERS.xml").OuterXml)
             Dim wHtml As String = File.ReadAllText(Path.Combine(outPath("wwwdir"), "dbdef", "entity", "ORDERS.html"))
-            For Each wText In {"受注明細", "CSVのコメント", "TAG1", "金額", "CSVの列コメント"}
+            For Each wText In {"受注明細", "CSVのコメント", "TAG1", "金額", "CSVの列コメント", "A&amp;B"}
                 Assert.Contains(wText, wHtml)
             Next
             Dim wTableCsv As String = File.ReadAllText(Path.Combine(wCsv, "table.csv"))
