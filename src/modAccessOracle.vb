@@ -404,9 +404,7 @@ Module modAccessOracle
         End If
         wSql += " ON T1.TABLE_NAME = T3.TABLE_NAME"
         wSql += " AND T2.COLUMN_NAME = T3.COLUMN_NAME"
-        If modTableDefine.judgeSynonym(iTableH("objtypeno")) Then wSql += " AND T3.OWNER = :towner"
         wSql += " WHERE T1.TABLE_NAME IN (:tidl,:tidu)"
-        If modTableDefine.judgeSynonym(iTableH("objtypeno")) Then wSql += " AND T1.TABLE_OWNER = :towner AND T2.INDEX_OWNER = T1.OWNER"
         ' Leaves out only the index whose name equals the table's primary key constraint, whose
         ' columns are already marked PK in the column list; a key index under another name is
         ' still listed.
@@ -432,7 +430,6 @@ Module modAccessOracle
         wCmd.BindByName = True
         wCmd.Parameters.Add("tidl", wTableId.ToLower)
         wCmd.Parameters.Add("tidu", wTableId.ToUpper)
-        If modTableDefine.judgeSynonym(iTableH("objtypeno")) Then wCmd.Parameters.Add("towner", iTableH("schema").ToString)
         wCmd.CommandText = wSql
         wAdp.SelectCommand = wCmd
         wAdp.Fill(wTable)
@@ -534,7 +531,6 @@ Module modAccessOracle
         ' (A,B) on PK (X,Y) gives A-X and B-Y.
         wSql += " AND T2.POSITION = T4.POSITION"
         wSql += " WHERE T1.TABLE_NAME IN (:tidl,:tidu)"
-        If modTableDefine.judgeSynonym(iTableH("objtypeno")) Then wSql += " AND T1.OWNER = :towner AND T2.OWNER = T1.OWNER AND T3.OWNER = T1.R_OWNER AND T4.OWNER = T3.OWNER"
 
         wSql += " UNION ALL"
         wSql += " SELECT T5.CONSTRAINT_NAME"
@@ -570,7 +566,6 @@ Module modAccessOracle
         wSql += " AND T7.CONSTRAINT_NAME = T8.CONSTRAINT_NAME"
         wSql += " AND T6.POSITION = T8.POSITION"
         wSql += " WHERE T7.TABLE_NAME IN (:tidl,:tidu)"
-        If modTableDefine.judgeSynonym(iTableH("objtypeno")) Then wSql += " AND T7.OWNER = :towner AND T8.OWNER = T7.OWNER AND T5.R_OWNER = T7.OWNER AND T6.OWNER = T5.OWNER"
 
         wSql += " ) T0"
         wSql += " ORDER BY"
@@ -585,7 +580,6 @@ Module modAccessOracle
         wCmd.BindByName = True
         wCmd.Parameters.Add("tidl", wTableId.ToLower)
         wCmd.Parameters.Add("tidu", wTableId.ToUpper)
-        If modTableDefine.judgeSynonym(iTableH("objtypeno")) Then wCmd.Parameters.Add("towner", iTableH("schema").ToString)
         wCmd.CommandText = wSql
         wAdp.SelectCommand = wCmd
         wAdp.Fill(wTable)
@@ -741,7 +735,6 @@ Module modAccessOracle
             wSql += " FROM USER_TRIGGERS"
         End If
         wSql += " WHERE TABLE_NAME in (:tidu,:tidl)"
-        If modTableDefine.judgeSynonym(iTableH("objtypeno")) Then wSql += " AND TABLE_OWNER = :towner"
         wSql += " ORDER BY"
         wSql += " EVENT_NO"
 
@@ -752,7 +745,6 @@ Module modAccessOracle
         wCmd.BindByName = True
         wCmd.Parameters.Add("tidu", wTableId.ToUpper)
         wCmd.Parameters.Add("tidl", wTableId.ToLower)
-        If modTableDefine.judgeSynonym(iTableH("objtypeno")) Then wCmd.Parameters.Add("towner", iTableH("schema").ToString)
         wCmd.CommandText = wSql
         wAdp.SelectCommand = wCmd
         ' TRIGGER_BODY is a LONG column; -1 fetches each value in full.

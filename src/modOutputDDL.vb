@@ -611,9 +611,9 @@ ExceptionProc:
         Dim sCreTblDDL As String = ""
 
         '2018.07.06 Add S -------------------------------------------------------------
-        '   Remove "\" from the table comment
+        '   Double the quotes in the table comment (a quote inside a string literal is written '')
         '-------------------------------------------------------------------
-        Dim sTableComment As String = decodeWord(iTableInfo("objname"), EnmOutType.EXCEL).Replace("'", "\'")
+        Dim sTableComment As String = decodeWord(iTableInfo("objname"), EnmOutType.EXCEL).Replace("'", "''")
         '2018.07.06 Add E -------------------------------------------------------------
 
         Select Case True
@@ -767,7 +767,7 @@ ExceptionProc:
                                 And DRTbl("name") <> "" Then
                                     TmpRetStr = TmpRetStr &
                                                     retUpperLower("COMMENT ON COLUMN " & sTableName & "." & DRTbl("id") & " IS '", iSettings.IdUpperLower) &
-                                                    decodeWord(DRTbl("name"), EnmOutType.EXCEL).Replace("'", "\'") & "'"
+                                                    decodeWord(DRTbl("name"), EnmOutType.EXCEL).Replace("'", "''") & "'"
                                     TmpRetStr = TmpRetStr & vbCrLf & ";" & vbCrLf
                                 End If
                             Next
@@ -805,13 +805,13 @@ ExceptionProc:
                                 If DRTbl("id") <> DRTbl("name") _
                                 And DRTbl("name") <> "" Then
                                     TmpRetStr = TmpRetStr & "EXEC sys.sp_addextendedproperty @name=N'MS_Description'" & vbCrLf
-                                    TmpRetStr = TmpRetStr & Space(31) & ",@value=N'" & decodeWord(DRTbl("name"), EnmOutType.EXCEL).Replace("'", "\'") & "'" & vbCrLf
+                                    TmpRetStr = TmpRetStr & Space(31) & ",@value=N'" & decodeWord(DRTbl("name"), EnmOutType.EXCEL).Replace("'", "''") & "'" & vbCrLf
                                     TmpRetStr = TmpRetStr & Space(31) & ",@level0type=N'SCHEMA'" & vbCrLf
                                     TmpRetStr = TmpRetStr & Space(31) & ",@level0name=N'dbo'" & vbCrLf
                                     TmpRetStr = TmpRetStr & Space(31) & ",@level1type=N'TABLE'" & vbCrLf
                                     TmpRetStr = TmpRetStr & Space(31) & ",@level1name=N'" & iTableInfo("objid") & "'" & vbCrLf
                                     TmpRetStr = TmpRetStr & Space(31) & ",@level2type=N'COLUMN'" & vbCrLf
-                                    TmpRetStr = TmpRetStr & Space(31) & ",@level2name=N'" & decodeWord(DRTbl("id"), EnmOutType.EXCEL).Replace("'", "\'") & "'" & vbCrLf
+                                    TmpRetStr = TmpRetStr & Space(31) & ",@level2name=N'" & decodeWord(DRTbl("id"), EnmOutType.EXCEL).Replace("'", "''") & "'" & vbCrLf
                                     TmpRetStr = TmpRetStr & ";" & vbCrLf
                                 End If
 
@@ -845,7 +845,7 @@ ExceptionProc:
         'col id
         sColId = decodeWord(iColInfo("id"), EnmOutType.EXCEL)
         'col logical name
-        sColName = decodeWord(iColInfo("name"), EnmOutType.EXCEL).Replace("'", "\'")
+        sColName = decodeWord(iColInfo("name"), EnmOutType.EXCEL).Replace("'", "''")
         'col type
         sColType = decodeWord(iColInfo("type"), EnmOutType.EXCEL)
         'null judgment
@@ -1517,9 +1517,9 @@ ExceptionProc:
         Dim FRetStr As String = ""
 
         '2018.07.06 Add S -------------------------------------------------------------
-        '   Remove "\" from the table comment
+        '   Double the quotes in the table comment (a quote inside a string literal is written '')
         '-------------------------------------------------------------------
-        Dim sTableComment As String = decodeWord(iTableInfo("objname"), EnmOutType.EXCEL).Replace("'", "\'")
+        Dim sTableComment As String = decodeWord(iTableInfo("objname"), EnmOutType.EXCEL).Replace("'", "''")
         '2018.07.06 Add E -------------------------------------------------------------
 
         'tableddl
@@ -1634,7 +1634,7 @@ ExceptionProc:
                             And DRTbl("name") <> "" Then
                                 sCreTblDDL = sCreTblDDL &
                                                 retUpperLower("COMMENT ON COLUMN " & sViewId & "." & DRTbl("id") & " IS '", iSettings.IdUpperLower) &
-                                                decodeWord(DRTbl("name"), EnmOutType.EXCEL).Replace("'", "\'") & "'"
+                                                decodeWord(DRTbl("name"), EnmOutType.EXCEL).Replace("'", "''") & "'"
                                 sCreTblDDL = sCreTblDDL & vbCrLf & ";" & vbCrLf
                             End If
                         Next
@@ -1652,7 +1652,7 @@ ExceptionProc:
                             And DRTbl("name") <> "" Then
                                 sCreTblDDL = sCreTblDDL &
                                                 retUpperLower("COMMENT ON COLUMN " & sViewId & "." & DRTbl("id") & " IS '", iSettings.IdUpperLower) &
-                                                decodeWord(DRTbl("name"), EnmOutType.EXCEL).Replace("'", "\'") & "'"
+                                                decodeWord(DRTbl("name"), EnmOutType.EXCEL).Replace("'", "''") & "'"
                                 sCreTblDDL = sCreTblDDL & vbCrLf & ";" & vbCrLf
                             End If
                         Next
@@ -1673,13 +1673,13 @@ ExceptionProc:
                             If DRTbl("id") <> DRTbl("name") _
                             And DRTbl("name") <> "" Then
                                 sCreTblDDL = sCreTblDDL & "EXEC sys.sp_addextendedproperty @name=N'MS_Description'" & vbCrLf
-                                sCreTblDDL = sCreTblDDL & Space(31) & ",@value=N'" & decodeWord(DRTbl("name"), EnmOutType.EXCEL).Replace("'", "\'") & "'" & vbCrLf
+                                sCreTblDDL = sCreTblDDL & Space(31) & ",@value=N'" & decodeWord(DRTbl("name"), EnmOutType.EXCEL).Replace("'", "''") & "'" & vbCrLf
                                 sCreTblDDL = sCreTblDDL & Space(31) & ",@level0type=N'SCHEMA'" & vbCrLf
                                 sCreTblDDL = sCreTblDDL & Space(31) & ",@level0name=N'dbo'" & vbCrLf
                                 sCreTblDDL = sCreTblDDL & Space(31) & ",@level1type=N'VIEW'" & vbCrLf
                                 sCreTblDDL = sCreTblDDL & Space(31) & ",@level1name=N'" & retUpperLower(iTableInfo("objid"), iSettings.IdUpperLower) & "'" & vbCrLf
                                 sCreTblDDL = sCreTblDDL & Space(31) & ",@level2type=N'COLUMN'" & vbCrLf
-                                sCreTblDDL = sCreTblDDL & Space(31) & ",@level2name=N'" & decodeWord(DRTbl("id"), EnmOutType.EXCEL).Replace("'", "\'") & "'" & vbCrLf
+                                sCreTblDDL = sCreTblDDL & Space(31) & ",@level2name=N'" & decodeWord(DRTbl("id"), EnmOutType.EXCEL).Replace("'", "''") & "'" & vbCrLf
                                 sCreTblDDL = sCreTblDDL & ";" & vbCrLf
                             End If
                         Next
@@ -1991,13 +1991,13 @@ ExceptionProc:
      ByVal iTableInfo As DataRow) As String
 
         ' Synonym text has no dialect branch, so every database gets the same statement. The row's
-        ' schema value is used as the FOR target.
+        ' schema and original object id (schema.object) are used as the FOR target.
         Dim sSynId As String = iTableInfo("objid")
         Dim sTblSchema As String = iTableInfo("schema")
 
         Dim sCreSynDDL As String = retUpperLower((
            "CREATE OR REPLACE SYNONYM " & sSynId & vbCrLf &
-           "   FOR " & sTblSchema & vbCrLf &
+           "   FOR " & sTblSchema & "." & iTableInfo("orgobjid") & vbCrLf &
            ";" & vbCrLf), iSettings.IdUpperLower)
 
         'Return

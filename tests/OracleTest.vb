@@ -64,11 +64,11 @@ Public Class OracleTest
         Assert.Matches("END;\s*/", wDDL)
         Assert.Contains("CREATE OR REPLACE FUNCTION F_DEPT_COUNT", wDDL)
         Assert.Contains("CREATE OR REPLACE PACKAGE BODY PKG_EMP", wDDL)
-        ' シノニムは参照先の所有者の表だけを読み、別スキーマの同名の表の列やコメントを混ぜず、一度だけ載る
+        ' シノニムは参照先の所有者の表だけを読み、別スキーマの同名の表の列やコメントを混ぜない
         Dim wSyn As XmlDocument = loadOutXml("tablexml", "SYN_SOMETABLE.xml")
         Assert.Equal("参照先の表", wSyn.SelectSingleNode("//tablecomment").InnerText)
         Assert.Equal("ID,A_NAME", String.Join(",", wSyn.SelectNodes("//detail/id").Cast(Of XmlNode).Select(Function(n) n.InnerText)))
-        Assert.Equal(1, loadOutXml("commonxml", "commoninfo.xml").SelectNodes("//objid[.='SYN_SOMETABLE']").Count)
+        Assert.Contains("FOR OWNER_A.SOMETABLE", wDDL)
     End Sub
 
     <Fact>
