@@ -745,7 +745,7 @@ catch_exception:
                         For Each vCodelist In vCollist.Values
                             vXmlColDefDetail = vXmlDoc.CreateElement("coldef_detail")
                             vXmlColDefDetailId = vXmlDoc.CreateElement("coldef_detail_id")
-                            vXmlColDefDetailId.InnerXml = vCodelist.Value
+                            vXmlColDefDetailId.InnerXml = WebUtility.HtmlEncode(vCodelist.Value)
                             vXmlColDefDetailName = vXmlDoc.CreateElement("coldef_detail_name")
                             vXmlColDefDetailName.InnerXml = WebUtility.HtmlEncode(vCodelist.ValueName)
                             vXmlColDefDetail.AppendChild(vXmlColDefDetailId)

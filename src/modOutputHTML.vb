@@ -95,17 +95,17 @@ Module modOutputHTML
 
         '出力フォルダ内の既存ファイルを削除
         Call writeLog(iLogPath, "html delete")
-        If dirFileAllDelete(pCurrentPath & ".\..\output\wwwdir\dbdef\entity\", iLogPath) = False Then Exit Function
-        If dirFileAllDelete(pCurrentPath & ".\..\output\wwwdir\dbdef\entity_idx\", iLogPath) = False Then Exit Function
-        If dirFileAllDelete(pCurrentPath & ".\..\output\wwwdir\dbdef\entity_view\", iLogPath) = False Then Exit Function
-        If dirFileAllDelete(pCurrentPath & ".\..\output\wwwdir\dbdef\entity_fk\", iLogPath) = False Then Exit Function
-        If dirFileAllDelete(pCurrentPath & ".\..\output\wwwdir\dbdef\entity_trig\", iLogPath) = False Then Exit Function
-        If dirFileAllDelete(pCurrentPath & ".\..\output\wwwdir\dbdef\db_src\", iLogPath) = False Then Exit Function
-        If dirFileAllDelete(pCurrentPath & ".\..\output\wwwdir\dbdef\other\", iLogPath) = False Then Exit Function
+        If dirFileAllDelete(pCurrentPath & ".\..\output\wwwdir\dbdef\entity\", iLogPath) = False Then creDatabaseInfoHTML = False : Exit Function
+        If dirFileAllDelete(pCurrentPath & ".\..\output\wwwdir\dbdef\entity_idx\", iLogPath) = False Then creDatabaseInfoHTML = False : Exit Function
+        If dirFileAllDelete(pCurrentPath & ".\..\output\wwwdir\dbdef\entity_view\", iLogPath) = False Then creDatabaseInfoHTML = False : Exit Function
+        If dirFileAllDelete(pCurrentPath & ".\..\output\wwwdir\dbdef\entity_fk\", iLogPath) = False Then creDatabaseInfoHTML = False : Exit Function
+        If dirFileAllDelete(pCurrentPath & ".\..\output\wwwdir\dbdef\entity_trig\", iLogPath) = False Then creDatabaseInfoHTML = False : Exit Function
+        If dirFileAllDelete(pCurrentPath & ".\..\output\wwwdir\dbdef\db_src\", iLogPath) = False Then creDatabaseInfoHTML = False : Exit Function
+        If dirFileAllDelete(pCurrentPath & ".\..\output\wwwdir\dbdef\other\", iLogPath) = False Then creDatabaseInfoHTML = False : Exit Function
         ' Old logo files must be gone before the File.Copy further down. That copy uses the same
         ' relative folder and does not overwrite, so it would fail on an existing file.
-        If dirFileRegexDelete(".\..\output\wwwdir\dbdef\images\", "logo.*", iLogPath) = False Then Exit Function
-        If dirFileAllDelete(pCurrentPath & ".\..\output\TestXML\", iLogPath) = False Then Exit Function
+        If dirFileRegexDelete(".\..\output\wwwdir\dbdef\images\", "logo.*", iLogPath) = False Then creDatabaseInfoHTML = False : Exit Function
+        If dirFileAllDelete(pCurrentPath & ".\..\output\TestXML\", iLogPath) = False Then creDatabaseInfoHTML = False : Exit Function
 
         If getProcStatus() = "0" Then Throw New Exception(C_PROCESS_STOP_MSG)
 
@@ -117,7 +117,7 @@ Module modOutputHTML
         If iSettings.HtmlPageTitle = "" Then
             Call writeLog(wRegTag, "document.title = 'Database Define " & C_VERSION & "';", False)
         Else
-            Call writeLog(wRegTag, "document.title = '" & iSettings.HtmlPageTitle & "';", False)
+            Call writeLog(wRegTag, "document.title = '" & iSettings.HtmlPageTitle.Replace("\", "\\").Replace("'", "\'") & "';", False)
         End If
 
         wOutFilePath = pCurrentPath & ".\..\output\wwwdir\dbdef\js\data.js"
@@ -900,11 +900,12 @@ Err:
         For Each wTableRec In iTableList.Rows
             ' Besides brackets, whitespace, "." and ",", the borders include "<" and ">". The text
             ' may already carry the span tags from addTagForReservedWord, so a name right after a
-            ' tag still links.
-            wReg = "[\(\)\<\>\s\.\,]" & wTableRec("objid").ToUpper & "[\(\)\<\>\s\;\%]"
+            ' tag still links. A name at the very start of the text has no border before it.
+            wReg = "(^|[\(\)\<\>\s\.\,])" & wTableRec("objid").ToUpper & "[\(\)\<\>\s\;\%]"
             wMatches = Regex.Matches(wTargetStr, wReg)
             For Each wMatch As Match In wMatches
-                wIndex = wMatch.Index
+                ' 先頭（"^"）での一致は -1 とし、先頭の区切り文字での一致（0）と区別する
+                wIndex = wMatch.Index - If(wMatch.Groups(1).Length = 0, 1, 0)
                 wFound = False
                 For wi = 0 To UBound(wIndexRec, 1)
                     ' The key includes objid. Rows that share an id, for example the same name in
@@ -938,7 +939,7 @@ Err:
 
         Dim wOutSQL As String = iSQL
         For wIndexRecIdx = 0 To UBound(wIndexRec, 1)
-            If CInt(wIndexRec(wIndexRecIdx)(0)) = 0 Then
+            If CInt(wIndexRec(wIndexRecIdx)(0)) = -1 Then
                 wFromStr = ""
                 wHitStr = Mid(wOutSQL, 1, wIndexRec(wIndexRecIdx)(1).Length)
             Else
