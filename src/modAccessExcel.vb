@@ -162,9 +162,9 @@ Module modAccessExcel
                     SameIdCnt = 0
                     ' Compares the current row only against rows already added to newTable. Each
                     ' matching pair is reported once, from the later row, with the earlier row as
-                    ' CellPosition.
+                    ' CellPosition. A blank ID or name is not compared.
                     For Each dtRow In newTable.Rows
-                        If dtRow.Item("id") = Trim(sCellValues(sBgl, 3)) Then
+                        If dtRow.Item("id") = Trim(sCellValues(sBgl, 3)) And Trim(sCellValues(sBgl, 3)) <> "" Then
                             WarnRcd.WarnCd = enmImpWarnCode.DuplicateCol
                             WarnRcd.SheetName = sSheetName
                             WarnRcd.Memo = CStr(dtRow.Item("id"))
@@ -183,7 +183,7 @@ Module modAccessExcel
                             WarnRcdList(WarnRcdCnt) = WarnRcd
                             WarnRcdCnt += 1
                         End If
-                        If dtRow.Item("name") = Trim(sCellValues(sBgl, 2)) Then
+                        If dtRow.Item("name") = Trim(sCellValues(sBgl, 2)) And Trim(sCellValues(sBgl, 2)) <> "" Then
                             WarnRcd.WarnCd = enmImpWarnCode.SameColName
                             WarnRcd.SheetName = sSheetName
                             WarnRcd.Memo = CStr(dtRow.Item("name"))
@@ -561,9 +561,9 @@ Module modAccessExcel
                                 If mFindRange Is Nothing Then
                                     mFindRange = .Cells.Find("トリガー情報")
                                     If mFindRange Is Nothing Then
-                                        ' 1048576 is the last row of an .xlsx worksheet, used when
-                                        ' none of the headings is present.
-                                        sFindRow = "1048576"
+                                        ' The sheet's last row is used when none of the headings is
+                                        ' present.
+                                        sFindRow = .Rows.Count
                                     Else
                                         sFindRow = mFindRange.row
                                     End If
@@ -583,7 +583,7 @@ Module modAccessExcel
                     sFindRow = mFindRange.row
                 End If
             Else
-                sFindRow = "1048576"
+                sFindRow = .Rows.Count
             End If
 
             ' End(xlUp) from the stop row finds the last filled cell above it in each column. The
@@ -940,7 +940,7 @@ L_ERR:
         Dim sExcludeSheetNames As String = ""
 
         ' The main Excel definition takes precedence over the additional one. When neither is in
-        ' use, the answer is True without opening Excel.
+        ' use, the answer is True without opening a workbook, and Excel is quit.
         If iSettings.Dbtype = EnmDB.EXCEL Or iSettings.AddExcelDefineSw = True Then
             If iSettings.Dbtype = EnmDB.EXCEL Then
                 sExcelDefinePath = iSettings.ExcelDefinePath
@@ -961,6 +961,8 @@ L_ERR:
             End If
         Else
             excelDefineJudge = True
+            ImpExcel.Quit()
+            releaseExcelObject(ImpExcel)
             Exit Function
         End If
 
@@ -1230,6 +1232,7 @@ L_ERR:
     ''' <returns>データタイプごとのCollection</returns>
     ''' <remarks></remarks>
     Public Function getSubInfoExcel(iSubInfoExcelPath As String) As Collection
+        On Error GoTo L_ERR
 
         Dim ImpExcel As Excel.Application = New Excel.Application
         Dim Books As Excel.Workbooks
@@ -1248,8 +1251,8 @@ L_ERR:
         ' Each row of CsvArray holds a sheet name in column 0 and a column count in column 1.
         ' UBound of the 2-D array gives the last row index.
         For iCnt = 0 To UBound(clsSubInfo.CsvArray)
-            ' Looked up by name. A name not in the workbook raises an error that this function
-            ' does not handle.
+            ' Looked up by name. A name not in the workbook raises an error, which goes on to the
+            ' caller after the workbook is closed and Excel is quit.
             sSheet = Book.Worksheets(clsSubInfo.CsvArray(iCnt, 0))
             sData = Nothing
             ' The result is keyed by sheet name. Each value is a String()() of that sheet's data
@@ -1279,6 +1282,14 @@ L_ERR:
         GC.Collect()
 
         getSubInfoExcel = sSheetData
+        Exit Function
+
+L_ERR:          'エラー処理（ブックを閉じ、Excel を終了してから呼び出し元へエラーを返す）
+        Dim wErr As Exception = Err.GetException()
+        If Not Book Is Nothing Then Book.Close(False)
+        ImpExcel.Quit()
+        releaseExcelObject(ImpExcel)
+        Throw wErr
     End Function
 
     ''' <summary>
@@ -1431,7 +1442,7 @@ L_ERR:
 
 
 L_ERR:          'エラー処理
-        WorkBook.Close(False)
+        If Not WorkBook Is Nothing Then WorkBook.Close(False)
         releaseExcelObject(sSheet)
         releaseExcelObject(BookWorksheets)
         releaseExcelObject(WorkBook)
@@ -1576,6 +1587,7 @@ L_ERR:          'エラー処理
         Dim sf_name As String = modTableDefine.getExcelSubFileName(True, False, False, True)  'ファイル取得
         Dim rowCnt As Long = 0        ' データ行
         Dim r As Long                 'データ行数
+        Dim sSheetName As String = "table.csv"   '処理中のシート名（エラー情報用）
 
         'Excel関連宣言
         Dim ImpExcel As New Excel.Application
@@ -1630,7 +1642,8 @@ L_ERR:          'エラー処理
         Next
 
         '------------------------- table-col.csv --------------------------
-        BookWorksheet = BookWorksheets("table-col.csv")
+        sSheetName = "table-col.csv"
+        BookWorksheet = BookWorksheets(sSheetName)
         ' The column count of 4 scans columns B to F.
         rowCnt = getSheetMaxRow(BookWorksheet, 2, 4)       'データ範囲の最終行取得
 
@@ -1658,7 +1671,8 @@ L_ERR:          'エラー処理
         Next
 
         '------------------------- trigger.csv --------------------------
-        BookWorksheet = BookWorksheets("trigger.csv")
+        sSheetName = "trigger.csv"
+        BookWorksheet = BookWorksheets(sSheetName)
         rowCnt = getSheetMaxRow(BookWorksheet, 2, 4)       'データ範囲の最終行取得
 
         If rowCnt >= 3 Then
@@ -1685,7 +1699,8 @@ L_ERR:          'エラー処理
         Next
 
         '------------------------- func_proc.csv --------------------------
-        BookWorksheet = BookWorksheets("func_proc.csv")
+        sSheetName = "func_proc.csv"
+        BookWorksheet = BookWorksheets(sSheetName)
         rowCnt = getSheetMaxRow(BookWorksheet, 2, 4)       'データ範囲の最終行取得
 
         If rowCnt >= 3 Then
@@ -1754,7 +1769,7 @@ L_ERR:          'エラー処理
         ' has UBound -1, so the first error goes to index 0.
         sErrCnt = UBound(oSubInfoErr) + 1
         ReDim Preserve oSubInfoErr(sErrCnt)
-        oSubInfoErr(sErrCnt).CsvType = "table.csv"
+        oSubInfoErr(sErrCnt).CsvType = sSheetName
         oSubInfoErr(sErrCnt).ColLine = 0
         ' Holds whichever row count was current at the failure: either the last data row found or
         ' the row being written.

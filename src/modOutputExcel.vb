@@ -70,13 +70,13 @@ Module modOutputExcel
         Dim wCommonDefineBk As String = ""
 
         If loadFileXML(EnmDBObjectType.Common, "commoninfo", iLogPath, wCommonDefineBk) = False Then
-            Exit Function
+            GoTo Catch_Exception
         End If
 
         Dim wCommonDefine = New typCommonInfo(iSettings)
 
         If getCommonXML(wCommonDefineBk, iLogPath, wCommonDefine) = False Then
-            Exit Function
+            GoTo Catch_Exception
         End If
 
         Dim InitTableList As DataTable = getInitTableList()
@@ -90,7 +90,7 @@ Module modOutputExcel
         If TargetTableList.Rows.Count = 0 Then
             Call writeLog(iLogPath, wLogTitle & " : 対象テーブルがありません", True)
             Call writeLog(iLogPath, wLogTitle & " ----- end -----", True)
-            Exit Function
+            GoTo Catch_Exception
         End If
 
         objworkbooks = objappexcel.Workbooks
@@ -201,13 +201,13 @@ Module modOutputExcel
                             wSheetNum = wSheetNum + 1
 
                             releaseExcelObject(objwksheet)
-
-                            objbookoutput.Close(False)
-                            releaseExcelObject(objbookoutput)
-                            releaseExcelObject(objwksheets)
                         End If
                     End If
                 End If
+
+                objbookoutput.Close(False)
+                releaseExcelObject(objbookoutput)
+                releaseExcelObject(objwksheets)
             End If
         Next
 
@@ -250,7 +250,8 @@ Module modOutputExcel
         Return True
 
 ' Both books are closed without saving. The template copy is removed, Excel is quit and False is
-' returned.
+' returned. The early exits above (no common XML, no target tables) also end here, without an
+' exception line in the log.
 Catch_Exception:
 
         If Not objworkbook Is Nothing Then
@@ -280,7 +281,7 @@ Catch_Exception:
         GC.WaitForPendingFinalizers()
         GC.Collect()
 
-        Call writeLog(iLogPath, wLogTitle & " exception : " & Err.Number & " : " & Err.Description, True)
+        If Err.Number <> 0 Then Call writeLog(iLogPath, wLogTitle & " exception : " & Err.Number & " : " & Err.Description, True)
 
         Return wResultBool
     End Function

@@ -214,22 +214,27 @@ Module modTableDefine
             If Not File.Exists(iBasePath & ".\..\output\wwwdir\dbdef\images\checked.png") Then
                 Dim pictureChecked As New Bitmap(My.Resources.checked)
                 pictureChecked.Save((iBasePath & ".\..\output\wwwdir\dbdef\images\checked.png").Replace("\", Path.DirectorySeparatorChar))
+                pictureChecked.Dispose()
             End If
             If Not File.Exists(iBasePath & ".\..\output\wwwdir\dbdef\images\notchecked.png") Then
                 Dim pictureNotchecked As New Bitmap(My.Resources.notchecked)
                 pictureNotchecked.Save((iBasePath & ".\..\output\wwwdir\dbdef\images\notchecked.png").Replace("\", Path.DirectorySeparatorChar))
+                pictureNotchecked.Dispose()
             End If
             If Not File.Exists(iBasePath & ".\..\output\wwwdir\dbdef\images\arrows.png") Then
                 Dim pictureArrows As New Bitmap(My.Resources.arrows)
                 pictureArrows.Save((iBasePath & ".\..\output\wwwdir\dbdef\images\arrows.png").Replace("\", Path.DirectorySeparatorChar))
+                pictureArrows.Dispose()
             End If
             If Not File.Exists(iBasePath & ".\..\output\wwwdir\dbdef\images\arrow1.png") Then
                 Dim pictureArrows1 As New Bitmap(My.Resources.arrow1)
                 pictureArrows1.Save((iBasePath & ".\..\output\wwwdir\dbdef\images\arrow1.png").Replace("\", Path.DirectorySeparatorChar))
+                pictureArrows1.Dispose()
             End If
             If Not File.Exists(iBasePath & ".\..\output\wwwdir\dbdef\images\arrow2.png") Then
                 Dim pictureArrows2 As New Bitmap(My.Resources.arrow2)
                 pictureArrows2.Save((iBasePath & ".\..\output\wwwdir\dbdef\images\arrow2.png").Replace("\", Path.DirectorySeparatorChar))
+                pictureArrows2.Dispose()
             End If
             If Not File.Exists(iBasePath & ".\..\output\wwwdir\dbdef\images\favicon.ico") Then
                 Dim FavIcon As Icon = My.Resources.favicon
@@ -432,6 +437,8 @@ Module modTableDefine
                     sTmpData = sSortData(i)
                     sSortData(i) = sSortData(j)
                     sSortData(j) = sTmpData
+                    '入れ替えた行のキーで以降を比較する
+                    sSortString = sSortString2
 
                 End If
             Next
@@ -1122,13 +1129,15 @@ Exit Function
 
 Exception:
 
+    '書き込み中のファイルを閉じ、失敗したファイル名で記録する
+    If swWriter IsNot Nothing Then swWriter.Dispose()
     lErrCountSubInfo = UBound(oSubInfoErr, 1) + 1
     ReDim Preserve oSubInfoErr(lErrCountSubInfo)
 
-    oSubInfoErr(lErrCountSubInfo).CsvType = "table.csv"
+    oSubInfoErr(lErrCountSubInfo).CsvType = Path.GetFileName(strWriteFile)
     oSubInfoErr(lErrCountSubInfo).ColLine = 0
     oSubInfoErr(lErrCountSubInfo).RowLine = 0
-    oSubInfoErr(lErrCountSubInfo).Message = "SubInfo table.csv Update Exception : " & Err.Number & " : " & Err.Description
+    oSubInfoErr(lErrCountSubInfo).Message = "SubInfo " & Path.GetFileName(strWriteFile) & " Update Exception : " & Err.Number & " : " & Err.Description
 
 End Function
 

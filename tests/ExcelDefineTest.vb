@@ -115,8 +115,8 @@ Public Class ExcelDefineTest
     <Fact>
     Public Sub Execute_ExcelDefineWithChecks_ReportsMissingIdAndDuplicate()
         Dim wBookPath As String = writeDefineBook("dd_excel_define_check.xlsx", EnmInExcel.A4H,
-            defSheet("T_BAD", "不正", {"コード", "code", "INT", "Yes", "1"}, {"名称", "", "VARCHAR(10)", "", ""}, {"コード2", "code", "INT", "", ""}),
-            defSheet("T_OTHER", "別", {"コード", "code", "VARCHAR(10)", "Yes", "1"}))
+            defSheet("T_BAD", "不正", {"コード", "code", "INT", "Yes", "1"}, {"名称", "", "VARCHAR(10)", "", ""}, {"コード2", "code", "INT", "", ""}, {"名称2", "", "VARCHAR(10)", "", ""}),
+            defSheet("T_OTHER", "別", {"コード", "code", "VARCHAR(10)", "Yes", "1"}, {"", "memo1", "TEXT", "", ""}, {"", "memo2", "TEXT", "", ""}))
 
         Dim wMsg As String = runGenerate(Sub(ByRef s As TypSettings)
                                              s.Dbtype = EnmDB.Excel
@@ -132,6 +132,9 @@ Public Class ExcelDefineTest
         Assert.Contains("必須 : T_BAD_sheet!C8", wLog)
         Assert.Contains("同一Idカラム : T_BAD_sheet!C7", wLog)
         Assert.Contains("同一Id.データタイプ違い", wLog)
+        ' 空の ID 同士・空の名前同士は重複としない
+        Assert.DoesNotContain("同一Idカラム : T_BAD_sheet!C8", wLog)
+        Assert.DoesNotContain("同一名カラム", wLog)
         Assert.Contains("code", loadOutXml("tablexml", "T_BAD.xml").OuterXml)
     End Sub
 
