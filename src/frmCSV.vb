@@ -228,16 +228,17 @@ catchEx:
         Exit Sub
 catchEx:
         ' Any of these may still be Nothing when the error came before it was assigned, so each
-        ' release is guarded.
+        ' release is guarded. A book still held is closed unsaved, and alerts are off for Quit.
         If xlSheet IsNot Nothing Then releaseExcelObject(xlSheet)
         If xlSheets IsNot Nothing Then releaseExcelObject(xlSheets)
-        If xlBook IsNot Nothing Then releaseExcelObject(xlBook)
+        If xlBook IsNot Nothing Then xlBook.Close(False) : releaseExcelObject(xlBook)
         If xlBooks IsNot Nothing Then releaseExcelObject(xlBooks)
 
         GC.Collect()
         GC.WaitForPendingFinalizers()
         GC.Collect()
         If xlApp IsNot Nothing Then
+            xlApp.DisplayAlerts = False
             xlApp.Quit()
             releaseExcelObject(xlApp)
         End If

@@ -377,7 +377,11 @@ Partial Public Class frmSettings
         txtSchema.BackColor = System.Drawing.SystemColors.Window
         txtUserID.BackColor = System.Drawing.SystemColors.Window
         txtPassword.BackColor = System.Drawing.SystemColors.Window
-        txtERPath.BackColor = System.Drawing.SystemColors.Window
+        txtSQLitePath.BackColor = System.Drawing.SystemColors.Window
+        txtExcelPath.BackColor = System.Drawing.SystemColors.Window
+        cmbExcelDB.BackColor = System.Drawing.SystemColors.Window
+        txtLogoPath.BackColor = System.Drawing.SystemColors.Window
+        cmbLogoModeLvl.BackColor = System.Drawing.SystemColors.Window
         cmbAddExcelClass.BackColor = System.Drawing.SystemColors.Window
         txtAddExcelPath.BackColor = System.Drawing.SystemColors.Window
         txtExclusionTables.BackColor = System.Drawing.SystemColors.Window

@@ -532,6 +532,10 @@ Partial Public Class frmSettings
         '文字列を書く
         e.Graphics.DrawString(Me.tabSettings.TabPages(e.Index).Text, font, fillColor, rctxt, sf)
 
+        sislectColor.Dispose()
+        fillColor.Dispose()
+        font.Dispose()
+        sf.Dispose()
     End Sub
 
     '******************************************************************************
@@ -675,6 +679,7 @@ Partial Public Class frmSettings
 
 
     Private Sub txtLogoPath_LostFocus(sender As Object, e As EventArgs) Handles txtLogoPath.LostFocus
+        Dim wOldImage As Image = pbxLogo.Image
         If IO.File.Exists(txtLogoPath.Text) Then
             ' Image.FromFile keeps the file open while the image is in use and throws for files
             ' GDI+ cannot decode.
@@ -682,6 +687,8 @@ Partial Public Class frmSettings
         Else
             pbxLogo.Image = Nothing
         End If
+        '置き換えた前の画像を解放し、そのファイルのロックを外す
+        If wOldImage IsNot Nothing Then wOldImage.Dispose()
     End Sub
 
     Private Sub btnLogoFileSel_Click(sender As Object, e As EventArgs) Handles btnLogoFileSel.Click

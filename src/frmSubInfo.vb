@@ -36,8 +36,8 @@ LoadErr:
 
     ''' <summary>
     ''' Runs when focus leaves a row. A row whose trimmed ID is blank, such as one added by
-    ''' btnTableAdd and never filled in, is removed, and the add and delete buttons disabled during
-    ''' the add are enabled again.
+    ''' btnTableAdd and never filled in, is removed after the grid has finished leaving it, and the
+    ''' add and delete buttons disabled during the add are enabled again.
     ''' </summary>
     Private Sub dgTable_RowLeave(sender As Object, e As DataGridViewCellEventArgs) Handles dgTable.RowLeave
         Dim tab As DataTable = dgTable.DataSource
@@ -48,13 +48,13 @@ LoadErr:
 
         'IDが空の行の場合
         If Not row.Cells("tableid").Value Is Nothing AndAlso row.Cells("tableid").Value.trim = "" Then
-            '追加したデータを削除し
-            tab.Rows.RemoveAt(currentRow)
-
-            '追加削除ボタンを有効にする
-            btnTableAdd.Enabled = True
-            btnTableDel.Enabled = True
+            '追加したデータを削除し（行移動の処理中は削除できないため、移動後に削除する）
+            Me.BeginInvoke(Sub() tab.Rows.RemoveAt(currentRow))
         End If
+
+        '追加削除ボタンを有効にする
+        btnTableAdd.Enabled = True
+        btnTableDel.Enabled = True
     End Sub
 
     ''' <summary>
@@ -101,6 +101,7 @@ LoadErr:
 
     Private Sub btnTableDel_Click(sender As Object, e As EventArgs) Handles btnTableDel.Click
         ' MultiSelect is off and selection is by full row, so SelectedRows holds at most one row.
+        If dgTable.SelectedRows.Count = 0 Then Exit Sub
         CType(dgTable.DataSource, DataTable).Rows.RemoveAt(dgTable.SelectedRows(0).Index)
     End Sub
 
@@ -147,6 +148,11 @@ Err:
         'タブの描画
         e.Graphics.FillRectangle(backBrush, e.Bounds)
         e.Graphics.DrawString(Me.tabSubInfo.TabPages(e.Index).Text, selfont, textBrush, rect, sf)
+
+        backBrush.Dispose()
+        textBrush.Dispose()
+        selfont.Dispose()
+        sf.Dispose()
     End Sub
 
 End Class

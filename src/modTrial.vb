@@ -56,14 +56,17 @@ Module modTrial
         Return True
 
 Err_Trap:
-        ' Only the references assigned before the failure are released.
+        ' Only the references assigned before the failure are released. The workbook is closed
+        ' unsaved and Excel is quit first, so no hidden Excel process is left.
         If wbs IsNot Nothing Then
             Runtime.InteropServices.Marshal.FinalReleaseComObject(wbs)
         End If
         If wbXL IsNot Nothing Then
+            wbXL.Close(False)
             Runtime.InteropServices.Marshal.FinalReleaseComObject(wbXL)
         End If
         If appXL IsNot Nothing Then
+            appXL.Quit()
             Runtime.InteropServices.Marshal.FinalReleaseComObject(appXL)
         End If
 
@@ -152,6 +155,15 @@ Err_Trap:
         Return True
 
 Err_Trap:
+        ' ブックを保存せずに閉じ、Excel を終了してから解放する
+        If wbXL IsNot Nothing Then
+            wbXL.Close(False)
+            System.Runtime.InteropServices.Marshal.FinalReleaseComObject(wbXL)
+        End If
+        If appXL IsNot Nothing Then
+            appXL.Quit()
+            System.Runtime.InteropServices.Marshal.FinalReleaseComObject(appXL)
+        End If
         MsgBox("ERROR : " & Err.Number.ToString & ", " & Err.Description)
         Return False
     End Function
