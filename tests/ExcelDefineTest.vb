@@ -116,7 +116,7 @@ Public Class ExcelDefineTest
     Public Sub Execute_ExcelDefineWithChecks_ReportsMissingIdAndDuplicate()
         Dim wBookPath As String = writeDefineBook("dd_excel_define_check.xlsx", EnmInExcel.A4H,
             defSheet("T_BAD", "不正", {"コード", "code", "INT", "Yes", "1"}, {"名称", "", "VARCHAR(10)", "", ""}, {"コード2", "code", "INT", "", ""}, {"名称2", "", "VARCHAR(10)", "", ""}),
-            defSheet("T_OTHER", "別", {"コード", "code", "VARCHAR(10)", "Yes", "1"}, {"", "memo1", "TEXT", "", ""}, {"", "memo2", "TEXT", "", ""}))
+            defSheet("T_OTHER", "別", {"コード", "code", "VARCHAR(10)", "Yes", "1"}, {"", "b_memo1", "TEXT", "", ""}, {"", "b_memo2", "TEXT", "", ""}))
 
         Dim wMsg As String = runGenerate(Sub(ByRef s As TypSettings)
                                              s.Dbtype = EnmDB.Excel
