@@ -67,12 +67,12 @@ Module modAccessA5ER
         Dim indexOnId As Long = 0
         Dim chrBuf As Object
         Dim rowDt As DataRow
-        Dim unitWork(0) As typA5ERUnitInfo
+        Dim unitWork(-1) As typA5ERUnitInfo
         Dim unitWorkCnt As Long = 0
         Dim unitInfo As New typA5ERUnitInfo
         Dim indexInfo As New typA5ERIndexInfo
         Dim fkInfo As New typA5ERForeignKeyInfo
-        Dim fkWork(0) As typA5ERForeignKeyInfo
+        Dim fkWork(-1) As typA5ERForeignKeyInfo
         Dim fkCnt As Long = 0
 
         If File.Exists(iSettings.A5ERPath) Then
@@ -372,8 +372,7 @@ Module modAccessA5ER
             End If
         End If
 
-        ' unitWork and fkWork start with one slot, so when nothing is stored, each still holds one
-        ' element rather than none.
+        ' unitWork and fkWork start empty, so when nothing is stored, each holds no element.
         dataA5er.UnitInfo = unitWork
         dataA5er.FKInfo = fkWork
 

@@ -56,17 +56,17 @@ Module modAccessMySQL
         ' The SSH-forwarded host and port are used only when SSH is enabled and a bound host is
         ' set. Otherwise the direct host and port apply.
         If iSettings.SshSw = True And iSettings.SshBoundHost <> "" Then
-            connect = "Database=" + iSettings.Dbname +
-                      ";Data Source=" + iSettings.SshBoundHost +
-                      ";User Id=" + iSettings.Userid +
-                      ";Password=" + iSettings.Password_text +
-                      ";Port=" + CStr(iSettings.SshBoundPort)
+            connect = New MySqlConnector.MySqlConnectionStringBuilder With {.Database = iSettings.Dbname,
+                      .Server = iSettings.SshBoundHost,
+                      .UserID = iSettings.Userid,
+                      .Password = iSettings.Password_text,
+                      .Port = iSettings.SshBoundPort}.ConnectionString
         Else
-            connect = "Database=" + iSettings.Dbname +
-                      ";Data Source=" + iSettings.Host +
-                      ";User Id=" + iSettings.Userid +
-                      ";Password=" + iSettings.Password_text +
-                      ";Port=" + CStr(iSettings.Port)
+            connect = New MySqlConnector.MySqlConnectionStringBuilder With {.Database = iSettings.Dbname,
+                      .Server = iSettings.Host,
+                      .UserID = iSettings.Userid,
+                      .Password = iSettings.Password_text,
+                      .Port = iSettings.Port}.ConnectionString
 
         End If
         Dim MySQLCon As New MySqlConnector.MySqlConnection(connect)

@@ -18,17 +18,17 @@ Module modAccessPostgreSQL
         ' SshBoundHost:SshBoundPort instead of Host:Port.
         If iSettings.SshSw = True And
             iSettings.SshBoundHost <> "" Then
-            sx = New NpgsqlConnection("Server=" & iSettings.SshBoundHost &
-                                      ";Port=" & CStr(iSettings.SshBoundPort) &
-                                      ";User Id=" & iSettings.Userid &
-                                      ";Password=" & iSettings.Password_text &
-                                      ";Database=" & iSettings.Dbname)
+            sx = New NpgsqlConnection(New NpgsqlConnectionStringBuilder With {.Host = iSettings.SshBoundHost,
+                                      .Port = iSettings.SshBoundPort,
+                                      .Username = iSettings.Userid,
+                                      .Password = iSettings.Password_text,
+                                      .Database = iSettings.Dbname}.ConnectionString)
         Else
-            sx = New NpgsqlConnection("Server=" & iSettings.Host &
-                                     ";Port=" & CStr(iSettings.Port) &
-                                     ";User Id=" & iSettings.Userid &
-                                     ";Password=" & iSettings.Password_text &
-                                     ";Database=" & iSettings.Dbname)
+            sx = New NpgsqlConnection(New NpgsqlConnectionStringBuilder With {.Host = iSettings.Host,
+                                     .Port = iSettings.Port,
+                                     .Username = iSettings.Userid,
+                                     .Password = iSettings.Password_text,
+                                     .Database = iSettings.Dbname}.ConnectionString)
         End If
 
         ' Open throws on failure. With no handler here, the error reaches the caller, so the

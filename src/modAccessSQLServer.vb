@@ -11,16 +11,16 @@ Module modAccessSQLServer
             ' and port) instead of the real server. Both SshSw and a non-empty bound host are
             ' required.
             If iSettings.SshSw And iSettings.SshBoundHost <> "" Then
-                ' SqlClient reads "host,port" in Server as a TCP port, not as a second server.
-                oSqlConnection.ConnectionString = "Database=" & iSettings.Dbname & _
-                                             ";Server=" & iSettings.SshBoundHost & "," & iSettings.SshBoundPort & _
-                                             ";UID=" & iSettings.Userid & _
-                                             ";PWD=" & iSettings.Password_text & ";"
+                ' SqlClient reads "host,port" in the data source as a TCP port, not as a second server.
+                oSqlConnection.ConnectionString = New SqlClient.SqlConnectionStringBuilder With {.InitialCatalog = iSettings.Dbname,
+                                             .DataSource = iSettings.SshBoundHost & "," & iSettings.SshBoundPort,
+                                             .UserID = iSettings.Userid,
+                                             .Password = iSettings.Password_text}.ConnectionString
             Else
-                oSqlConnection.ConnectionString = "Database=" & iSettings.Dbname & _
-                                             ";Server=" & iSettings.Host & "," & iSettings.Port & _
-                                             ";UID=" & iSettings.Userid & _
-                                             ";PWD=" & iSettings.Password_text & ";"
+                oSqlConnection.ConnectionString = New SqlClient.SqlConnectionStringBuilder With {.InitialCatalog = iSettings.Dbname,
+                                             .DataSource = iSettings.Host & "," & iSettings.Port,
+                                             .UserID = iSettings.Userid,
+                                             .Password = iSettings.Password_text}.ConnectionString
             End If
         ElseIf iSettings.Dbtype = EnmDB.SQLServerW Then
             ' SQLServerW uses Windows integrated authentication, so no user id or password is

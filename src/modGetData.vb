@@ -658,6 +658,9 @@ Err:
                 If Not getConnectionExcel(iSettings, conn, oVersion, oDBTypeName, oWarnSw, iLogPath) Then
                     Return False
                 End If
+            Case Else
+                ' 対応していない種別は接続なし
+                Return False
         End Select
 
         oCon = conn
