@@ -1,4 +1,4 @@
-Imports DatabaseDefine.clsCommon
+Imports DatabaseDefine.modCommon
 
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()>
 Partial Public Class frmSettings
