@@ -41,14 +41,12 @@ Module modOutputDDL
         '------------------------------------------------------------
         'DB object ddl (each object)
         '------------------------------------------------------------
-        Dim sCreTbl As String = "", sCreDrpIdx As String = "", sCreIdx As String = "", sCreVw As String = "", sCreDrpTbl As String = ""
-        ' The names of these per-object buffers do not match what the loop puts in them.
-        ' sCreDrpIdx receives DROP TABLE and sCreDrpTbl receives DROP VIEW. sCreDrpMng and
-        ' sCreDrpMng2 receive the ADD and DROP foreign key text. sCreDrpTrg and sCreDrpTrg2
-        ' receive CREATE and DROP TRIGGER. sCreIdx2 and sCreDrpIdx2 receive CREATE and DROP
-        ' SYNONYM.
+        Dim sCreTbl As String = "", sCreDrpTbl As String = "", sCreIdx As String = "", sCreVw As String = "", sCreDrpVw As String = ""
+        ' The names of some of these per-object buffers do not match what the loop puts in
+        ' them. sCreDrpMng and sCreDrpMng2 receive the ADD and DROP foreign key text.
+        ' sCreDrpTrg and sCreDrpTrg2 receive CREATE and DROP TRIGGER.
         Dim sCreDrpTrg As String = "", sCreDrpTrg2 As String = "", sCreDrpMng As String = "", sCreDrpMng2 As String = ""
-        Dim sCreIdx2 As String = "", sCreDrpIdx2 As String = ""
+        Dim sCreSyn As String = "", sCreDrpSyn As String = ""
         'Create
         Dim sCreDrpSrc As String = ""
         'Drop
@@ -201,15 +199,15 @@ Module modOutputDDL
             sCreDrpMng2 = ""
             ' These are reset per object so that an object taking none of the branches below adds
             ' nothing, and the previous object's text is not appended a second time.
-            sCreDrpTbl = ""
+            sCreDrpVw = ""
             sCreDrpTrg2 = ""
-            sCreDrpIdx2 = ""
+            sCreDrpSyn = ""
 
-            sCreDrpIdx = ""
+            sCreDrpTbl = ""
             sCreTbl = ""
 
             sCreIdx = ""
-            sCreIdx2 = ""
+            sCreSyn = ""
             sCreVw = ""
             sCreDrpTrg = ""
             sCreDrpMng = ""
@@ -226,7 +224,7 @@ Module modOutputDDL
                     If bTableSw = False Then
 
                         'Drop table
-                        sCreDrpIdx = dropTableDDL(iSettings, sCommonInfo, DRTbl)
+                        sCreDrpTbl = dropTableDDL(iSettings, sCommonInfo, DRTbl)
 
                         'Create table
                         sCreTbl = createTableDDL(iSettings, sCommonInfo, DRTbl, DTFullTbl)
@@ -244,7 +242,7 @@ Module modOutputDDL
 
                         If iSettings.TargetView Then
                             'drop view
-                            sCreDrpTbl = dropViewDDL(iSettings, sCommonInfo, DRTbl)
+                            sCreDrpVw = dropViewDDL(iSettings, sCommonInfo, DRTbl)
 
                             'create view
                             sCreVw = createViewDDL(iSettings, sCommonInfo, DRTbl, DTFullTbl, sA5ERXMLView)
@@ -255,10 +253,10 @@ Module modOutputDDL
                 Else
 
                     'Drop synonym
-                    sCreDrpIdx2 = dropSynonymDDL(iSettings, DRTbl)
+                    sCreDrpSyn = dropSynonymDDL(iSettings, DRTbl)
 
                     'Create synonym
-                    sCreIdx2 = createSynonymDDL(iSettings, DRTbl)
+                    sCreSyn = createSynonymDDL(iSettings, DRTbl)
 
                 End If
             Else
@@ -269,7 +267,7 @@ Module modOutputDDL
                 And bTableSw Then
 
                     'drop view
-                    sCreDrpTbl = dropViewDDL(iSettings, sCommonInfo, DRTbl)
+                    sCreDrpVw = dropViewDDL(iSettings, sCommonInfo, DRTbl)
 
                     'create view
                     sCreVw = createViewDDL(iSettings, sCommonInfo, DRTbl, DTFullTbl, sA5ERXMLView)
@@ -296,9 +294,9 @@ Module modOutputDDL
             End If
 
             'add drop view text
-            If sCreDrpTbl <> "" Then
+            If sCreDrpVw <> "" Then
                 sCreDrpVw2 = sCreDrpVw2 &
-                                vbCrLf & sCreDrpTbl
+                                vbCrLf & sCreDrpVw
             End If
 
             'add drop trigger text
@@ -308,15 +306,15 @@ Module modOutputDDL
             End If
 
             'add drop table text
-            If sCreDrpIdx <> "" Then
+            If sCreDrpTbl <> "" Then
                 sCreDrpTbl2 = sCreDrpTbl2 &
-                                vbCrLf & sCreDrpIdx
+                                vbCrLf & sCreDrpTbl
             End If
 
             'add drop synonym text
-            If sCreDrpIdx2 <> "" Then
+            If sCreDrpSyn <> "" Then
                 sCreDrpSynAll = sCreDrpSynAll &
-                                vbCrLf & sCreDrpIdx2
+                                vbCrLf & sCreDrpSyn
             End If
 
             'add create table/index text
@@ -354,11 +352,11 @@ Module modOutputDDL
             End If
 
             'add create synonym text
-            If sCreIdx2 <> "" Then
+            If sCreSyn <> "" Then
                 sCreSynAll = sCreSynAll &
                                 vbCrLf & sTableSeparator
                 sCreSynAll = sCreSynAll &
-                                vbCrLf & sCreIdx2
+                                vbCrLf & sCreSyn
             End If
 
         Next
