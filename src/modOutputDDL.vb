@@ -1042,9 +1042,9 @@ ExceptionProc:
         Dim sCreIdx As String = ""
 
         'index col id
-        Dim sFrstIdxFldId As String = ""
-
         Dim sTblIdxCol As String = ""
+
+        Dim sFrstIdxFldId As String = ""
         Dim sIdxFldId As String = ""
         Dim sUnqSw As String = ""
 
@@ -1076,15 +1076,15 @@ ExceptionProc:
 
                 For Each workNodeCols As System.Xml.XmlElement In nodeCols
 
-                    ' Column ids are joined with commas in XML order. sTblIdxCol keeps only the
+                    ' Column ids are joined with commas in XML order. sFrstIdxFldId keeps only the
                     ' first one, to compare with the index name. Example: cols A and B give (A,B).
-                    sFrstIdxFldId = workNodeCols.SelectNodes("id").Item(0).InnerText
+                    sTblIdxCol = workNodeCols.SelectNodes("id").Item(0).InnerText
 
                     If sIdxFldId = "" Then
-                        sIdxFldId = sFrstIdxFldId
-                        sTblIdxCol = sFrstIdxFldId
+                        sIdxFldId = sTblIdxCol
+                        sFrstIdxFldId = sTblIdxCol
                     Else
-                        sIdxFldId = sIdxFldId & "," & sFrstIdxFldId
+                        sIdxFldId = sIdxFldId & "," & sTblIdxCol
                     End If
 
                 Next
@@ -1101,7 +1101,7 @@ ExceptionProc:
                     ' equals its first column, that has no name, or, for MySQL, that contains
                     ' IX_XXX_ID_ is written unnamed through ALTER TABLE ... ADD INDEX so the
                     ' database chooses the name. Otherwise CREATE INDEX keeps the given name.
-                    If sTblIdxId.Trim.ToUpper = sTblIdxCol.ToUpper _
+                    If sTblIdxId.Trim.ToUpper = sFrstIdxFldId.ToUpper _
                     Or sTblIdxId.Trim = "" _
                     Or (iCommonInfo.DBNumber = EnmDBWeb.MySQL _
                      And InStr(sTblIdxId.Trim.ToUpper, "IX_XXX_ID_") > 0) Then
@@ -1852,13 +1852,13 @@ ExceptionProc:
                 '---------------------------------------------------------------
                 'Comment
                 '---------------------------------------------------------------
-                Dim subCFTI As clsSubInfo.TriggerCsvCols = pSubInfo.getTriggerInfo(sTableId, sTriggerId)
+                Dim subTrgInfo As clsSubInfo.TriggerCsvCols = pSubInfo.getTriggerInfo(sTableId, sTriggerId)
                 ' A name from pSubInfo is used only when it differs from the trigger id, ignoring
                 ' case. Otherwise the exported triggercomment is used when ColComentToName is on,
                 ' and no name is used when it is off.
-                If subCFTI.Name <> "" _
-                And subCFTI.Name.ToUpper <> subCFTI.Id.ToUpper Then
-                    sTriggerName = subCFTI.Name
+                If subTrgInfo.Name <> "" _
+                And subTrgInfo.Name.ToUpper <> subTrgInfo.Id.ToUpper Then
+                    sTriggerName = subTrgInfo.Name
                 Else
 
                     If iSettings.ColComentToName Then
