@@ -109,18 +109,18 @@ Module modAccessSQLite
 
         Dim iBufferCount As Integer = 0
 
-        Dim WKCom As New Collection
+        Dim WKDBTableInfo As New Collection
         Dim dtInfoData As DataTable = modGetData.getInitTableData()
         Dim row As DataRow
 
         '出力情報
-        WKCom.Add(iTableH.Item("objid"), "tableid")
-        WKCom.Add(iTableH.Item("objname"), "tablename")
-        WKCom.Add(iTableH.Item("objtypeno"), "objttypeno")
-        WKCom.Add(iTableH.Item("objcomment"), "tblcomment")
-        WKCom.Add(iTableH.Item("tag"), "tag")
-        WKCom.Add(iTableH.Item("schema"), "schema")
-        WKCom.Add(iTableH.Item("primarykeyid"), "primarykeyid")
+        WKDBTableInfo.Add(iTableH.Item("objid"), "tableid")
+        WKDBTableInfo.Add(iTableH.Item("objname"), "tablename")
+        WKDBTableInfo.Add(iTableH.Item("objtypeno"), "objttypeno")
+        WKDBTableInfo.Add(iTableH.Item("objcomment"), "tblcomment")
+        WKDBTableInfo.Add(iTableH.Item("tag"), "tag")
+        WKDBTableInfo.Add(iTableH.Item("schema"), "schema")
+        WKDBTableInfo.Add(iTableH.Item("primarykeyid"), "primarykeyid")
 
         'SQLiteデータを取得するためのSQL文の生成
         Dim sSQL As String
@@ -184,9 +184,9 @@ Module modAccessSQLite
         oMyReadD.Dispose()
         dtData.Dispose()
 
-        WKCom.Add(dtInfoData, "tableinfo")
+        WKDBTableInfo.Add(dtInfoData, "tableinfo")
 
-        oTableInfo = WKCom
+        oTableInfo = WKDBTableInfo
 
         bRetStatus = True
 
@@ -307,13 +307,13 @@ Module modAccessSQLite
 
         Dim WKForeignKeyInfo(-1) As Collection
         Dim dbforeignkeyinfo(-1) As Collection
-        Dim dbindexinfo As New Collection
+        Dim WKDBForeignKey As New Collection
         Dim dtList As DataTable = modGetData.getInitForeignKeyData()
 
-        Dim bufindeid As String = ""
+        Dim buffkid As String = ""
         Dim bufondelete As String = ""
         Dim bufonupdate As String = ""
-        Dim buffilter As String = ""
+        Dim bufrefrev As String = ""
         Dim bufreftid As String = ""
 
         '外部キー一覧を取得
@@ -329,22 +329,22 @@ Module modAccessSQLite
         oMyReadD = oMyComD.ExecuteReader
         dtRetData.Load(oMyReadD)
         For Each column As DataRow In dtRetData.Rows
-            If Not ((bufindeid = column("id").ToString) Or (bufindeid = "")) Then
+            If Not ((buffkid = column("id").ToString) Or (buffkid = "")) Then
 
-                dbindexinfo.Add(iTableH.Item("objid"), "tableid")
-                dbindexinfo.Add(bufreftid, "reftableid")
-                dbindexinfo.Add(bufondelete, "deleterule")
-                dbindexinfo.Add(bufonupdate, "updaterule")
-                dbindexinfo.Add(buffilter, "refrev")
-                dbindexinfo.Add(dtList, "cols")
+                WKDBForeignKey.Add(iTableH.Item("objid"), "tableid")
+                WKDBForeignKey.Add(bufreftid, "reftableid")
+                WKDBForeignKey.Add(bufondelete, "deleterule")
+                WKDBForeignKey.Add(bufonupdate, "updaterule")
+                WKDBForeignKey.Add(bufrefrev, "refrev")
+                WKDBForeignKey.Add(dtList, "cols")
 
                 ReDim Preserve WKForeignKeyInfo(lRow)
-                WKForeignKeyInfo(lRow) = dbindexinfo
+                WKForeignKeyInfo(lRow) = WKDBForeignKey
                 lRow = lRow + 1
 
                 ' A new collection and a new columns table are needed per constraint. Otherwise
                 ' the stored entry would share its column rows with the next constraint.
-                dbindexinfo = New Collection
+                WKDBForeignKey = New Collection
                 dtList = modGetData.getInitForeignKeyData()
             End If
 
@@ -360,24 +360,24 @@ Module modAccessSQLite
 
             dtList.Rows.Add(wkRow)
 
-            bufindeid = column("id").ToString
+            buffkid = column("id").ToString
             bufondelete = column("on_delete").ToString
             bufonupdate = column("on_update").ToString
-            buffilter = "0"
+            bufrefrev = "0"
         Next
 
         ' This stores the last group, which the loop never reaches. With no foreign keys, nothing
         ' is added and the result stays empty.
         If dtList.Rows.Count > 0 Then
-            dbindexinfo.Add(iTableH.Item("objid"), "tableid")
-            dbindexinfo.Add(bufreftid, "reftableid")
-            dbindexinfo.Add(bufondelete, "deleterule")
-            dbindexinfo.Add(bufonupdate, "updaterule")
-            dbindexinfo.Add(buffilter, "refrev")
-            dbindexinfo.Add(dtList, "cols")
+            WKDBForeignKey.Add(iTableH.Item("objid"), "tableid")
+            WKDBForeignKey.Add(bufreftid, "reftableid")
+            WKDBForeignKey.Add(bufondelete, "deleterule")
+            WKDBForeignKey.Add(bufonupdate, "updaterule")
+            WKDBForeignKey.Add(bufrefrev, "refrev")
+            WKDBForeignKey.Add(dtList, "cols")
 
             ReDim Preserve WKForeignKeyInfo(lRow)
-            WKForeignKeyInfo(lRow) = dbindexinfo
+            WKForeignKeyInfo(lRow) = WKDBForeignKey
         End If
 
 
