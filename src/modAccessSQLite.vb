@@ -72,9 +72,9 @@ Module modAccessSQLite
                 row.Item("schema") = ""
 
                 If oDr("TABLE_TYPE").ToString.ToUpper = "VIEW" Then
-                    row.Item("objtypeno") = CStr(3)
+                    row.Item("objtypeno") = CStr(modCommon.EnmDBObjectType.View)
                 Else
-                    row.Item("objtypeno") = CStr(1)
+                    row.Item("objtypeno") = CStr(modCommon.EnmDBObjectType.Table)
                 End If
 
                 row.Item("primarykeyid") = ""
@@ -474,11 +474,11 @@ Module modAccessSQLite
             ' If none of these cases matches, sEventNo is not assigned for this trigger.
             Select Case strEvent.ToUpper
                 Case "INSERT"
-                    WKFDBTrigger(iLoopCnt).sEventNo = CStr(1)
+                    WKFDBTrigger(iLoopCnt).sEventNo = CStr(modCommon.EnmTrigerEventNo.Insert)
                 Case "UPDATE"
-                    WKFDBTrigger(iLoopCnt).sEventNo = CStr(2)
+                    WKFDBTrigger(iLoopCnt).sEventNo = CStr(modCommon.EnmTrigerEventNo.Update)
                 Case "DELETE"
-                    WKFDBTrigger(iLoopCnt).sEventNo = CStr(3)
+                    WKFDBTrigger(iLoopCnt).sEventNo = CStr(modCommon.EnmTrigerEventNo.Delete)
             End Select
 
             WKFDBTrigger(iLoopCnt).sTiming = strTimnng
