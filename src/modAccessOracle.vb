@@ -824,11 +824,11 @@ Module modAccessOracle
                 ' A package gets its specification in sSrcH and its body in sSrc. Table usage is
                 ' taken from sSrc only.
                 If .sSrcType = modCommon.EnmDBObjectType.Package Then
-                    .sSrcH = getCreateSourceDDL(.sSrcId, .sSrcType, iCon).ToString
-                    .sSrc = getCreateSourceDDL(.sSrcId, modCommon.EnmDBObjectType.PackageBody, iCon).ToString
+                    .sSrcH = getCreateSourceDDL(.sSrcId, .sSrcType, iCon)
+                    .sSrc = getCreateSourceDDL(.sSrcId, modCommon.EnmDBObjectType.PackageBody, iCon)
                 Else
                     .sSrcH = ""
-                    .sSrc = getCreateSourceDDL(.sSrcId, .sSrcType, iCon).ToString
+                    .sSrc = getCreateSourceDDL(.sSrcId, .sSrcType, iCon)
                 End If
                 .sSrcComment = ""
                 .sSchema = ""
@@ -849,7 +849,6 @@ Module modAccessOracle
         ' The stored source starts with the object kind and name, so this prefix turns it into a
         ' CREATE statement.
         Dim wDef As String = "CREATE OR REPLACE "
-        Dim wOut As String = ""
         wSql = "SELECT TEXT"
         wSql += " FROM USER_SOURCE"
         wSql += " WHERE TYPE = '" & modTableDefine.getDBObjectName(iObjectType) & "'"
@@ -877,8 +876,7 @@ Module modAccessOracle
         wTable.Dispose()
         ' CRLF and lone CR become LF before LF becomes CRLF, so each line ends in exactly one CRLF
         ' whatever mix the source had.
-        wOut = wDef.Replace(vbCrLf, vbLf).Replace(vbCr, vbLf).Replace(vbLf, vbCrLf)
-        getCreateSourceDDL = wOut
+        getCreateSourceDDL = wDef.Replace(vbCrLf, vbLf).Replace(vbCr, vbLf).Replace(vbLf, vbCrLf)
     End Function
     Private Function getVersionOracle(ByRef iCon As Object) As String
         Dim wSql As String
