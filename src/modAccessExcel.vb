@@ -452,15 +452,15 @@ Module modAccessExcel
     Public Function getTableListExcel(ByRef iCon As Object, iSettings As TypSettings, ByRef oTableList As DataTable) As Boolean
         ' Has no error handler, so errors reach the caller; otherwise it returns True.
         Dim newTable As DataTable = getInitTableList()
-        Dim connList = iCon("Tables")
-        For Each kvObj In connList
+        Dim sTables = iCon("Tables")
+        For Each sTableData In sTables
             Dim newRow As DataRow = newTable.NewRow()
-            newRow.Item("objid") = kvObj("tableinfo")("tableid")
-            newRow.Item("objname") = kvObj("tableinfo")("tablename")
-            newRow.Item("objcomment") = kvObj("tableinfo")("tblcomment")
-            newRow.Item("tag") = kvObj("tableinfo")("tag")
+            newRow.Item("objid") = sTableData("tableinfo")("tableid")
+            newRow.Item("objname") = sTableData("tableinfo")("tablename")
+            newRow.Item("objcomment") = sTableData("tableinfo")("tblcomment")
+            newRow.Item("tag") = sTableData("tableinfo")("tag")
             newRow.Item("schema") = ""
-            newRow.Item("objtypeno") = kvObj("objttypeno")
+            newRow.Item("objtypeno") = sTableData("objttypeno")
             newRow.Item("primarykeyid") = ""
             newRow.Item("addtableflg") = "0"
             newRow.Item("orgobjid") = ""
@@ -514,16 +514,16 @@ Module modAccessExcel
                                   iTableList As DataTable,
                                   ByRef oViewInfo As Collection) As Boolean
         Dim TableDef = iCon("Tables")
-        Dim CreateSql() As String
+        Dim UseTableList() As String
         ' oViewInfo is the Collection stored in iCon, so the change below is seen by every later
         ' reader.
         oViewInfo = TableDef(iTableH.Item("objid"))("viewinfo")
 
-        CreateSql = getUseTables(iSettings, oViewInfo("viewformula"), iTableList)
+        UseTableList = getUseTables(iSettings, oViewInfo("viewformula"), iTableList)
         ' Collection keys must be unique, so the old entry is removed before the joined list is
         ' added under the same key.
         oViewInfo.Remove("viewusetablelist")
-        oViewInfo.Add(String.Join(",", CreateSql), "viewusetablelist")
+        oViewInfo.Add(String.Join(",", UseTableList), "viewusetablelist")
         getViewInfoExcel = True
     End Function
 
@@ -1480,7 +1480,7 @@ L_ERR:          'エラー処理
         Dim r As Integer = 3            'Excel書き込み行カウンタ保持領域
         Dim c As Integer = 2            'Excel書き込み列カウンタ保持領域
         Dim sheet As String             'Sheet名を格納する
-        Dim lastr As Long               '列CSV行数データ数
+        Dim colCnt As Long              '列CSV行数データ数
         Dim i As Integer                'For文用カウンタ/行
         Dim j As Integer                'For文用カウンタ/列
 
@@ -1500,7 +1500,7 @@ L_ERR:          'エラー処理
         For i = 0 To CInt(iCsvData.Length - 1)
             If iCsvData(i) IsNot Nothing Then
                 sheet = CStr(clsSubInfo.CsvArray(i, 0))
-                lastr = CLng(clsSubInfo.CsvArray(i, 1))                                                     ' 列数
+                colCnt = CLng(clsSubInfo.CsvArray(i, 1))                                                    ' 列数
                 BookWorksheet = BookWorksheets(sheet)
 
                 If BookWorksheet IsNot Nothing Then
@@ -1508,7 +1508,7 @@ L_ERR:          'エラー処理
                         For n = 0 To CInt(iCsvData(i)(j).Length - 1)
                             ' Values past the sheet's column count are dropped. With a count of 4,
                             ' only n = 0 to 3 are written, to columns B to E.
-                            If n > lastr - 1 Then
+                            If n > colCnt - 1 Then
                                 Exit For
                             End If
                             ' Data row j goes to sheet row j + 3, starting at column B, below the
