@@ -144,7 +144,7 @@ Module modAccessExcel
             Dim ViewSrcF As Boolean = wordFindJudge(iSheet, "ビューのソース")
             Dim dtRow As DataRow
             Dim SameIdCnt As Long = 0
-            Dim sSheetName As String = CStr(iSheet.Name)
+            Dim sSheetName As String = iSheet.Name
             Dim sTableId As String = ""
             Dim sTableInfo As New Collection
             Dim newTable As DataTable = getInitTableData()
