@@ -395,7 +395,7 @@ Module modAccessExcel
             oTableData.Add(ViewInfo, "viewinfo")
             ' The key is spelled "objttypeno" here and in getTableListExcel. Both spellings must
             ' stay the same.
-            oTableData.Add(CStr(1), "objttypeno")
+            oTableData.Add(CStr(EnmDBObjectType.Table), "objttypeno")
 
             ' Warnings are handed back only on success, as a TypeWarnning array that may be empty.
             oWarnInfo = WarnRcdList
@@ -1608,7 +1608,7 @@ L_ERR:          'エラー処理
         '------------------------- table.csv --------------------------
         BookWorksheet = BookWorksheets("table.csv")
         ' The column count of 5 scans columns B to G, one more than are written.
-        rowCnt = getSheetMaxRow(BookWorksheet, 2, 5)       'データ範囲の最終行取得
+        rowCnt = getSheetMaxRow(BookWorksheet, 2, clsSubInfo.TableCsv.ColCnt)       'データ範囲の最終行取得
 
         ' getSheetMaxRow returns 2 or less when only the heading rows exist. Deleting only from
         ' row 3 keeps the headings. With a last data row of 10, rows 3:10 are removed.
@@ -1645,7 +1645,7 @@ L_ERR:          'エラー処理
         sSheetName = "table-col.csv"
         BookWorksheet = BookWorksheets(sSheetName)
         ' The column count of 4 scans columns B to F.
-        rowCnt = getSheetMaxRow(BookWorksheet, 2, 4)       'データ範囲の最終行取得
+        rowCnt = getSheetMaxRow(BookWorksheet, 2, clsSubInfo.TableColCsv.ColCnt)       'データ範囲の最終行取得
 
         If rowCnt >= 3 Then
             BookWorksheet.Range(3.ToString & ":" & rowCnt.ToString).Delete
@@ -1673,7 +1673,7 @@ L_ERR:          'エラー処理
         '------------------------- trigger.csv --------------------------
         sSheetName = "trigger.csv"
         BookWorksheet = BookWorksheets(sSheetName)
-        rowCnt = getSheetMaxRow(BookWorksheet, 2, 4)       'データ範囲の最終行取得
+        rowCnt = getSheetMaxRow(BookWorksheet, 2, clsSubInfo.TriggerCsv.ColCnt)       'データ範囲の最終行取得
 
         If rowCnt >= 3 Then
             BookWorksheet.Range(3.ToString & ":" & rowCnt.ToString).Delete
@@ -1701,7 +1701,7 @@ L_ERR:          'エラー処理
         '------------------------- func_proc.csv --------------------------
         sSheetName = "func_proc.csv"
         BookWorksheet = BookWorksheets(sSheetName)
-        rowCnt = getSheetMaxRow(BookWorksheet, 2, 4)       'データ範囲の最終行取得
+        rowCnt = getSheetMaxRow(BookWorksheet, 2, clsSubInfo.FuncProcCsv.ColCnt)       'データ範囲の最終行取得
 
         If rowCnt >= 3 Then
             BookWorksheet.Range(3.ToString & ":" & rowCnt.ToString).Delete
