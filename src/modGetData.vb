@@ -188,22 +188,22 @@ Module modGetData
         End If
 
         writeLog(iLogPath, "create table.csv", True)
-        For Each previewH As DataRow In tableListTgt.Rows
+        For Each wTableH As DataRow In tableListTgt.Rows
             'ステータスチェック
             If getProcStatus() = "0" Then
                 Throw New Exception(C_PROCESS_STOP_MSG)
             End If
 
-            writeLog(iLogPath, "  " & previewH("objid").ToString, True)
+            writeLog(iLogPath, "  " & wTableH("objid").ToString, True)
             ' These flags are reset for each table because they mark only what was written for the
             ' current row.
             idxNecessary = False
             fkNecessary = False
             trNecessary = False
             'table (columns,index,foreignkey) info get
-            If previewH("addtableflg") = "1" Then
+            If wTableH("addtableflg") = "1" Then
                 'table (columns,index,foreignkey) info get (add from excel define file)
-                If Not getTableInfoExcel(excelAddTables, iSettings, previewH, wTableInfo) Then
+                If Not getTableInfoExcel(excelAddTables, iSettings, wTableH, wTableInfo) Then
                     'tableがExcelに存在しない場合
                     warnSw = True
                     ' Continue For skips the flag copy below, so a failed table keeps the exist_*
@@ -212,7 +212,7 @@ Module modGetData
                 End If
 
                 'tableinfo xml create
-                If Not creTableXML_DATA(previewH,
+                If Not creTableXML_DATA(wTableH,
                                          wTableInfo, iSettings, iLogPath) Then
                     warnSw = True
                     Continue For
@@ -221,23 +221,23 @@ Module modGetData
 
             Else
                 'table info get
-                If Not getTableInfo(conn, iSettings, previewH, iLogPath, wTableInfo) Then
+                If Not getTableInfo(conn, iSettings, wTableH, iLogPath, wTableInfo) Then
                     warnSw = True
                     Continue For
                 End If
 
                 'tableinfo xml create
-                If Not creTableXML_DATA(previewH,
+                If Not creTableXML_DATA(wTableH,
                                          wTableInfo, iSettings, iLogPath) Then
                     warnSw = True
                     Continue For
                 End If
                 writeLog(iLogPath, "    table xml file create", True)
 
-                If previewH("objtypeno") = EnmDBObjectType.Table Then
+                If wTableH("objtypeno") = EnmDBObjectType.Table Then
 
                     'index info get
-                    If Not getIndexInfo(conn, iSettings, previewH, iLogPath, wIndexInfo) Then
+                    If Not getIndexInfo(conn, iSettings, wTableH, iLogPath, wIndexInfo) Then
                         warnSw = True
                         Continue For
                     End If
@@ -247,7 +247,7 @@ Module modGetData
                     If wIndexInfo.Length > 0 Then
 
                         'index xml create
-                        If Not creIndexXML_DATA(previewH,
+                        If Not creIndexXML_DATA(wTableH,
                                                  wIndexInfo, iSettings, iLogPath) Then
                             warnSw = True
                             Continue For
@@ -260,13 +260,13 @@ Module modGetData
                     End If
 
                     'foreignkey info get
-                    If Not getForeignKeyInfo(conn, iSettings, previewH, iLogPath, fkInfo) Then
+                    If Not getForeignKeyInfo(conn, iSettings, wTableH, iLogPath, fkInfo) Then
                         warnSw = True
                         Continue For
                     End If
                     If fkInfo.Length > 0 Then
                         'foreignkey xml create
-                        If Not creForeignKeyXML_DATA(previewH, fkInfo, iSettings, iLogPath) Then
+                        If Not creForeignKeyXML_DATA(wTableH, fkInfo, iSettings, iLogPath) Then
                             warnSw = True
                             Continue For
                         End If
@@ -277,14 +277,14 @@ Module modGetData
                     End If
                     'trigger
                     If iSettings.TargetTrigger Then
-                        If Not getTriggerInfo(conn, iSettings, previewH, tableListTgt, iLogPath, wTriggerInfo) Then
+                        If Not getTriggerInfo(conn, iSettings, wTableH, tableListTgt, iLogPath, wTriggerInfo) Then
                             warnSw = True
                             Continue For
                         End If
 
                         If wTriggerInfo.Length > 0 Then
                             'trigger xml create
-                            If Not creTriggerXML_DATA(previewH,
+                            If Not creTriggerXML_DATA(wTableH,
                                                 wTriggerInfo, iSettings, iLogPath) Then
                                 warnSw = True
                                 Continue For
@@ -309,20 +309,20 @@ Module modGetData
 
                 'View情報の場合
                 If iSettings.TargetView Then
-                    If previewH("objtypeno") = EnmDBObjectType.View Or
-                        previewH("objtypeno") = EnmDBObjectType.MView Or
-                        previewH("objtypeno") = EnmDBObjectType.ViewSyn Or
-                        previewH("objtypeno") = EnmDBObjectType.MViewSyn Then
+                    If wTableH("objtypeno") = EnmDBObjectType.View Or
+                        wTableH("objtypeno") = EnmDBObjectType.MView Or
+                        wTableH("objtypeno") = EnmDBObjectType.ViewSyn Or
+                        wTableH("objtypeno") = EnmDBObjectType.MViewSyn Then
 
                         'view 定義情報取得
-                        If Not getViewInfo(conn, iSettings, previewH, iLogPath, tableListTgt, wViewInfo) Then
+                        If Not getViewInfo(conn, iSettings, wTableH, iLogPath, tableListTgt, wViewInfo) Then
                             warnSw = True
                             Continue For
                         End If
 
                         If viewH.Length > 0 Or wViewInfo("viewformula") <> "" Then
                             'view xml作成
-                            If Not creViewXML_DATA(previewH, wViewInfo, iSettings, iLogPath) Then
+                            If Not creViewXML_DATA(wTableH, wViewInfo, iSettings, iLogPath) Then
                                 warnSw = True
                                 Continue For
                             End If
@@ -339,26 +339,26 @@ Module modGetData
             ' of the current row's tableinfo.
             If iSettings.AddTableColSw And iSettings.Dbtype = EnmDB.SQLite Then
                 '全カラムシート作成
-                creTableColSheet(iSettings, previewH, wTableInfo.Item("tableinfo"))
+                creTableColSheet(iSettings, wTableH, wTableInfo.Item("tableinfo"))
             End If
 
             'index,fk,trigger存在フラグセット
             If idxNecessary = True Then
-                previewH("exist_idx") = "1"
+                wTableH("exist_idx") = "1"
             End If
             If fkNecessary = True Then
-                previewH("exist_fk") = "1"
+                wTableH("exist_fk") = "1"
             End If
             If trNecessary = True Then
-                previewH("exist_tr") = "1"
+                wTableH("exist_tr") = "1"
             End If
 
             'テーブルリストに存在フラグセット
-            wSQLDr = tableList.Select("objid = '" & previewH("objid").ToString.Replace("'", "''") & "'")
+            wSQLDr = tableList.Select("objid = '" & wTableH("objid").ToString.Replace("'", "''") & "'")
             If wSQLDr.Length > 0 Then
-                wSQLDr(0)("exist_idx") = previewH("exist_idx")
-                wSQLDr(0)("exist_fk") = previewH("exist_fk")
-                wSQLDr(0)("exist_tr") = previewH("exist_tr")
+                wSQLDr(0)("exist_idx") = wTableH("exist_idx")
+                wSQLDr(0)("exist_fk") = wTableH("exist_fk")
+                wSQLDr(0)("exist_tr") = wTableH("exist_tr")
             End If
 
         Next
