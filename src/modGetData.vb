@@ -38,7 +38,7 @@ Module modGetData
         Dim wSQLDr() As System.Data.DataRow = Nothing
         Dim wSQLDr1 As System.Data.DataRow
 
-        Dim wLogSubDir As String
+        Dim wExecResultPath As String
         Dim sshClient As Renci.SshNet.SshClient = Nothing
         Dim forwardedPortLocal As Renci.SshNet.ForwardedPortLocal = Nothing
 
@@ -46,8 +46,8 @@ Module modGetData
         writeLog(iLogPath, wSection & " ----- start -----", True)
         ' exec_result records the run state: "0,<time>" is written now, and it is replaced with
         ' "1,<time>" only on full success. A stopped or failed run leaves the 0 line.
-        wLogSubDir = pCurrentPath & ".\..\output\exec_result"
-        writeLog(wLogSubDir, "0," & Date.Now.ToString("yyyy/MM/dd HH:mm:ss"), False)
+        wExecResultPath = pCurrentPath & ".\..\output\exec_result"
+        writeLog(wExecResultPath, "0," & Date.Now.ToString("yyyy/MM/dd HH:mm:ss"), False)
 
         writeLog(iLogPath, "csv delete", True)
         If Not dirFileAllDelete(".\..\output\tablexml\", iLogPath) Then
@@ -408,11 +408,11 @@ Module modGetData
                         wFK.Add("1", "refrev")
 
                         'cols作成
-                        For Each cols As DataRow In fk("cols").rows
+                        For Each wColRow As DataRow In fk("cols").rows
                             wSQLDr1 = wCols.NewRow
                             ' A DataRow can belong to only one DataTable, so the columns are
                             ' copied by value into a new table instead of reusing fk("cols") rows.
-                            wSQLDr1.ItemArray = cols.ItemArray
+                            wSQLDr1.ItemArray = wColRow.ItemArray
                             wCols.Rows.Add(wSQLDr1)
                         Next
 
@@ -571,8 +571,8 @@ Module modGetData
             IO.File.Delete(pCurrentPath & ".\..\output\exec_result")
         End If
 
-        wLogSubDir = pCurrentPath & ".\..\output\exec_result"
-        writeLog(wLogSubDir, "1," & Date.Now.ToString("yyyy/MM/dd HH:mm:ss"), False)
+        wExecResultPath = pCurrentPath & ".\..\output\exec_result"
+        writeLog(wExecResultPath, "1," & Date.Now.ToString("yyyy/MM/dd HH:mm:ss"), False)
 
         writeLog(iLogPath, wSection & " ----- end -----", True)
         ' Warnings from skipped tables or objects are passed on even though the run succeeded.
