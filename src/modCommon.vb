@@ -1922,7 +1922,7 @@ L0:
 
         Dim objConnectionInfo As ConnectionInfo
         Dim objclient As SshClient
-        Dim fportc As ForwardedPortLocal
+        Dim objForwardedPort As ForwardedPortLocal
 
         sqlCon = New Object
         sErrCD = ""
@@ -1956,13 +1956,13 @@ L0:
             objclient.Connect()
             ' The local end listens on the loopback address only, so the tunnel cannot be reached
             ' from other machines.
-            fportc = New ForwardedPortLocal("127.0.0.1", iSettings.Host, iSettings.Port)
-            objclient.AddForwardedPort(fportc)
-            fportc.Start()
+            objForwardedPort = New ForwardedPortLocal("127.0.0.1", iSettings.Host, iSettings.Port)
+            objclient.AddForwardedPort(objForwardedPort)
+            objForwardedPort.Start()
 
             ' BoundHost and BoundPort are read after Start, when the local listener is bound.
-            iSettings.SshBoundHost = fportc.BoundHost
-            iSettings.SshBoundPort = fportc.BoundPort
+            iSettings.SshBoundHost = objForwardedPort.BoundHost
+            iSettings.SshBoundPort = objForwardedPort.BoundPort
         End If
 
         VerifyOK = getConnection(iSettings, "", sqlCon, sErrCD, sErrMSG, blnDummy, False)
@@ -1983,8 +1983,8 @@ L0:
         ' Teardown runs whether or not getConnection succeeded. It reverses setup: stop the
         ' forward, remove it, then disconnect.
         If Not iSettings.SshSw Then Exit Function
-        fportc.Stop()
-        objclient.RemoveForwardedPort(fportc)
+        objForwardedPort.Stop()
+        objclient.RemoveForwardedPort(objForwardedPort)
         objclient.Disconnect()
 
         Exit Function
@@ -1992,7 +1992,7 @@ L0:
 L0:
         ' エラー時も DB 接続と SSH トンネルを閉じる
         If TypeOf sqlCon Is IDisposable Then sqlCon.Dispose()
-        If fportc IsNot Nothing Then fportc.Stop()
+        If objForwardedPort IsNot Nothing Then objForwardedPort.Stop()
         If objclient IsNot Nothing Then objclient.Disconnect()
         Return False
 
