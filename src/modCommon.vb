@@ -1414,7 +1414,7 @@ Module modCommon
         If sReturn Is Nothing Then
             encodeWord = ""
         Else
-            encodeWord = sReturn.ToString
+            encodeWord = sReturn
         End If
 
     End Function
@@ -1454,7 +1454,7 @@ Module modCommon
         If sReturn Is Nothing Then
             decodeWord = ""
         Else
-            decodeWord = sReturn.ToString
+            decodeWord = sReturn
         End If
 
     End Function
@@ -1491,7 +1491,7 @@ Module modCommon
         If sReturn Is Nothing Then
             decodeWordJS = ""
         Else
-            decodeWordJS = sReturn.ToString
+            decodeWordJS = sReturn
         End If
 
     End Function
