@@ -35,7 +35,7 @@ Module modOutputExcel
         Dim objwksheet As Microsoft.Office.Interop.Excel.Worksheet
         Dim objxmlmap As Microsoft.Office.Interop.Excel.XmlMap
 
-        Dim wTargetPath As String
+        Dim wSheetName As String
         Dim wTemplateFIle() As Byte
 
         Dim wOutputFileName As String
@@ -67,15 +67,15 @@ Module modOutputExcel
         wLogTitle = "create excel table define"
         Call writeLog(iLogPath, wLogTitle & " ----- start -----", True)
 
-        Dim wCommonDefineBk As String = ""
+        Dim wCommonXML As String = ""
 
-        If loadFileXML(EnmDBObjectType.Common, "commoninfo", iLogPath, wCommonDefineBk) = False Then
+        If loadFileXML(EnmDBObjectType.Common, "commoninfo", iLogPath, wCommonXML) = False Then
             GoTo Catch_Exception
         End If
 
         Dim wCommonDefine = New typCommonInfo(iSettings)
 
-        If getCommonXML(wCommonDefineBk, iLogPath, wCommonDefine) = False Then
+        If getCommonXML(wCommonXML, iLogPath, wCommonDefine) = False Then
             GoTo Catch_Exception
         End If
 
@@ -135,7 +135,7 @@ Module modOutputExcel
             End If
         Next
 
-        Dim wCovVersion As String = ""
+        Dim wTableInfoXML As String = ""
 
         ' The template is closed without saving so that every table below reopens it unchanged.
         objbookoutput.Close(False)
@@ -170,8 +170,8 @@ Module modOutputExcel
 
                     Call writeLog(iLogPath, "  " & wRow("objid").ToString(), True)
 
-                    If loadFileXML(EnmDBObjectType.Table, wRow("objid"), iLogPath, wCovVersion) = True Then
-                        If getTableDataTable(iSettings, wCovVersion, iLogPath, tableDt) = True Then
+                    If loadFileXML(EnmDBObjectType.Table, wRow("objid"), iLogPath, wTableInfoXML) = True Then
+                        If getTableDataTable(iSettings, wTableInfoXML, iLogPath, tableDt) = True Then
                             Call creTableXML_HTML(wRow, EnmOutType.EXCEL, tableDt, wCommonDefine, "", "", "", {}, iSettings, iLogPath, wLinkSheetName, wSheetNum, {}, strTableinfo)
                             objxmlmap = objbookoutput.XmlMaps("tableinfo")
                             objxmlmap.AdjustColumnWidth = False
@@ -185,17 +185,17 @@ Module modOutputExcel
                             ' Excel sheet names are limited to 31 characters.
                             If wRow("objid").ToString.Length > 30 Then
                                 '31文字以上はExcelシートのタブの文字数オーバーになるため30文字とする
-                                wTargetPath = Mid(wRow("objid"), 1, 30)
+                                wSheetName = Mid(wRow("objid"), 1, 30)
                             Else
-                                wTargetPath = wRow("objid")
+                                wSheetName = wRow("objid")
                             End If
 
-                            objworkbook.Worksheets(objworkbook.Worksheets.Count).Name = retUpperLower(wTargetPath, iSettings.IdUpperLower)
-                            wTabSheetName = wTargetPath
+                            objworkbook.Worksheets(objworkbook.Worksheets.Count).Name = retUpperLower(wSheetName, iSettings.IdUpperLower)
+                            wTabSheetName = wSheetName
 
                             ' The link row is offset by 2. The first table (wSheetNum = 1) is
                             ' linked from C3.
-                            Call creTableSheetLink("C" & (wSheetNum + 2).ToString, objworkbook, retUpperLower(wTargetPath, iSettings.IdUpperLower),
+                            Call creTableSheetLink("C" & (wSheetNum + 2).ToString, objworkbook, retUpperLower(wSheetName, iSettings.IdUpperLower),
                                     retUpperLower(wRow("objid"), iSettings.IdUpperLower), iLogPath)
 
                             wSheetNum = wSheetNum + 1
