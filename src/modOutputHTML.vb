@@ -37,7 +37,7 @@ Module modOutputHTML
         Dim wTiming As String = ""
         Dim wFuncProcInfoXML As String = ""
 
-        Dim wRegTag As String = ""
+        Dim wFilePath As String = ""
         Dim wImportData As String = ""
         Dim wLogoExt As String = ""
         Dim wTablesFilePath As String = ""
@@ -66,10 +66,10 @@ Module modOutputHTML
 
         If iSettings.FileBackupSw = True Then '出力キャッチファイルのバックアップ
             Call writeLog(iLogPath, "html backup")
-            wRegTag = pCurrentPath & ".\..\output\wwwdir\dbdef\js\data.js"
+            wFilePath = pCurrentPath & ".\..\output\wwwdir\dbdef\js\data.js"
             ' data.js exists only after an earlier run, so the existing dbdef folder is copied to
             ' a timestamped backup before the folders below are cleared.
-            If File.Exists(wRegTag) = True Then
+            If File.Exists(wFilePath) = True Then
                 Call writeLog(iLogPath, "html backup")
                 My.Computer.FileSystem.CopyDirectory(pCurrentPath & ".\..\output\wwwdir\dbdef\", pCurrentPath & ".\..\output\backup\wwwdir\" & Format(Now(), "yyyy-MM-dd_HH-mm-ss") & "_dbdef\")
             End If
@@ -77,20 +77,20 @@ Module modOutputHTML
 
         If getProcStatus() = "0" Then Throw New Exception(C_PROCESS_STOP_MSG)
 
-        wRegTag = pCurrentPath & ".\..\output\wwwdir\dbdef\index.html"
+        wFilePath = pCurrentPath & ".\..\output\wwwdir\dbdef\index.html"
         ' index.html is written from resources only when it is missing, so an existing one is kept
         ' across runs.
-        If File.Exists(wRegTag) = False Then
+        If File.Exists(wFilePath) = False Then
             If pCommandLineArg = "taltetradatabasedefine6789" Then
                 wImportData = My.Resources.index_sp
             Else
                 wImportData = My.Resources.index
             End If
-            wRegTag = pCurrentPath & ".\..\output\wwwdir\dbdef\index.html"
-            If File.Exists(wRegTag) = True Then
-                File.Delete(wRegTag)
+            wFilePath = pCurrentPath & ".\..\output\wwwdir\dbdef\index.html"
+            If File.Exists(wFilePath) = True Then
+                File.Delete(wFilePath)
             End If
-            Call File.WriteAllText(wRegTag, wImportData)
+            Call File.WriteAllText(wFilePath, wImportData)
         End If
 
         '出力フォルダ内の既存ファイルを削除
@@ -109,15 +109,15 @@ Module modOutputHTML
 
         If getProcStatus() = "0" Then Throw New Exception(C_PROCESS_STOP_MSG)
 
-        wRegTag = pCurrentPath & ".\..\output\wwwdir\dbdef\js\pagetitle.js"
-        If File.Exists(wRegTag) = True Then
-            Call File.Delete(wRegTag)
+        wFilePath = pCurrentPath & ".\..\output\wwwdir\dbdef\js\pagetitle.js"
+        If File.Exists(wFilePath) = True Then
+            Call File.Delete(wFilePath)
         End If
         ' With no title set, the page title falls back to the fixed text plus C_VERSION.
         If iSettings.HtmlPageTitle = "" Then
-            Call writeLog(wRegTag, "document.title = 'Database Define " & C_VERSION & "';", False)
+            Call writeLog(wFilePath, "document.title = 'Database Define " & C_VERSION & "';", False)
         Else
-            Call writeLog(wRegTag, "document.title = '" & iSettings.HtmlPageTitle.Replace("\", "\\").Replace("'", "\'") & "';", False)
+            Call writeLog(wFilePath, "document.title = '" & iSettings.HtmlPageTitle.Replace("\", "\\").Replace("'", "\'") & "';", False)
         End If
 
         wOutFilePath = pCurrentPath & ".\..\output\wwwdir\dbdef\js\data.js"
@@ -245,8 +245,8 @@ Module modOutputHTML
                         If creXML2HTML(wIdxListHTML, wImportData, iSettings, iLogPath, wDBInfoHTML) = False Then
                             creDatabaseInfoHTML = False : GoTo BC_EXIT
                         End If
-                        wRegTag = pCurrentPath & ".\..\output\wwwdir\dbdef\entity_idx\" & wOutObjRec_1("objid").ToString.ToUpper & ".html"
-                        Call writeLog(wRegTag, wDBInfoHTML, False)
+                        wFilePath = pCurrentPath & ".\..\output\wwwdir\dbdef\entity_idx\" & wOutObjRec_1("objid").ToString.ToUpper & ".html"
+                        Call writeLog(wFilePath, wDBInfoHTML, False)
                     End If
 
                     '制約定義情報xml処理 
@@ -266,8 +266,8 @@ Module modOutputHTML
                         If creXML2HTML(wFkeyListHTML, wImportData, iSettings, iLogPath, wDBInfoHTML) = False Then
                             creDatabaseInfoHTML = False : GoTo BC_EXIT
                         End If
-                        wRegTag = pCurrentPath & ".\..\output\wwwdir\dbdef\entity_fk\" & wOutObjRec_1("objid").ToString.ToUpper & ".html"
-                        Call writeLog(wRegTag, wDBInfoHTML, False)
+                        wFilePath = pCurrentPath & ".\..\output\wwwdir\dbdef\entity_fk\" & wOutObjRec_1("objid").ToString.ToUpper & ".html"
+                        Call writeLog(wFilePath, wDBInfoHTML, False)
 
                         Call creTestOutFileXML(EnmDBObjectType.ForeignKey, wOutObjRec_1("objid"), wFkeyListHTML, "old_")
 
@@ -295,8 +295,8 @@ Module modOutputHTML
                             End If
 
                             wSQL_rend = addTagTableLink(addTagForReservedWord(wSQL_src), wOutObj)
-                            wRegTag = pCurrentPath & ".\..\output\wwwdir\dbdef\entity_view\" & wOutObjRec_1("objid").ToString.ToUpper & ".html"
-                            Call writeLog(wRegTag, repHTML(wDBInfoHTML, "view", wSQL_rend), False)
+                            wFilePath = pCurrentPath & ".\..\output\wwwdir\dbdef\entity_view\" & wOutObjRec_1("objid").ToString.ToUpper & ".html"
+                            Call writeLog(wFilePath, repHTML(wDBInfoHTML, "view", wSQL_rend), False)
                             ' The view XML must contain viewinfo/header/usetablelist. Otherwise
                             ' Item(0) is Nothing and the run ends in the error handler.
                             wXMLOPJ1.InnerXml = wViewInfoHTML
@@ -341,8 +341,8 @@ Module modOutputHTML
                             If creXML2HTML(wTriggerListHeadHTML, wImportData, iSettings, iLogPath, wDBInfoHTML) = False Then
                                 creDatabaseInfoHTML = False : GoTo BC_EXIT
                             End If
-                            wRegTag = pCurrentPath & ".\..\output\wwwdir\dbdef\entity_trig\" & wOutObjRec_1("objid").ToString.ToUpper & ".html"
-                            Call writeLog(wRegTag, wDBInfoHTML, False)
+                            wFilePath = pCurrentPath & ".\..\output\wwwdir\dbdef\entity_trig\" & wOutObjRec_1("objid").ToString.ToUpper & ".html"
+                            Call writeLog(wFilePath, wDBInfoHTML, False)
 
                             wImportData = My.Resources.TriggerInfo_sub
                             For Each wTriggerInfoHTMLRec In wTriggerInfoHTML
@@ -358,8 +358,8 @@ Module modOutputHTML
                                 wSQL_rend = addTagTableLink(addTagForReservedWord(WebUtility.HtmlEncode(wTriggerInfoHTMLRec.sTriggerSrc)), wOutObj, "main")
                                 wTriggerInfoHTMLRec.sTriggerSrc = wSQL_rend
                                 '出力処理
-                                wRegTag = pCurrentPath & ".\..\output\wwwdir\dbdef\entity_trig\" & wOutObjRec_1("objid").ToString.ToUpper & "." & wTriggerInfoHTMLRec.sTriggerId.ToUpper & ".html"
-                                Call writeLog(wRegTag, repHTML(wDBInfoHTML, "trigger", wSQL_rend), False)
+                                wFilePath = pCurrentPath & ".\..\output\wwwdir\dbdef\entity_trig\" & wOutObjRec_1("objid").ToString.ToUpper & "." & wTriggerInfoHTMLRec.sTriggerId.ToUpper & ".html"
+                                Call writeLog(wFilePath, repHTML(wDBInfoHTML, "trigger", wSQL_rend), False)
 
                                 wXMLOPJ1.InnerXml = wTriggerListHeadHTML
                                 wUseTablelist = wXMLOPJ1.DocumentElement.SelectNodes("//triggerinfosub").Item(0).SelectNodes("header").Item(0) _
@@ -397,10 +397,10 @@ Module modOutputHTML
 
                         Call writeLog(iLogPath, "    table html create")
 
-                        wRegTag = pCurrentPath & ".\..\output\tablexml\" & wOutObjRec_1("objid").ToUpper & ".xml"
+                        wFilePath = pCurrentPath & ".\..\output\tablexml\" & wOutObjRec_1("objid").ToUpper & ".xml"
 
                         wColListHTML = ""
-                        If File.Exists(wRegTag) = True Then
+                        If File.Exists(wFilePath) = True Then
                             If creTableXML_HTML(wOutObjRec_1, EnmOutType.HTML, wTableRec, wTypCommonInfo, wIdxInfoXML, wFkeyInfoXML, wViewInfoXML, wTriggerInfoHTML, iSettings, iLogPath, wOutFilePath, wIdx, wViewInfoALL, wColListHTML) = False Then
                                 creDatabaseInfoHTML = False
                             End If
@@ -410,8 +410,8 @@ Module modOutputHTML
                             If creXML2HTML(wColListHTML, wImportData, iSettings, iLogPath, wDBInfoHTML) = False Then
                                 creDatabaseInfoHTML = False : GoTo BC_EXIT
                             End If
-                            wRegTag = pCurrentPath & ".\..\output\wwwdir\dbdef\entity\" & wOutObjRec_1("objid").ToString.ToUpper & ".html"
-                            Call writeLog(wRegTag, wDBInfoHTML, False)
+                            wFilePath = pCurrentPath & ".\..\output\wwwdir\dbdef\entity\" & wOutObjRec_1("objid").ToString.ToUpper & ".html"
+                            Call writeLog(wFilePath, wDBInfoHTML, False)
                             Call writeLog(wOutFilePath, ",'" & wIdx.ToString & "," &
                             WebUtility.HtmlEncode(wOutObjRec_1("objid")) & "," &
                             WebUtility.HtmlEncode(encodeCSV(wOutObjRec_1("objname"), False)) & "," &
@@ -445,74 +445,74 @@ Module modOutputHTML
             Call writeLog(iLogPath, "func/proc html output")
 
             Dim wFuncProcList As DataTable = getInitTableList()
-            Dim wOutObjRec_3 As DataRow
-            For Each wOutObjRec_2 As DataRow In wTypCommonInfo.ObjectList.Rows
+            Dim wNewRec As DataRow
+            For Each wObjectRec As DataRow In wTypCommonInfo.ObjectList.Rows
                 ' Only the object types listed here are treated as functions or procedures.
-                If wOutObjRec_2("objtypeno") = "10" Or wOutObjRec_2("objtypeno") = "11" Or
-                   wOutObjRec_2("objtypeno") = "12" Or wOutObjRec_2("objtypeno") = "14" Then
-                    wOutObjRec_3 = wFuncProcList.NewRow
-                    wOutObjRec_3("objid") = wOutObjRec_2("objid")
-                    wOutObjRec_3("objname") = wOutObjRec_2("objname")
-                    wOutObjRec_3("objcomment") = wOutObjRec_2("objcomment")
-                    wOutObjRec_3("tag") = wOutObjRec_2("tag")
-                    wOutObjRec_3("schema") = wOutObjRec_2("schema")
-                    wOutObjRec_3("objtypeno") = wOutObjRec_2("objtypeno")
-                    wOutObjRec_3("primarykeyid") = wOutObjRec_2("primarykeyid")
-                    wOutObjRec_3("addtableflg") = wOutObjRec_2("addtableflg")
-                    wOutObjRec_3("orgobjid") = wOutObjRec_2("orgobjid")
-                    wOutObjRec_3("exist_idx") = "0"
-                    wOutObjRec_3("exist_fk") = "0"
-                    wOutObjRec_3("exist_tr") = "0"
-                    wFuncProcList.Rows.Add(wOutObjRec_3)
+                If wObjectRec("objtypeno") = "10" Or wObjectRec("objtypeno") = "11" Or
+                   wObjectRec("objtypeno") = "12" Or wObjectRec("objtypeno") = "14" Then
+                    wNewRec = wFuncProcList.NewRow
+                    wNewRec("objid") = wObjectRec("objid")
+                    wNewRec("objname") = wObjectRec("objname")
+                    wNewRec("objcomment") = wObjectRec("objcomment")
+                    wNewRec("tag") = wObjectRec("tag")
+                    wNewRec("schema") = wObjectRec("schema")
+                    wNewRec("objtypeno") = wObjectRec("objtypeno")
+                    wNewRec("primarykeyid") = wObjectRec("primarykeyid")
+                    wNewRec("addtableflg") = wObjectRec("addtableflg")
+                    wNewRec("orgobjid") = wObjectRec("orgobjid")
+                    wNewRec("exist_idx") = "0"
+                    wNewRec("exist_fk") = "0"
+                    wNewRec("exist_tr") = "0"
+                    wFuncProcList.Rows.Add(wNewRec)
                 End If
-            Next wOutObjRec_2
+            Next wObjectRec
 
             Dim wOutObjRec2 = getInitTableList()
-            Dim wOutObjRec2_1 As DataTable = orderFuncProcList(wFuncProcList)
+            Dim wOrderedFuncProcList As DataTable = orderFuncProcList(wFuncProcList)
             Dim wSRCData As String = ""
-            For Each wOutObjRec2_2 As DataRow In wOutObjRec2_1.Rows
+            For Each wFuncProcRec As DataRow In wOrderedFuncProcList.Rows
 
-                wOutObjRec2_2("objid") = retUpperLower(wOutObjRec2_2("objid"), iSettings.IdUpperLower)
-                If wOutObjRec2_2("objid").ToUpper = wOutObjRec2_2("objname").ToUpper Then
-                    wOutObjRec2_2("objname") = retUpperLower(wOutObjRec2_2("objname"), iSettings.IdUpperLower)
+                wFuncProcRec("objid") = retUpperLower(wFuncProcRec("objid"), iSettings.IdUpperLower)
+                If wFuncProcRec("objid").ToUpper = wFuncProcRec("objname").ToUpper Then
+                    wFuncProcRec("objname") = retUpperLower(wFuncProcRec("objname"), iSettings.IdUpperLower)
                 End If
-                If wOutObjRec2_2("objname") = "" Then
-                    wOutObjRec2_2("objname") = retUpperLower(wOutObjRec2_2("objid"), iSettings.IdUpperLower)
+                If wFuncProcRec("objname") = "" Then
+                    wFuncProcRec("objname") = retUpperLower(wFuncProcRec("objid"), iSettings.IdUpperLower)
                 End If
-                Call writeLog(iLogPath, "  " & wOutObjRec2_2("objid").ToUpper)
-                wRegTag = pCurrentPath & ".\..\output\srcxml\" & wOutObjRec2_2("objid").ToUpper & ".xml"
+                Call writeLog(iLogPath, "  " & wFuncProcRec("objid").ToUpper)
+                wFilePath = pCurrentPath & ".\..\output\srcxml\" & wFuncProcRec("objid").ToUpper & ".xml"
 
                 wFuncProcInfoXML = ""
                 wViewInfoHTML = ""
 
-                If loadFileXML(wOutObjRec2_2("objtypeno"), wOutObjRec2_2("objid"), iLogPath, wSRCData) = True Then
+                If loadFileXML(wFuncProcRec("objtypeno"), wFuncProcRec("objid"), iLogPath, wSRCData) = True Then
 
-                    Dim wFuncProcCsvCols As clsSubInfo.FuncProcCsvCols = pSubInfo.getFuncProcInfo(wOutObjRec2_2("objid"))
+                    Dim wFuncProcCsvCols As clsSubInfo.FuncProcCsvCols = pSubInfo.getFuncProcInfo(wFuncProcRec("objid"))
                     ' A CSV entry overrides the name. With a blank CSV name, ColComentToName can
                     ' use the object comment, and the id is the last fallback. Comment and tag are
                     ' always taken from the entry, even when blank.
                     If wFuncProcCsvCols.Id <> "" Then
                         If wFuncProcCsvCols.Name.Trim = "" Then
-                            If iSettings.ColComentToName = True AndAlso wOutObjRec2_2("objcomment").Trim <> "" Then
-                                wOutObjRec2_2("objname") = wOutObjRec2_2("objcomment").Trim
+                            If iSettings.ColComentToName = True AndAlso wFuncProcRec("objcomment").Trim <> "" Then
+                                wFuncProcRec("objname") = wFuncProcRec("objcomment").Trim
                             End If
                         Else
-                            wOutObjRec2_2("objname") = wFuncProcCsvCols.Name
+                            wFuncProcRec("objname") = wFuncProcCsvCols.Name
                         End If
-                        If wOutObjRec2_2("objname").Trim = "" Then
-                            wOutObjRec2_2("objname") = wOutObjRec2_2("objid")
+                        If wFuncProcRec("objname").Trim = "" Then
+                            wFuncProcRec("objname") = wFuncProcRec("objid")
                         End If
-                        wOutObjRec2_2("objcomment") = wFuncProcCsvCols.Comment
-                        wOutObjRec2_2("tag") = wFuncProcCsvCols.Tag
+                        wFuncProcRec("objcomment") = wFuncProcCsvCols.Comment
+                        wFuncProcRec("tag") = wFuncProcCsvCols.Tag
                     End If
 
-                    If creFuncProcXML_HTML(wSRCData, wOutObjRec2_2, wTypCommonInfo, iSettings, iLogPath, wFuncProcInfoXML, wSQL_src_SRCHead, wSQL_src_SRC) = False Then
+                    If creFuncProcXML_HTML(wSRCData, wFuncProcRec, wTypCommonInfo, iSettings, iLogPath, wFuncProcInfoXML, wSQL_src_SRCHead, wSQL_src_SRC) = False Then
                         creDatabaseInfoHTML = False
                     End If
                     ' The already-encoded header and body are joined here, before the next lines replace
                     ' both variables with rendered HTML.
                     wReadCSV_TabReplace = wSQL_src_SRCHead & wSQL_src_SRC
-                    Call creTestOutFileXML(wOutObjRec2_2("objtypeno"), wOutObjRec2_2("objid"), wFuncProcInfoXML, "html_")
+                    Call creTestOutFileXML(wFuncProcRec("objtypeno"), wFuncProcRec("objid"), wFuncProcInfoXML, "html_")
 
                     wDBInfoHTML = ""
 
@@ -529,36 +529,36 @@ Module modOutputHTML
                     wDBInfoHTML = repHTML(wDBInfoHTML, "srcheader", wSQL_src_SRCHead)
                     wDBInfoHTML = repHTML(wDBInfoHTML, "src", wSQL_src_SRC)
 
-                    wRegTag = pCurrentPath & ".\..\output\wwwdir\dbdef\db_src\" & wOutObjRec2_2("objid").ToString.ToUpper & ".html"
-                    Call writeLog(wRegTag, wDBInfoHTML, False)
+                    wFilePath = pCurrentPath & ".\..\output\wwwdir\dbdef\db_src\" & wFuncProcRec("objid").ToString.ToUpper & ".html"
+                    Call writeLog(wFilePath, wDBInfoHTML, False)
 
                     wXMLOPJ1.InnerXml = wFuncProcInfoXML
                     wUseTablelist = wXMLOPJ1.DocumentElement.SelectNodes("//srcinfo").Item(0).SelectNodes("header").Item(0) _
                                                             .SelectNodes("usetablelist").Item(0).InnerText
                     If wUseTablelist.Trim <> "" Then
-                        wUseTableStrList = wUseTableStrList & vbCrLf & ",'" & wIdx.ToString & "," & wOutObjRec2_2("objid") & "," & wUseTablelist & "'"
+                        wUseTableStrList = wUseTableStrList & vbCrLf & ",'" & wIdx.ToString & "," & wFuncProcRec("objid") & "," & wUseTablelist & "'"
                     End If
 
                     Call writeLog(wOutFilePath, ",'" & wIdx.ToString & "," &
-                        WebUtility.HtmlEncode(wOutObjRec2_2("objid")) & "," &
+                        WebUtility.HtmlEncode(wFuncProcRec("objid")) & "," &
                         encodeCSV(wReadCSV_TabReplace, True) & "," &
-                        WebUtility.HtmlEncode(encodeCSV(wOutObjRec2_2("objname"), True)) & "," &
-                        WebUtility.HtmlEncode(encodeCSV(wOutObjRec2_2("objcomment"), True)) & "," &
-                        WebUtility.HtmlEncode(encodeCSV(wOutObjRec2_2("tag"), True)) & ",'", False)
+                        WebUtility.HtmlEncode(encodeCSV(wFuncProcRec("objname"), True)) & "," &
+                        WebUtility.HtmlEncode(encodeCSV(wFuncProcRec("objcomment"), True)) & "," &
+                        WebUtility.HtmlEncode(encodeCSV(wFuncProcRec("tag"), True)) & ",'", False)
 
                     Call writeLog(wTablesFilePath, ",'" & wIdx.ToString & "," &
-                    WebUtility.HtmlEncode(wOutObjRec2_2("objid")) & "," &
-                    WebUtility.HtmlEncode(encodeCSV(wOutObjRec2_2("objname"), False)) & "," &
-                    WebUtility.HtmlEncode(encodeCSV(wOutObjRec2_2("objcomment"), False)) & "," &
-                    WebUtility.HtmlEncode(encodeCSV(wOutObjRec2_2("tag"), False)) & "," &
-                    WebUtility.HtmlEncode(wOutObjRec2_2("schema")) & "," &
-                    wOutObjRec2_2("objtypeno") & ",'", False)
+                    WebUtility.HtmlEncode(wFuncProcRec("objid")) & "," &
+                    WebUtility.HtmlEncode(encodeCSV(wFuncProcRec("objname"), False)) & "," &
+                    WebUtility.HtmlEncode(encodeCSV(wFuncProcRec("objcomment"), False)) & "," &
+                    WebUtility.HtmlEncode(encodeCSV(wFuncProcRec("tag"), False)) & "," &
+                    WebUtility.HtmlEncode(wFuncProcRec("schema")) & "," &
+                    wFuncProcRec("objtypeno") & ",'", False)
 
                     ' Function and procedure numbers continue after the last table number in the
                     ' same sequence.
                     wIdx = wIdx + 1
                 End If
-            Next wOutObjRec2_2
+            Next wFuncProcRec
         End If
 
         If getProcStatus() = "0" Then Throw New Exception(C_PROCESS_STOP_MSG)
@@ -621,13 +621,13 @@ Module modOutputHTML
         wImportData = My.Resources.CodeInfo
         ' A failure here only skips the code list page; it does not change the result.
         If creXML2HTML(wDBInfoHTML, wImportData, iSettings, iLogPath, wDBInfoHTML) = True Then
-            wRegTag = pCurrentPath & ".\..\output\wwwdir\dbdef\other\CodeInfo.html"
-            Call writeLog(wRegTag, wDBInfoHTML, False)
+            wFilePath = pCurrentPath & ".\..\output\wwwdir\dbdef\other\CodeInfo.html"
+            Call writeLog(wFilePath, wDBInfoHTML, False)
         End If
 
-        wRegTag = pCurrentPath & ".\..\output\wwwdir\dbdef\js\environment.js"
-        If File.Exists(wRegTag) = True Then
-            Call File.Delete(wRegTag)
+        wFilePath = pCurrentPath & ".\..\output\wwwdir\dbdef\js\environment.js"
+        If File.Exists(wFilePath) = True Then
+            Call File.Delete(wFilePath)
         End If
         Dim wFooterHeight As Long
         ' The footer height is 48 only when the command-line argument equals the fixed value
@@ -637,9 +637,9 @@ Module modOutputHTML
         Else
             wFooterHeight = 0
         End If
-        Call writeLog(wRegTag, "const footerH = " & wFooterHeight.ToString & ";", False)
+        Call writeLog(wFilePath, "const footerH = " & wFooterHeight.ToString & ";", False)
         ' A new value on every run, for use by the pages against cached scripts.
-        Call writeLog(wRegTag, "const C_CACHE_BUST = """ & Format(Now, "yyyyMMddHHmmss") & """;", False)
+        Call writeLog(wFilePath, "const C_CACHE_BUST = """ & Format(Now, "yyyyMMddHHmmss") & """;", False)
         wLogoExt = IO.Path.GetExtension(iSettings.LogoPicFilePath)
         wReadCSV_TabReplace = "const C_LOGO_PIC_FILE = """
         ' The logo is copied as "logo" plus its own extension, for example "a.png" becomes
@@ -650,18 +650,18 @@ Module modOutputHTML
         Else
             wReadCSV_TabReplace = wReadCSV_TabReplace & """;"
         End If
-        Call writeLog(wRegTag, wReadCSV_TabReplace, False)
+        Call writeLog(wFilePath, wReadCSV_TabReplace, False)
 
         If iSettings.ReservedUpper = True Then
             wSQL_rend = My.Resources.sql_reserved_upper
         Else
             wSQL_rend = My.Resources.sql_reserved_lower
         End If
-        wRegTag = pCurrentPath & ".\..\output\wwwdir\dbdef\js\sql_reserved.js"
-        If File.Exists(wRegTag) = True Then
-            Call File.Delete(wRegTag)
+        wFilePath = pCurrentPath & ".\..\output\wwwdir\dbdef\js\sql_reserved.js"
+        If File.Exists(wFilePath) = True Then
+            Call File.Delete(wFilePath)
         End If
-        Call File.WriteAllText(wRegTag, wSQL_rend)
+        Call File.WriteAllText(wFilePath, wSQL_rend)
 
         Call pHtmlColor.outputCSS(pCurrentPath & ".\..\output\wwwdir\dbdef\css\define.css", iSettings.OutHTMLColor)
 
@@ -692,8 +692,8 @@ Err:
         Dim wFuncList() As DataRow, wTargetRec() As DataRow, wOutRec As DataRow
         ' Output order: first the objects named in the function/procedure CSV, in CSV order, then
         ' the rest in their input order. The exist_* flags are reset to "0".
-        For Each wCodeCsvCol As clsSubInfo.FuncProcCsvCols In pSubInfo.dFuncProcCsv
-            wTargetRec = iFuncProcList.Select("objid = '" & wCodeCsvCol.Id & "'")
+        For Each wFuncProcCsvCols As clsSubInfo.FuncProcCsvCols In pSubInfo.dFuncProcCsv
+            wTargetRec = iFuncProcList.Select("objid = '" & wFuncProcCsvCols.Id & "'")
             If wTargetRec.Length > 0 Then
                 wOutRec = wFuncProcListALL.NewRow
                 wOutRec("objid") = wTargetRec(0).Item("objid")
@@ -710,7 +710,7 @@ Err:
                 wOutRec("exist_tr") = "0"
                 wFuncProcListALL.Rows.Add(wOutRec)
             End If
-        Next wCodeCsvCol
+        Next wFuncProcCsvCols
 
         ' Only objects the CSV did not already place are appended here.
         For Each wRec1 In iFuncProcList.Rows
@@ -786,12 +786,12 @@ Err:
         ' Without the word file the list stays empty and the text is returned unchanged.
         If File.Exists(wHtmlSQLReserved) = True Then
 
-            For Each wDispRec In File.ReadLines(wHtmlSQLReserved)
+            For Each wLine In File.ReadLines(wHtmlSQLReserved)
 
-                If Trim(wDispRec) <> "" Then
+                If Trim(wLine) <> "" Then
                     '予約語一覧読込
                     ReDim Preserve wReservedWord(wReservedWordIdx)
-                    wReservedWord(wReservedWordIdx) = Trim(wDispRec)
+                    wReservedWord(wReservedWordIdx) = Trim(wLine)
                     wReservedWordIdx = wReservedWordIdx + 1
                 End If
             Next
