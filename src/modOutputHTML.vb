@@ -829,11 +829,9 @@ Err:
             Next wTailIdx
         Next wHeadIdx
 
-        Dim wTi1 As Integer
         '開始位置でソート
         For wTi = 0 To UBound(wIndexRec, 1) - 1
-            wTi1 = wTi
-            For wHi = wTi1 To UBound(wIndexRec, 1)
+            For wHi = wTi To UBound(wIndexRec, 1)
                 ' Sorts the matches by start position, highest first. Tags are then inserted from
                 ' the end of the text backwards, so each insertion only shifts text after it and
                 ' the positions still waiting stay valid.
@@ -925,10 +923,9 @@ Err:
         Next wTableRec
 
         '開始位置でソート
-        Dim wTi As Integer, wTi1 As Integer, wHi As Integer
+        Dim wTi As Integer, wHi As Integer
         For wTi = 0 To UBound(wIndexRec, 1) - 1
-            wTi1 = wTi
-            For wHi = wTi1 To UBound(wIndexRec, 1)
+            For wHi = wTi To UBound(wIndexRec, 1)
                 If CInt(wIndexRec(wTi)(0)) < CInt(wIndexRec(wHi)(0)) Then
                     wWork = wIndexRec(wTi)
                     wIndexRec(wTi) = wIndexRec(wHi)
