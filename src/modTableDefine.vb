@@ -1462,7 +1462,7 @@ End Function
         If File.Exists(sResPath) Then
             ' Only the last line is kept, so the final line written is the current status.
             For Each sLine As String In File.ReadLines(sResPath)
-                strResult = sLine.ToString
+                strResult = sLine
             Next
         End If
 
