@@ -731,23 +731,23 @@ End Function
         ' get "".
         Select Case iType.ToString
             Case "TABLE"
-                getDBObjectNo = CStr(1)
+                getDBObjectNo = CStr(EnmDBObjectType.Table)
             Case "TABLE SYN"
-                getDBObjectNo = CStr(2)
+                getDBObjectNo = CStr(EnmDBObjectType.TableSyn)
             Case "VIEW"
-                getDBObjectNo = CStr(3)
+                getDBObjectNo = CStr(EnmDBObjectType.View)
             Case "VIEW SYN"
-                getDBObjectNo = CStr(4)
+                getDBObjectNo = CStr(EnmDBObjectType.ViewSyn)
             Case "MVIEW"
-                getDBObjectNo = CStr(5)
+                getDBObjectNo = CStr(EnmDBObjectType.MView)
             Case "MVIEW SYN"
-                getDBObjectNo = CStr(6)
+                getDBObjectNo = CStr(EnmDBObjectType.MViewSyn)
             Case "INDEX"
-                getDBObjectNo = CStr(7)
+                getDBObjectNo = CStr(EnmDBObjectType.Index)
             Case "FK"
-                getDBObjectNo = CStr(8)
+                getDBObjectNo = CStr(EnmDBObjectType.ForeignKey)
             Case "TRIGGER"
-                getDBObjectNo = CStr(9)
+                getDBObjectNo = CStr(EnmDBObjectType.Trigger)
             Case Else
                 getDBObjectNo = ""
         End Select
