@@ -6,20 +6,20 @@ Public Class frmSubInfo
         'テーブル定義
         Dim Tbl As DataTable = getInitTableCsvData
 
-        Dim sews As DataRow = Nothing
-        sews = Tbl.NewRow()
-        sews("tableid") = "T0001"
-        sews("tablename") = "テーブル１"
-        sews("tablecomment") = "コメント１"
-        sews("tabletag") = "TAG1"
-        Tbl.Rows.Add(sews)
+        Dim dr As DataRow = Nothing
+        dr = Tbl.NewRow()
+        dr("tableid") = "T0001"
+        dr("tablename") = "テーブル１"
+        dr("tablecomment") = "コメント１"
+        dr("tabletag") = "TAG1"
+        Tbl.Rows.Add(dr)
 
-        sews = Tbl.NewRow()
-        sews("tableid") = "T0002"
-        sews("tablename") = "テーブル２"
-        sews("tablecomment") = "コメント２"
-        sews("tabletag") = "TAG2"
-        Tbl.Rows.Add(sews)
+        dr = Tbl.NewRow()
+        dr("tableid") = "T0002"
+        dr("tablename") = "テーブル２"
+        dr("tablecomment") = "コメント２"
+        dr("tabletag") = "TAG2"
+        Tbl.Rows.Add(dr)
 
 
         dgTable.DataSource = Tbl
