@@ -19,7 +19,7 @@ Public Class frmCSV
         Dim templeteResouce As Byte()
         Dim templeteFile As String
         Dim TableDefines As Object
-        Dim errMsg As String = ""
+        Dim backupMsg As String = ""
 
         folderDialog.Description = "CSVフォルダ選択"
         folderDialog.SelectedPath = pCurrentPath & ".\csv\"
@@ -47,7 +47,7 @@ Public Class frmCSV
                 Cursor.Current = Cursors.Default
                 Exit Sub
             End If
-            errMsg = vbNewLine & vbNewLine & "※以前のファイルはバックアップフォルダに退避しました"
+            backupMsg = vbNewLine & vbNewLine & "※以前のファイルはバックアップフォルダに退避しました"
         End If
 
 
@@ -72,7 +72,7 @@ Public Class frmCSV
         End If
 
         Cursor.Current = Cursors.Default
-        MessageBox.Show("設定ExcelファイルにCSV内容を取込みました" & vbNewLine & vbNewLine & "　" & getExcelSubFileName(False, False, False, True) & errMsg, "Excel生成", MessageBoxButtons.OK, MessageBoxIcon.Information)
+        MessageBox.Show("設定ExcelファイルにCSV内容を取込みました" & vbNewLine & vbNewLine & "　" & getExcelSubFileName(False, False, False, True) & backupMsg, "Excel生成", MessageBoxButtons.OK, MessageBoxIcon.Information)
         Exit Sub
 
 catchEx:
@@ -108,12 +108,12 @@ catchEx:
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
         On Error GoTo catchEx
         ' An empty selection gives a value of 0, which the check below rejects.
-        Dim inCastType As EnmInExcel = cmbInExcelClass.SelectedValue
+        Dim inExcelType As EnmInExcel = cmbInExcelClass.SelectedValue
         Dim templeteFile As String = getTableDefineExcelFileName(False, False, False, False)
         Dim backupMsg As String = ""
 
         'Classの選択がされていない場合はアラート
-        If inCastType < 1 Then
+        If inExcelType < 1 Then
             MessageBox.Show("Classを選択してください", "テンプレート定義書Excel出力", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             cmbInExcelClass.Select()
             Exit Sub
@@ -121,9 +121,9 @@ catchEx:
 
         ' Only A4V and A4H get an extension; any other value leaves the name bare, and the Select
         ' below then exits before anything is written.
-        If inCastType = EnmInExcel.A4V Then
+        If inExcelType = EnmInExcel.A4V Then
             templeteFile &= "_A4縦テンプレート.xlsx"
-        ElseIf inCastType = EnmInExcel.A4H Then
+        ElseIf inExcelType = EnmInExcel.A4H Then
             templeteFile &= "_A4横テンプレート.xlsx"
         End If
 
@@ -134,7 +134,7 @@ catchEx:
         End If
 
         Dim templeteResouce As Byte()
-        Select Case inCastType
+        Select Case inExcelType
             Case EnmInExcel.A4V
                 templeteResouce = My.Resources.DatabaseDefineTemplete_a4v_01
             Case EnmInExcel.A4H
