@@ -446,14 +446,14 @@ Partial Public Class frmSettings
                     blnERR = True
                 End If
 
-                If WK_Settings.Port = 3306 Then
-                    nudPort.Value = 3306
+                If WK_Settings.Port = C_PORT_MYSQL Then
+                    nudPort.Value = C_PORT_MYSQL
                 End If
-                If WK_Settings.Port = 5432 Then
-                    nudPort.Value = 5432
+                If WK_Settings.Port = C_PORT_POSTGRESQL Then
+                    nudPort.Value = C_PORT_POSTGRESQL
                 End If
-                If WK_Settings.Port = 1521 Then
-                    nudPort.Value = 1521
+                If WK_Settings.Port = C_PORT_ORACLE Then
+                    nudPort.Value = C_PORT_ORACLE
                 End If
 
                 ' Only zero counts as a missing port. Any other value passes.
@@ -553,8 +553,8 @@ Partial Public Class frmSettings
                     blnERR = True
                 End If
 
-                If WK_Settings.Port = 1433 Then
-                    nudPort.Value = 1433
+                If WK_Settings.Port = C_PORT_SQLSERVER Then
+                    nudPort.Value = C_PORT_SQLSERVER
                 End If
 
                 If WK_Settings.Port = 0 Then
@@ -564,7 +564,7 @@ Partial Public Class frmSettings
                     nudPort.BackColor = C_ERR_BKCOLOR
                     ' On a zero port the field is also reset to 1433, but the error still blocks
                     ' saving.
-                    nudPort.Value = 1433
+                    nudPort.Value = C_PORT_SQLSERVER
                     blnERR = True
                 End If
 
@@ -586,8 +586,8 @@ Partial Public Class frmSettings
                     blnERR = True
                 End If
 
-                If WK_Settings.Port = 1433 Then
-                    nudPort.Value = 1433
+                If WK_Settings.Port = C_PORT_SQLSERVER Then
+                    nudPort.Value = C_PORT_SQLSERVER
                 End If
 
                 If WK_Settings.Port = 0 Then
@@ -841,19 +841,19 @@ err:
         combo.DisplayMember = "Key"
         combo.ValueMember = "Value"
 
-        dic(getDBName(EnmDB.MySQL)) = 1
-        dic(getDBName(EnmDB.PostgreSQL)) = 2
-        dic(getDBName(EnmDB.SQLite)) = 3
+        dic(getDBName(EnmDB.MySQL)) = CInt(EnmDB.MySQL)
+        dic(getDBName(EnmDB.PostgreSQL)) = CInt(EnmDB.PostgreSQL)
+        dic(getDBName(EnmDB.SQLite)) = CInt(EnmDB.SQLite)
         'DB2は非対応
-        dic(getDBName(EnmDB.Oracle)) = 5
-        dic(getDBName(EnmDB.OracleH)) = 6
-        dic(getDBName(EnmDB.SQLServerW)) = 7
-        dic(getDBName(EnmDB.SQLServer)) = 8
-        dic(getDBName(EnmDB.A5M2)) = 0
+        dic(getDBName(EnmDB.Oracle)) = CInt(EnmDB.Oracle)
+        dic(getDBName(EnmDB.OracleH)) = CInt(EnmDB.OracleH)
+        dic(getDBName(EnmDB.SQLServerW)) = CInt(EnmDB.SQLServerW)
+        dic(getDBName(EnmDB.SQLServer)) = CInt(EnmDB.SQLServer)
+        dic(getDBName(EnmDB.A5M2)) = CInt(EnmDB.A5M2)
 
         'EXCEL定義書
         If pExcelExits Then
-            dic(getDBName(EnmDB.Excel)) = 9
+            dic(getDBName(EnmDB.Excel)) = CInt(EnmDB.Excel)
         End If
 
         'コンボボックスに表示
@@ -878,11 +878,11 @@ err:
 
         ' These codes are a separate scale from the database type list. For example, SQLServer is
         ' 6 here but 8 there.
-        dic(getDBWebName(EnmDBWeb.MySQL)) = 1
-        dic(getDBWebName(EnmDBWeb.PostgreSQL)) = 2
-        dic(getDBWebName(EnmDBWeb.SQLite)) = 3
-        dic(getDBWebName(EnmDBWeb.Oracle)) = 5
-        dic(getDBWebName(EnmDBWeb.SQLServer)) = 6
+        dic(getDBWebName(EnmDBWeb.MySQL)) = CInt(EnmDBWeb.MySQL)
+        dic(getDBWebName(EnmDBWeb.PostgreSQL)) = CInt(EnmDBWeb.PostgreSQL)
+        dic(getDBWebName(EnmDBWeb.SQLite)) = CInt(EnmDBWeb.SQLite)
+        dic(getDBWebName(EnmDBWeb.Oracle)) = CInt(EnmDBWeb.Oracle)
+        dic(getDBWebName(EnmDBWeb.SQLServer)) = CInt(EnmDBWeb.SQLServer)
 
         'コンボボックスに表示
         combo.DataSource = New BindingSource(dic, Nothing)
@@ -903,9 +903,9 @@ err:
         combo.DisplayMember = "Key"
         combo.ValueMember = "Value"
 
-        dic(getInExcelName(EnmInExcel.A4H)) = 1
-        dic(getInExcelName(EnmInExcel.A4V)) = 2
-        dic(getInExcelName(EnmInExcel.A5M2)) = 3
+        dic(getInExcelName(EnmInExcel.A4H)) = CInt(EnmInExcel.A4H)
+        dic(getInExcelName(EnmInExcel.A4V)) = CInt(EnmInExcel.A4V)
+        dic(getInExcelName(EnmInExcel.A5M2)) = CInt(EnmInExcel.A5M2)
 
         'コンボボックスに表示
         combo.DataSource = New BindingSource(dic, Nothing)
