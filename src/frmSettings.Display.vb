@@ -23,8 +23,8 @@ Partial Public Class frmSettings
         Dim dic As New Dictionary(Of String, String)
         ' The color names come from the keys of HtmlColor. The tables behind them are not used
         ' here.
-        Dim xHtm As New clsHtmlColor
-        For Each itm As KeyValuePair(Of String, DataTable) In xHtm.HtmlColor
+        Dim wHtmlColor As New clsHtmlColor
+        For Each itm As KeyValuePair(Of String, DataTable) In wHtmlColor.HtmlColor
             dic(itm.Key) = itm.Key
         Next
 
@@ -509,17 +509,17 @@ Partial Public Class frmSettings
     ''' </summary>
     Private Sub tabSettings_DrawItem(sender As Object, e As DrawItemEventArgs) Handles tabSettings.DrawItem
         Dim sislectColor As SolidBrush        '選択されたタブ用の色
-        Dim fillColor As SolidBrush        '文字色用の色
+        Dim textColor As SolidBrush        '文字色用の色
         Dim font As Font          'タブごとの色設定
 
         If Me.tabSettings.SelectedIndex = e.Index Then
             '選択されているタブのインデックスと描画されているインデックスが同じ時            
             sislectColor = New SolidBrush(SystemColors.Menu)
-            fillColor = New SolidBrush(SystemColors.InfoText)
+            textColor = New SolidBrush(SystemColors.InfoText)
             font = New Font(Me.tabSettings.Font.FontFamily, Me.tabSettings.Font.Size, FontStyle.Bold)
         Else
             sislectColor = New SolidBrush(SystemColors.Menu)
-            fillColor = New SolidBrush(SystemColors.InfoText)
+            textColor = New SolidBrush(SystemColors.InfoText)
             font = New Font(Me.tabSettings.Font.FontFamily, Me.tabSettings.Font.Size, FontStyle.Regular)
         End If
         Dim sf As New StringFormat
@@ -530,10 +530,10 @@ Partial Public Class frmSettings
         'すべてのタブを塗りつぶす
         e.Graphics.FillRectangle(sislectColor, e.Bounds)
         '文字列を書く
-        e.Graphics.DrawString(Me.tabSettings.TabPages(e.Index).Text, font, fillColor, rctxt, sf)
+        e.Graphics.DrawString(Me.tabSettings.TabPages(e.Index).Text, font, textColor, rctxt, sf)
 
         sislectColor.Dispose()
-        fillColor.Dispose()
+        textColor.Dispose()
         font.Dispose()
         sf.Dispose()
     End Sub
