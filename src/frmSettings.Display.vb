@@ -53,10 +53,10 @@ Partial Public Class frmSettings
         Dim dic As New Dictionary(Of String, Integer)
         ' Display names are the dictionary keys, so they must be distinct; a repeated name would
         ' overwrite the earlier entry.
-        dic(getLogoModeName(EnmLogoModeLvl.None)) = 0
-        dic(getLogoModeName(EnmLogoModeLvl.Slowly)) = 1
-        dic(getLogoModeName(EnmLogoModeLvl.Normal)) = 2
-        dic(getLogoModeName(EnmLogoModeLvl.Fast)) = 3
+        dic(getLogoModeName(EnmLogoModeLvl.None)) = CInt(EnmLogoMode.None)
+        dic(getLogoModeName(EnmLogoModeLvl.Slowly)) = CInt(EnmLogoMode.Vibration)
+        dic(getLogoModeName(EnmLogoModeLvl.Normal)) = CInt(EnmLogoMode.Seesaw)
+        dic(getLogoModeName(EnmLogoModeLvl.Fast)) = CInt(EnmLogoMode.HeartBeat)
 
         combo.DataSource = New BindingSource(dic, Nothing)
         ' Nothing is preselected; dispSettings chooses the entry afterwards.
@@ -82,15 +82,15 @@ Partial Public Class frmSettings
                 ' With no animation the level list holds a single blank entry with the value -1.
                 dic("") = -1
             Case EnmLogoMode.Vibration
-                dic(getLogoModeLvlName(EnmLogoModeLvl.Slowly)) = 1
-                dic(getLogoModeLvlName(EnmLogoModeLvl.Normal)) = 2
-                dic(getLogoModeLvlName(EnmLogoModeLvl.Fast)) = 3
+                dic(getLogoModeLvlName(EnmLogoModeLvl.Slowly)) = CInt(EnmLogoModeLvl.Slowly)
+                dic(getLogoModeLvlName(EnmLogoModeLvl.Normal)) = CInt(EnmLogoModeLvl.Normal)
+                dic(getLogoModeLvlName(EnmLogoModeLvl.Fast)) = CInt(EnmLogoModeLvl.Fast)
                 ' Only Vibration offers the level 4 entry. Every other mode stops at 3.
-                dic(getLogoModeLvlName(EnmLogoModeLvl.Random)) = 4
+                dic(getLogoModeLvlName(EnmLogoModeLvl.Random)) = CInt(EnmLogoModeLvl.Random)
             Case Else
-                dic(getLogoModeLvlName(EnmLogoModeLvl.Slowly)) = 1
-                dic(getLogoModeLvlName(EnmLogoModeLvl.Normal)) = 2
-                dic(getLogoModeLvlName(EnmLogoModeLvl.Fast)) = 3
+                dic(getLogoModeLvlName(EnmLogoModeLvl.Slowly)) = CInt(EnmLogoModeLvl.Slowly)
+                dic(getLogoModeLvlName(EnmLogoModeLvl.Normal)) = CInt(EnmLogoModeLvl.Normal)
+                dic(getLogoModeLvlName(EnmLogoModeLvl.Fast)) = CInt(EnmLogoModeLvl.Fast)
         End Select
 
         combo.DataSource = New BindingSource(dic, Nothing)
