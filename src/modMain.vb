@@ -26,7 +26,6 @@ Module modMain
 
                 ' 所有権を得ることになったAbandonedMutexExceptionを捕える
             Catch ex As AbandonedMutexException
-                Dim exe As AbandonedMutexException = ex
 
                 ' The previous owner exited without releasing, but this thread still gets
                 ' ownership, so it counts as acquired and must be released below.
