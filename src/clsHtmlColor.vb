@@ -26,7 +26,7 @@ Public Class clsHtmlColor
         Dim dt As DataTable
 
         Dim workColData() As String = watColorData.Split({vbCrLf}, StringSplitOptions.None)
-        Dim workC As String
+        Dim workColorName As String
         Dim workTitleSet() As String = {}
         Dim workColorSet() As String = {}
         Dim workOneColorSet() As String = {}
@@ -39,14 +39,14 @@ Public Class clsHtmlColor
             workColorSet = workColData(nrow).Split({","}, StringSplitOptions.None)
 
             If workColorSet.Length = ncolm Then
-                workC = workColorSet(ncolm - 1)
+                workColorName = workColorSet(ncolm - 1)
                 For ncol As Long = 0 To 28
                     ReDim Preserve workOneColorSet(ncol)
                     workOneColorSet(ncol) = workColorSet(ncol).Replace(vbLf, "")
                 Next
                 dt = setColor(workTitleSet, workOneColorSet)
 
-                colorData.Add(workC, dt)
+                colorData.Add(workColorName, dt)
             End If
         Next
 
