@@ -53,10 +53,10 @@ Partial Public Class frmSettings
         Dim dic As New Dictionary(Of String, Integer)
         ' Display names are the dictionary keys, so they must be distinct; a repeated name would
         ' overwrite the earlier entry.
-        dic(getLogoModeName(EnmLogoModeLvl.None)) = CInt(EnmLogoMode.None)
-        dic(getLogoModeName(EnmLogoModeLvl.Slowly)) = CInt(EnmLogoMode.Vibration)
-        dic(getLogoModeName(EnmLogoModeLvl.Normal)) = CInt(EnmLogoMode.Seesaw)
-        dic(getLogoModeName(EnmLogoModeLvl.Fast)) = CInt(EnmLogoMode.HeartBeat)
+        dic(getLogoModeName(EnmLogoMode.None)) = CInt(EnmLogoMode.None)
+        dic(getLogoModeName(EnmLogoMode.Vibration)) = CInt(EnmLogoMode.Vibration)
+        dic(getLogoModeName(EnmLogoMode.Seesaw)) = CInt(EnmLogoMode.Seesaw)
+        dic(getLogoModeName(EnmLogoMode.HeartBeat)) = CInt(EnmLogoMode.HeartBeat)
 
         combo.DataSource = New BindingSource(dic, Nothing)
         ' Nothing is preselected; dispSettings chooses the entry afterwards.

@@ -798,19 +798,19 @@ End Function
     ' * 引数     ： 
     ' * 戻り値   ： 
     ' ********************************************************************************
-    Public Function getLogoModeName(iMode As EnmLogoModeLvl) As String
+    Public Function getLogoModeName(iMode As EnmLogoMode) As String
 
         getLogoModeName = ""
 
-        ' Random and any value not listed return "".
+        ' Any value not listed returns "".
         Select Case iMode
-            Case EnmLogoModeLvl.None
+            Case EnmLogoMode.None
                 getLogoModeName = "None"
-            Case EnmLogoModeLvl.Slowly
+            Case EnmLogoMode.Vibration
                 getLogoModeName = "Vibration"
-            Case EnmLogoModeLvl.Normal
+            Case EnmLogoMode.Seesaw
                 getLogoModeName = "Seesaw"
-            Case EnmLogoModeLvl.Fast
+            Case EnmLogoMode.HeartBeat
                 getLogoModeName = "HeartBeat"
         End Select
 
