@@ -16,7 +16,7 @@ Module modCreateXML
         Dim bRet As Boolean = False
         On Error GoTo catch_exception
 
-        Dim vRow As New DataTable
+        Dim vTbl As New DataTable
 
         Dim vXmlDoc As New XmlDocument
         Dim vXmlRoot As XmlElement = vXmlDoc.CreateElement("tableinfo")
@@ -39,7 +39,7 @@ Module modCreateXML
         Dim vXmlComment As XmlElement = vXmlDoc.CreateElement("comment")
         Dim vXmlSeq As XmlElement = vXmlDoc.CreateElement("seqopt")
 
-        vRow = iTableInfo.Item("tableinfo")
+        vTbl = iTableInfo.Item("tableinfo")
 
         vXmlRoot.AppendChild(vXmlHeader)
         vXmlHeader.AppendChild(vXmlTableName)
@@ -59,9 +59,9 @@ Module modCreateXML
         vXmlRoot.AppendChild(vXmlDetails)
 
         ' With no columns, an empty details element is still written.
-        If vRow.Rows.Count <> 0 Then
+        If vTbl.Rows.Count <> 0 Then
 
-            Dim vEnum As IEnumerator = vRow.Rows.GetEnumerator
+            Dim vEnum As IEnumerator = vTbl.Rows.GetEnumerator
             Do While vEnum.MoveNext = True
                 Dim vR As Object = vEnum.Current
 
@@ -567,7 +567,7 @@ catch_exception:
 
         Dim vjoin As String = ""
         Dim vC() As String = {}
-        Dim vCC() As clsSubInfo.CodeCsvCols
+        Dim vCodeInfo() As clsSubInfo.CodeCsvCols
 
         Dim vColName As String = ""
         Dim vColComment As String = ""
@@ -718,20 +718,20 @@ catch_exception:
                 vXmlDetail.AppendChild(vXmlColDefs)
                 ' Each coldefine and coldef_detail is created fresh, for the same reason as the
                 ' row elements above.
-                vCC = pSubInfo.getCodeInfo(iTableH.Item("objid"), vR.Item("id"))
+                vCodeInfo = pSubInfo.getCodeInfo(iTableH.Item("objid"), vR.Item("id"))
 
                 ' This test relies on getCodeInfo returning at least one element. An empty array
                 ' raises here and the whole table returns False. An empty Id in the first element
                 ' means the column has no code list. In that case one coldefine is written holding
                 ' only coldef_id with the fixed marker text, with no title and no details.
-                If vCC(0).Id = "" Then
+                If vCodeInfo(0).Id = "" Then
                     vXmlColDef = vXmlDoc.CreateElement("coldefine")
                     vXmlColDefId = vXmlDoc.CreateElement("coldef_id")
                     vXmlColDefId.InnerText = "XXXXXX"
                     vXmlColDef.AppendChild(vXmlColDefId)
                     vXmlColDefs.AppendChild(vXmlColDef)
                 Else
-                    For Each vCollist In vCC
+                    For Each vCollist In vCodeInfo
                         vXmlColDef = vXmlDoc.CreateElement("coldefine")
                         vXmlColDefId = vXmlDoc.CreateElement("coldef_id")
                         vXmlColDefTitle = vXmlDoc.CreateElement("coldef_title")
@@ -943,10 +943,10 @@ catch_exception:
 
         End If
 
-        Dim vC2() As String = {}
-        Dim vC3() As String = {}
-        Dim vC4() As String = {}
-        Dim vC5() As String = {}
+        Dim vViewIds() As String = {}
+        Dim vViewNames() As String = {}
+        Dim vViewObjTypeNos() As String = {}
+        Dim vViewFormulas() As String = {}
         Dim vView_LIST As String = ""
         Dim vCnt As Long = 0
         ' iAllViewInfos comes from GetViewInfoALL; each entry's usetablelist is a String array
@@ -963,21 +963,21 @@ catch_exception:
 
                     ' The four arrays grow together, so index vCnt points at the same view in
                     ' each.
-                    ReDim Preserve vC2(vCnt)
-                    ReDim Preserve vC3(vCnt)
-                    ReDim Preserve vC4(vCnt)
-                    ReDim Preserve vC5(vCnt)
+                    ReDim Preserve vViewIds(vCnt)
+                    ReDim Preserve vViewNames(vCnt)
+                    ReDim Preserve vViewObjTypeNos(vCnt)
+                    ReDim Preserve vViewFormulas(vCnt)
 
-                    vC2(vCnt) = vVInfo.Item("viewid") '項目ID
+                    vViewIds(vCnt) = vVInfo.Item("viewid") '項目ID
                     ' The view name is kept only when it differs from the view id, and is left
                     ' empty otherwise.
                     If vVInfo.Item("viewid") <> vVInfo.Item("viewname") Then
-                        vC3(vCnt) = vVInfo.Item("viewname") '項目名称（論理名）
+                        vViewNames(vCnt) = vVInfo.Item("viewname") '項目名称（論理名）
                     Else
-                        vC3(vCnt) = ""
+                        vViewNames(vCnt) = ""
                     End If
-                    vC4(vCnt) = vVInfo.Item("objtypeno")
-                    vC5(vCnt) = vVInfo.Item("viewformula")
+                    vViewObjTypeNos(vCnt) = vVInfo.Item("objtypeno")
+                    vViewFormulas(vCnt) = vVInfo.Item("viewformula")
 
                     vCnt = vCnt + 1
 
@@ -1006,9 +1006,9 @@ catch_exception:
             Dim vXmlVViewFormula As XmlElement
             vXmlVViewFormula = vXmlDoc.CreateElement("viewformula")
 
-            ' vCnt is reused as the loop index. UBound(vC5) is the last filled slot because the
+            ' vCnt is reused as the loop index. UBound(vViewFormulas) is the last filled slot because the
             ' arrays only grow inside the match above.
-            For vCnt = 0 To UBound(vC5)
+            For vCnt = 0 To UBound(vViewFormulas)
                 vXmlVDetail = vXmlDoc.CreateElement("detailV")
                 vXmlVViewId = vXmlDoc.CreateElement("viewid")
                 vXmlVViewFormula = vXmlDoc.CreateElement("viewformula")
@@ -1019,15 +1019,15 @@ catch_exception:
                 vXmlVDetail.AppendChild(vXmlVObjTypeNo)
                 vXmlVDetail.AppendChild(vXmlVViewFormula)
 
-                vXmlVViewId.InnerText = modCommon.retUpperLower(vC2(vCnt), iSettings.IdUpperLower)
+                vXmlVViewId.InnerText = modCommon.retUpperLower(vViewIds(vCnt), iSettings.IdUpperLower)
                 ' The kept view name is written only when ColNameToComment is set.
                 If iSettings.ColNameToComment Then
-                    vXmlVViewName.InnerText = vC3(vCnt)
+                    vXmlVViewName.InnerText = vViewNames(vCnt)
                 Else
                     vXmlVViewName.InnerText = ""
                 End If
-                vXmlVViewFormula.InnerText = vC5(vCnt)
-                vXmlVObjTypeNo.InnerText = vC4(vCnt)
+                vXmlVViewFormula.InnerText = vViewFormulas(vCnt)
+                vXmlVObjTypeNo.InnerText = vViewObjTypeNos(vCnt)
                 vXmlVRoot.AppendChild(vXmlVDetail)
             Next
             vXmlVwList.InnerText = vView_LIST
@@ -1043,7 +1043,7 @@ catch_exception:
         Else
             vXmlTrFg.InnerText = "1"
 
-            Dim vTriggervXmlId As XmlElement
+            Dim vTrXmlNode As XmlElement
             Dim vXmlTrRoot As XmlElement
             Dim vXmlTrDetail As XmlElement
             Dim vXmlTrId As XmlElement
@@ -1058,29 +1058,29 @@ catch_exception:
 
             ' Each sTriggerXML comes from creTriggerXML_HTML; only triggerid, triggername and
             ' createddl are taken from its header.
-            For Each iTriggerHTMLInfo As TypTriggerHTMLInfo In iTriggerXMLs
-                vTrXmlDoc.InnerXml = iTriggerHTMLInfo.sTriggerXML
-                vTriggervXmlId = vTrXmlDoc.DocumentElement.SelectNodes("//triggerinfosub").Item(0)
+            For Each vTriggerHTMLInfo As TypTriggerHTMLInfo In iTriggerXMLs
+                vTrXmlDoc.InnerXml = vTriggerHTMLInfo.sTriggerXML
+                vTrXmlNode = vTrXmlDoc.DocumentElement.SelectNodes("//triggerinfosub").Item(0)
 
 
-                vTriggervXmlId = CType(vTriggervXmlId, System.Xml.XmlElement).SelectNodes("header").Item(0)
+                vTrXmlNode = CType(vTrXmlNode, System.Xml.XmlElement).SelectNodes("header").Item(0)
 
                 vXmlTrDetail = vXmlDoc.CreateElement("detailT")
                 vXmlTrId = vXmlDoc.CreateElement("triggerid")
                 vXmlTrAllTrName = vXmlDoc.CreateElement("triggername")
                 vXmlTrDDL = vXmlDoc.CreateElement("createddl")
-                vXmlTrId.InnerText = modCommon.retUpperLower(vTriggervXmlId.SelectNodes("triggerid").Item(0).InnerText, iSettings.IdUpperLower)
+                vXmlTrId.InnerText = modCommon.retUpperLower(vTrXmlNode.SelectNodes("triggerid").Item(0).InnerText, iSettings.IdUpperLower)
                 ' Encoding the stored text and assigning it through InnerXml leaves each element's
                 ' text the same as in the sub-document. triggername therefore stays in its encoded
                 ' form and createddl stays plain.
-                vXmlTrAllTrName.InnerXml = WebUtility.HtmlEncode(vTriggervXmlId.SelectNodes("triggername").Item(0).InnerText)
-                vXmlTrDDL.InnerXml = WebUtility.HtmlEncode(vTriggervXmlId.SelectNodes("createddl").Item(0).InnerText)
+                vXmlTrAllTrName.InnerXml = WebUtility.HtmlEncode(vTrXmlNode.SelectNodes("triggername").Item(0).InnerText)
+                vXmlTrDDL.InnerXml = WebUtility.HtmlEncode(vTrXmlNode.SelectNodes("createddl").Item(0).InnerText)
                 vXmlTrDetail.AppendChild(vXmlTrId)
                 vXmlTrDetail.AppendChild(vXmlTrAllTrName)
                 vXmlTrDetail.AppendChild(vXmlTrDDL)
 
                 vXmlTrRoot.AppendChild(vXmlTrDetail)
-            Next iTriggerHTMLInfo
+            Next vTriggerHTMLInfo
 
             vXmlRoot.AppendChild(vXmlTrRoot)
         End If
@@ -1641,7 +1641,7 @@ catch_exception:
         Dim vUseTablList As XmlElement = vXmlDoc.CreateElement("usetablelist")
 
         vXmlDoc2.InnerXml = iInXML
-        For Each vEnum As Xml.XmlElement In CType(vXmlDoc2.DocumentElement.GetElementsByTagName("details").Item(0), System.Xml.XmlElement).SelectNodes("detail")
+        For Each vTriggerNode As Xml.XmlElement In CType(vXmlDoc2.DocumentElement.GetElementsByTagName("details").Item(0), System.Xml.XmlElement).SelectNodes("detail")
             ' Each trigger gets its own XmlDocument, so every sTriggerXML is a standalone document
             ' with root triggerinfosub. creTableXML_HTML reads these back through
             ' //triggerinfosub.
@@ -1670,8 +1670,8 @@ catch_exception:
             vXmlTriggerRootSubHeader.AppendChild(vXmlTrDDL)
             vXmlTriggerRootSubHeader.AppendChild(vUseTablList)
             vXmlTrTableId.InnerText = modCommon.retUpperLower(iTableH.Item("objid"), iSettings.IdUpperLower)
-            vXmlTrId.InnerText = modCommon.retUpperLower(vEnum.SelectNodes("triggerid").Item(0).InnerText, iSettings.IdUpperLower)
-            vTriggerInfo = pSubInfo.getTriggerInfo(iTableH.Item("objid"), vEnum.SelectNodes("triggerid").Item(0).InnerText)
+            vXmlTrId.InnerText = modCommon.retUpperLower(vTriggerNode.SelectNodes("triggerid").Item(0).InnerText, iSettings.IdUpperLower)
+            vTriggerInfo = pSubInfo.getTriggerInfo(iTableH.Item("objid"), vTriggerNode.SelectNodes("triggerid").Item(0).InnerText)
             ' Name and comment are stored encoded as text, so the sub-document holds them escaped
             ' twice in its serialized form.
             vXmlTrAllTrName.InnerText = WebUtility.HtmlEncode(vTriggerInfo.Name)
@@ -1679,19 +1679,19 @@ catch_exception:
             '20220119
             If vXmlDf_Tr_ID.InnerText = "" Then
                 ' defaulttrigger keeps only the first trigger's id after case conversion.
-                vXmlDf_Tr_ID.InnerText = modCommon.retUpperLower(vEnum.SelectNodes("triggerid").Item(0).InnerText, iSettings.IdUpperLower)
+                vXmlDf_Tr_ID.InnerText = modCommon.retUpperLower(vTriggerNode.SelectNodes("triggerid").Item(0).InnerText, iSettings.IdUpperLower)
             End If
             ' eventno must be numeric text, or CInt raises and the whole trigger document fails.
-            vXmlTrEventName.InnerText = getEvenName(CInt(vEnum.SelectNodes("eventno").Item(0).InnerText))
-            vXmlTrTiming.InnerText = vEnum.SelectNodes("timing").Item(0).InnerText
-            vXmlTrOrder.InnerText = vEnum.SelectNodes("order").Item(0).InnerText
+            vXmlTrEventName.InnerText = getEvenName(CInt(vTriggerNode.SelectNodes("eventno").Item(0).InnerText))
+            vXmlTrTiming.InnerText = vTriggerNode.SelectNodes("timing").Item(0).InnerText
+            vXmlTrOrder.InnerText = vTriggerNode.SelectNodes("order").Item(0).InnerText
             ' The stored source was encoded before being set as InnerText, so InnerText here still
             ' holds the encoded form. Assigning it through InnerXml parses the entities back, so
             ' this element and the DDL element below hold the plain trigger text. sTriggerSrc is
             ' therefore the plain DDL.
-            vXmlTrSource.InnerXml = vEnum.SelectNodes("source").Item(0).InnerText
-            vXmlTrDDL.InnerXml = vEnum.SelectNodes("createddl").Item(0).InnerText
-            vUseTablList.InnerText = modCommon.retUpperLower(vEnum.SelectNodes("usetablelist").Item(0).InnerText, iSettings.IdUpperLower)
+            vXmlTrSource.InnerXml = vTriggerNode.SelectNodes("source").Item(0).InnerText
+            vXmlTrDDL.InnerXml = vTriggerNode.SelectNodes("createddl").Item(0).InnerText
+            vUseTablList.InnerText = modCommon.retUpperLower(vTriggerNode.SelectNodes("usetablelist").Item(0).InnerText, iSettings.IdUpperLower)
 
             vXmlDoc3.AppendChild(vXmlTrRoot)
             ReDim Preserve vOutTriggerInfo(vOutCnt)
@@ -1704,8 +1704,8 @@ catch_exception:
             vXmlTriggerId = vXmlDoc.CreateElement("triggerid")
             vXmlDetail.AppendChild(vXmlEventName)
             vXmlDetail.AppendChild(vXmlTriggerId)
-            vXmlEventName.InnerText = getEvenName(CInt(vEnum.SelectNodes("eventno").Item(0).InnerText))
-            vXmlTriggerId.InnerText = modCommon.retUpperLower(vEnum.SelectNodes("triggerid").Item(0).InnerText, iSettings.IdUpperLower)
+            vXmlEventName.InnerText = getEvenName(CInt(vTriggerNode.SelectNodes("eventno").Item(0).InnerText))
+            vXmlTriggerId.InnerText = modCommon.retUpperLower(vTriggerNode.SelectNodes("triggerid").Item(0).InnerText, iSettings.IdUpperLower)
             vXmlDetails.AppendChild(vXmlDetail)
         Next
         oOutXML_sub = vOutTriggerInfo
@@ -2262,9 +2262,9 @@ catch_exception:
         Dim bRet As Boolean = False
         On Error GoTo catch_exception
 
-        Dim vvTS As TypSettings
-        vvTS = New TypSettings
-        Dim vTypCommon As typCommonInfo = New typCommonInfo(vvTS)
+        Dim vTypSettings As TypSettings
+        vTypSettings = New TypSettings
+        Dim vTypCommon As typCommonInfo = New typCommonInfo(vTypSettings)
         Dim vObjList As DataTable = modGetData.getInitTableList
 
         Dim vXmlInputSrc As XmlNode
@@ -2441,8 +2441,8 @@ catch_exception:
         vXmlDetail = vXmlDetails.SelectNodes("detail")
 
         Dim vTableId As String = vXmlHeader.SelectNodes("tableid").Item(0).InnerText
-        Dim vBuf As String = ""
-        Dim vBuf2 As String = ""
+        Dim vName As String = ""
+        Dim vComment As String = ""
         Dim vColInfo As clsSubInfo.TableColCsvCols
         Dim vOrgXmlColCnt As Long = 0
         Dim vTbl As DataTable = modGetData.getInitTableData
@@ -2461,8 +2461,8 @@ catch_exception:
                 vRMake = vTbl.NewRow
                 vRMake.Item("no") = vOrgXmlColCnt.ToString
                 vRMake.Item("id") = vXmlDetailItem.SelectNodes("id").item(0).InnerText
-                vBuf = System.Net.WebUtility.HtmlDecode(vXmlDetailItem.SelectNodes("name").item(0).InnerText).Trim
-                vBuf2 = System.Net.WebUtility.HtmlDecode(vXmlDetailItem.SelectNodes("comment").item(0).InnerText)
+                vName = System.Net.WebUtility.HtmlDecode(vXmlDetailItem.SelectNodes("name").item(0).InnerText).Trim
+                vComment = System.Net.WebUtility.HtmlDecode(vXmlDetailItem.SelectNodes("comment").item(0).InnerText)
 
                 vColInfo = pSubInfo.getColInfo(vTableId, vRMake.Item("id"))
                 ' A CSV name overrides everything and brings the CSV comment with it. Otherwise,
@@ -2472,15 +2472,15 @@ catch_exception:
                 If vColInfo.Name = "" Then
                     If iSettings.ColComentToName Then
                         'コメント項目からのコード定義をしない場合、名称をidに設定
-                        If vBuf2 = "" Then
+                        If vComment = "" Then
                             vRMake.Item("name") = vRMake.Item("id")
                         Else
-                            vRMake.Item("name") = vBuf2
+                            vRMake.Item("name") = vComment
                         End If
                         vRMake.Item("comment") = ""
                     Else
-                        vRMake.Item("name") = vBuf
-                        vRMake.Item("comment") = vBuf2
+                        vRMake.Item("name") = vName
+                        vRMake.Item("comment") = vComment
                         If vRMake.Item("name").Trim = "" Then
                             vRMake.Item("name") = vRMake.Item("id")
                         End If
@@ -2894,7 +2894,7 @@ catch_exception:
         Dim vLogoPicModeElement As XmlElement = xmlD_settings.CreateElement("logpicmode")
         Dim vLogoPicModeLvlElement As XmlElement = xmlD_settings.CreateElement("logpicmodelvl")
 
-        Dim vSshtankyaElement As XmlElement = xmlD_settings.CreateElement("sshflg")
+        Dim vSshflgElement As XmlElement = xmlD_settings.CreateElement("sshflg")
         Dim vSshtypeElement As XmlElement = xmlD_settings.CreateElement("sshtype")
         ' hostip, userid and password also exist under inputinfo. getSettingsXML selects them
         ' relative to each section, so the repeated names do not clash.
@@ -2964,7 +2964,7 @@ catch_exception:
         vOptionElement.AppendChild(vLogoPicModeElement)
         vOptionElement.AppendChild(vLogoPicModeLvlElement)
 
-        vSSHConElement.AppendChild(vSshtankyaElement)
+        vSSHConElement.AppendChild(vSshflgElement)
         vSSHConElement.AppendChild(vSshtypeElement)
         vSSHConElement.AppendChild(vHostipsshElement)
         vSSHConElement.AppendChild(vUseridsshElement)
@@ -3146,9 +3146,9 @@ catch_exception:
         vLogoPicModeLvlElement.InnerText = iSettings.LogoPicModeLvl
 
         If iSettings.SshSw = True Then
-            vSshtankyaElement.InnerText = "1"
+            vSshflgElement.InnerText = "1"
         Else
-            vSshtankyaElement.InnerText = "0"
+            vSshflgElement.InnerText = "0"
         End If
         vSshtypeElement.InnerText = iSettings.SshOpt
         vHostipsshElement.InnerText = iSettings.SshHost
