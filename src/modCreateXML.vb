@@ -1063,7 +1063,7 @@ catch_exception:
                 vTrXmlNode = vTrXmlDoc.DocumentElement.SelectNodes("//triggerinfosub").Item(0)
 
 
-                vTrXmlNode = CType(vTrXmlNode, System.Xml.XmlElement).SelectNodes("header").Item(0)
+                vTrXmlNode = vTrXmlNode.SelectNodes("header").Item(0)
 
                 vXmlTrDetail = vXmlDoc.CreateElement("detailT")
                 vXmlTrId = vXmlDoc.CreateElement("triggerid")
@@ -1159,7 +1159,7 @@ catch_exception:
         ' 各行を取得
         For Each vIndexNode As XmlElement In CType(vInXmlDoc.DocumentElement.GetElementsByTagName("details").Item(0), System.Xml.XmlElement).SelectNodes("detail")
             ' 各キーの行を取得
-            Dim vTmpColsRows As XmlNode = CType(vIndexNode, System.Xml.XmlElement).SelectNodes("cols").Item(0)
+            Dim vTmpColsRows As XmlNode = vIndexNode.SelectNodes("cols").Item(0)
 
             ' キーのカラム数を取得
             vXmlColCnt_Int = vTmpColsRows.SelectNodes("col").Count
@@ -1173,8 +1173,8 @@ catch_exception:
                 vXmlId = vXmlDocSub.CreateElement("id")
                 vXmlName = vXmlDocSub.CreateElement("name")
 
-                vXmlNo.InnerText = CType(vRow, System.Xml.XmlNode).SelectNodes("no").Item(0).InnerText
-                vXmlId.InnerXml = modCommon.retUpperLower(CType(vRow, System.Xml.XmlNode).SelectNodes("id").Item(0).InnerText, iSettings.IdUpperLower)
+                vXmlNo.InnerText = vRow.SelectNodes("no").Item(0).InnerText
+                vXmlId.InnerXml = modCommon.retUpperLower(vRow.SelectNodes("id").Item(0).InnerText, iSettings.IdUpperLower)
 
                 ' The name comes first from the sub-info CSV, keyed by the stored table id and the
                 ' id after case conversion. If that is empty or only repeats the id, the first
@@ -1193,8 +1193,8 @@ catch_exception:
                 vXmlIndexId = vXmlDocSub.CreateElement("indexid")
                 vXmlUniq = vXmlDocSub.CreateElement("uniq")
                 vXmlColCnt = vXmlDocSub.CreateElement("colcnt")
-                vXmlIndexId.InnerText = modCommon.retUpperLower(CType(vIndexNode, System.Xml.XmlElement).SelectNodes("indexid").item(0).InnerText, iSettings.IdUpperLower)
-                vXmlUniq.InnerText = CType(vIndexNode, System.Xml.XmlElement).SelectNodes("uniq").item(0).InnerText
+                vXmlIndexId.InnerText = modCommon.retUpperLower(vIndexNode.SelectNodes("indexid").item(0).InnerText, iSettings.IdUpperLower)
+                vXmlUniq.InnerText = vIndexNode.SelectNodes("uniq").item(0).InnerText
                 vXmlColCnt.InnerText = vXmlColCnt_Int.ToString
 
                 vXmlDetail.AppendChild(vXmlIndexId)
@@ -1336,7 +1336,7 @@ catch_exception:
         ' with no 1 and 2, both with colcnt 2.
         For Each vForeignKeyNode As XmlElement In CType(vInXmlDoc.DocumentElement.GetElementsByTagName("details").Item(0), System.Xml.XmlElement).SelectNodes("detail")
             ' 外部キーの行を取得
-            Dim vTmpColsRows As XmlNode = CType(vForeignKeyNode, System.Xml.XmlElement).SelectNodes("cols").Item(0)
+            Dim vTmpColsRows As XmlNode = vForeignKeyNode.SelectNodes("cols").Item(0)
             ' 外部キーのカラム数を取得
             vXmlColCnt_Int = vTmpColsRows.SelectNodes("col").Count
             ' 外部キーの各カラムを取得
@@ -1349,10 +1349,10 @@ catch_exception:
                 vXmlRefRev = vXmlDocSub.CreateElement("refrev")
                 vXmlColCnt = vXmlDocSub.CreateElement("colcnt")
 
-                vXmlForeignKeyId.InnerText = modCommon.retUpperLower(CType(vForeignKeyNode, System.Xml.XmlElement).SelectNodes("foreignkeyid").item(0).InnerText, iSettings.IdUpperLower)
-                vXmlDeleteRule.InnerText = modCommon.retUpperLower(CType(vForeignKeyNode, System.Xml.XmlElement).SelectNodes("deleterule").item(0).InnerText, iSettings.IdUpperLower)
-                vXmlUpdateRule.InnerText = modCommon.retUpperLower(CType(vForeignKeyNode, System.Xml.XmlElement).SelectNodes("updaterule").item(0).InnerText, iSettings.IdUpperLower)
-                vXmlRefRev.InnerText = modCommon.retUpperLower(CType(vForeignKeyNode, System.Xml.XmlElement).SelectNodes("refrev").item(0).InnerText, iSettings.IdUpperLower)
+                vXmlForeignKeyId.InnerText = modCommon.retUpperLower(vForeignKeyNode.SelectNodes("foreignkeyid").item(0).InnerText, iSettings.IdUpperLower)
+                vXmlDeleteRule.InnerText = modCommon.retUpperLower(vForeignKeyNode.SelectNodes("deleterule").item(0).InnerText, iSettings.IdUpperLower)
+                vXmlUpdateRule.InnerText = modCommon.retUpperLower(vForeignKeyNode.SelectNodes("updaterule").item(0).InnerText, iSettings.IdUpperLower)
+                vXmlRefRev.InnerText = modCommon.retUpperLower(vForeignKeyNode.SelectNodes("refrev").item(0).InnerText, iSettings.IdUpperLower)
 
                 'vXmlExc_tab
                 wBlnFind = False
@@ -1360,8 +1360,8 @@ catch_exception:
                 ' upper-cased, and 1 when they do not. excreftab below applies the same test to
                 ' the referenced schema and table.
                 For Each vTRow As DataRow In iTableList.Rows
-                    If vTRow.Item("schema").ToUpper = CType(vRow, System.Xml.XmlNode).SelectNodes("d_schema").Item(0).InnerText.ToUpper And
-                        vTRow.Item("objid").ToUpper = CType(vRow, System.Xml.XmlNode).SelectNodes("d_tableid").Item(0).InnerText.ToUpper Then
+                    If vTRow.Item("schema").ToUpper = vRow.SelectNodes("d_schema").Item(0).InnerText.ToUpper And
+                        vTRow.Item("objid").ToUpper = vRow.SelectNodes("d_tableid").Item(0).InnerText.ToUpper Then
                         wBlnFind = True
                         Exit For
                     End If
@@ -1376,8 +1376,8 @@ catch_exception:
                 'vXmlExc_reftab
                 wBlnFind = False
                 For Each vTRow As DataRow In iTableList.Rows
-                    If vTRow.Item("schema").ToUpper = CType(vRow, System.Xml.XmlNode).SelectNodes("d_refschema").Item(0).InnerText.ToUpper And
-                        vTRow.Item("objid").ToUpper = CType(vRow, System.Xml.XmlNode).SelectNodes("d_reftableid").Item(0).InnerText.ToUpper Then
+                    If vTRow.Item("schema").ToUpper = vRow.SelectNodes("d_refschema").Item(0).InnerText.ToUpper And
+                        vTRow.Item("objid").ToUpper = vRow.SelectNodes("d_reftableid").Item(0).InnerText.ToUpper Then
                         wBlnFind = True
                         Exit For
                     End If
@@ -1401,12 +1401,12 @@ catch_exception:
                 vXmlNo_Int = vXmlNo_Int + 1
                 vXmlNo.InnerText = vXmlNo_Int.ToString
 
-                vXmlDSchema.InnerText = modCommon.retUpperLower(CType(vRow, System.Xml.XmlNode).SelectNodes("d_schema").Item(0).InnerText, iSettings.IdUpperLower)
-                vXmlDTableId.InnerText = modCommon.retUpperLower(CType(vRow, System.Xml.XmlNode).SelectNodes("d_tableid").Item(0).InnerText, iSettings.IdUpperLower)
-                vXmlDId.InnerText = modCommon.retUpperLower(CType(vRow, System.Xml.XmlNode).SelectNodes("d_id").Item(0).InnerText, iSettings.IdUpperLower)
-                vXmlDRefSchema.InnerText = modCommon.retUpperLower(CType(vRow, System.Xml.XmlNode).SelectNodes("d_refschema").Item(0).InnerText, iSettings.IdUpperLower)
-                vXmlDRefTableId.InnerText = modCommon.retUpperLower(CType(vRow, System.Xml.XmlNode).SelectNodes("d_reftableid").Item(0).InnerText, iSettings.IdUpperLower)
-                vXmlDRefId.InnerText = modCommon.retUpperLower(CType(vRow, System.Xml.XmlNode).SelectNodes("d_refid").Item(0).InnerText, iSettings.IdUpperLower)
+                vXmlDSchema.InnerText = modCommon.retUpperLower(vRow.SelectNodes("d_schema").Item(0).InnerText, iSettings.IdUpperLower)
+                vXmlDTableId.InnerText = modCommon.retUpperLower(vRow.SelectNodes("d_tableid").Item(0).InnerText, iSettings.IdUpperLower)
+                vXmlDId.InnerText = modCommon.retUpperLower(vRow.SelectNodes("d_id").Item(0).InnerText, iSettings.IdUpperLower)
+                vXmlDRefSchema.InnerText = modCommon.retUpperLower(vRow.SelectNodes("d_refschema").Item(0).InnerText, iSettings.IdUpperLower)
+                vXmlDRefTableId.InnerText = modCommon.retUpperLower(vRow.SelectNodes("d_reftableid").Item(0).InnerText, iSettings.IdUpperLower)
+                vXmlDRefId.InnerText = modCommon.retUpperLower(vRow.SelectNodes("d_refid").Item(0).InnerText, iSettings.IdUpperLower)
 
                 vXmlCol = vXmlDocSub.CreateElement("col")
                 vXmlColCnt.InnerText = vXmlColCnt_Int.ToString
@@ -2286,7 +2286,7 @@ catch_exception:
 
         vXmlRoot = vXmlDoc.DocumentElement.SelectNodes("//commoninfo").Item(0)
 
-        vXmlHeader = CType(vXmlRoot, System.Xml.XmlElement).SelectNodes("header").Item(0)
+        vXmlHeader = vXmlRoot.SelectNodes("header").Item(0)
 
         vXmlInputSrc = vXmlHeader.SelectNodes("inputsrc").Item(0)
         vXmlDbNumber = vXmlHeader.SelectNodes("dbnumber").Item(0)
@@ -2295,26 +2295,26 @@ catch_exception:
         vXmlDbDistinguish = vXmlHeader.SelectNodes("dbdistinguish").Item(0)
         vXmlDbName = vXmlHeader.SelectNodes("dbname").Item(0)
 
-        vXmlDetails = CType(vXmlRoot, System.Xml.XmlElement).SelectNodes("details").Item(0)
+        vXmlDetails = vXmlRoot.SelectNodes("details").Item(0)
 
 
-        For Each vXmlDetail In CType(vXmlDetails, System.Xml.XmlElement).SelectNodes("detail")
+        For Each vXmlDetail In vXmlDetails.SelectNodes("detail")
             vR = vObjList.NewRow
-            vR.Item("objid") = vXmlDetail.SelectNodes("objid").Item(0).InnerText.ToString
+            vR.Item("objid") = vXmlDetail.SelectNodes("objid").Item(0).InnerText
             ' objname, objcomment and createddl are decoded and trimmed. tag is decoded but not
             ' trimmed, and the other fields are copied as stored.
-            vR.Item("objname") = WebUtility.HtmlDecode(vXmlDetail.SelectNodes("objname").Item(0).InnerText.ToString.Trim)
-            vR.Item("objcomment") = WebUtility.HtmlDecode(vXmlDetail.SelectNodes("objcomment").Item(0).InnerText.ToString.Trim)
-            vR.Item("createddl") = WebUtility.HtmlDecode(vXmlDetail.SelectNodes("createddl").Item(0).InnerText.ToString.Trim) '20220119
-            vR.Item("tag") = WebUtility.HtmlDecode(vXmlDetail.SelectNodes("tag").Item(0).InnerText.ToString)
-            vR.Item("objtypeno") = vXmlDetail.SelectNodes("objtypeno").Item(0).InnerText.ToString()
-            vR.Item("schema") = vXmlDetail.SelectNodes("schema").Item(0).InnerText.ToString
-            vR.Item("primarykeyid") = vXmlDetail.SelectNodes("primarykeyid").Item(0).InnerText.ToString
-            vR.Item("addtableflg") = vXmlDetail.SelectNodes("addtableflg").Item(0).InnerText.ToString
-            vR.Item("orgobjid") = vXmlDetail.SelectNodes("orgobjid").Item(0).InnerText.ToString
-            vR.Item("exist_idx") = vXmlDetail.SelectNodes("exist_idx").Item(0).InnerText.ToString
-            vR.Item("exist_fk") = vXmlDetail.SelectNodes("exist_fk").Item(0).InnerText.ToString
-            vR.Item("exist_tr") = vXmlDetail.SelectNodes("exist_tr").Item(0).InnerText.ToString
+            vR.Item("objname") = WebUtility.HtmlDecode(vXmlDetail.SelectNodes("objname").Item(0).InnerText.Trim)
+            vR.Item("objcomment") = WebUtility.HtmlDecode(vXmlDetail.SelectNodes("objcomment").Item(0).InnerText.Trim)
+            vR.Item("createddl") = WebUtility.HtmlDecode(vXmlDetail.SelectNodes("createddl").Item(0).InnerText.Trim) '20220119
+            vR.Item("tag") = WebUtility.HtmlDecode(vXmlDetail.SelectNodes("tag").Item(0).InnerText)
+            vR.Item("objtypeno") = vXmlDetail.SelectNodes("objtypeno").Item(0).InnerText
+            vR.Item("schema") = vXmlDetail.SelectNodes("schema").Item(0).InnerText
+            vR.Item("primarykeyid") = vXmlDetail.SelectNodes("primarykeyid").Item(0).InnerText
+            vR.Item("addtableflg") = vXmlDetail.SelectNodes("addtableflg").Item(0).InnerText
+            vR.Item("orgobjid") = vXmlDetail.SelectNodes("orgobjid").Item(0).InnerText
+            vR.Item("exist_idx") = vXmlDetail.SelectNodes("exist_idx").Item(0).InnerText
+            vR.Item("exist_fk") = vXmlDetail.SelectNodes("exist_fk").Item(0).InnerText
+            vR.Item("exist_tr") = vXmlDetail.SelectNodes("exist_tr").Item(0).InnerText
             vObjList.Rows.Add(vR)
         Next
 
@@ -2436,8 +2436,8 @@ catch_exception:
         xmlD_Table.InnerXml = iTableXML
 
         Dim xmlRoot As XmlElement = CType(xmlD_Table.DocumentElement.SelectNodes("//tableinfo").Item(0), System.Xml.XmlElement)
-        vXmlHeader = CType(xmlRoot, System.Xml.XmlElement).SelectNodes("header").Item(0)
-        vXmlDetails = CType(xmlRoot, System.Xml.XmlElement).SelectNodes("details").Item(0)
+        vXmlHeader = xmlRoot.SelectNodes("header").Item(0)
+        vXmlDetails = xmlRoot.SelectNodes("details").Item(0)
         vXmlDetail = vXmlDetails.SelectNodes("detail")
 
         Dim vTableId As String = vXmlHeader.SelectNodes("tableid").Item(0).InnerText
@@ -2615,10 +2615,10 @@ catch_exception:
 
         xmlRoot = xmlD_settings.DocumentElement.SelectNodes("//settings").Item(0)
 
-        vInputElement = CType(xmlRoot, System.Xml.XmlElement).SelectNodes("inputinfo").Item(0)
-        vOutputElement = CType(xmlRoot, System.Xml.XmlElement).SelectNodes("outputinfo").Item(0)
-        vOptionElement = CType(xmlRoot, System.Xml.XmlElement).SelectNodes("optioninfo").Item(0)
-        vSSHConElement = CType(xmlRoot, System.Xml.XmlElement).SelectNodes("sshconnectinfo").Item(0)
+        vInputElement = xmlRoot.SelectNodes("inputinfo").Item(0)
+        vOutputElement = xmlRoot.SelectNodes("outputinfo").Item(0)
+        vOptionElement = xmlRoot.SelectNodes("optioninfo").Item(0)
+        vSSHConElement = xmlRoot.SelectNodes("sshconnectinfo").Item(0)
 
         Dim vEncrypt As clsSimple3Des = New clsSimple3Des
 
