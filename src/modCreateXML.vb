@@ -2063,9 +2063,8 @@ catch_exception:
         ' The stylesheet is compiled on every call, and the transform gets no argument list.
         vXslCompObj.Load(New Xml.XmlTextReader(vXsltStream))
         vXslCompObj.Transform(System.Xml.XmlReader.Create(vXmlStream), Nothing, vTransformStream)
-        Dim vXmlDoc = vEncoding.GetString(vTransformStream.ToArray())
 
-        oHTMLDoc = vXmlDoc
+        oHTMLDoc = vEncoding.GetString(vTransformStream.ToArray())
         bRet = True
 
         If iSettings.OutEXCEL Then
