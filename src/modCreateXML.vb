@@ -2798,7 +2798,7 @@ catch_exception:
         End If
         ' sshtype 1 selects password login, and any other value, including empty, selects key-file
         ' login.
-        If vSSHConElement.SelectNodes("sshtype").Item(0).InnerText = 1 Then
+        If vSSHConElement.SelectNodes("sshtype").Item(0).InnerText = EnmSshOpt.Password Then
             vTypSettings.SshOpt = EnmSshOpt.Password
         Else
             vTypSettings.SshOpt = EnmSshOpt.AuthKey
