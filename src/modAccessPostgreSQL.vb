@@ -12,19 +12,19 @@ Module modAccessPostgreSQL
 
     Function getConnectionPostgreSQL(ByVal iSettings As TypSettings, ByRef oConn As Object, ByRef oVersion As String) As Boolean
 
-        Dim sx As NpgsqlConnection
+        Dim wConn As NpgsqlConnection
 
         ' With SSH on and a bound host set, the connection goes to the forwarded endpoint
         ' SshBoundHost:SshBoundPort instead of Host:Port.
         If iSettings.SshSw = True And
             iSettings.SshBoundHost <> "" Then
-            sx = New NpgsqlConnection(New NpgsqlConnectionStringBuilder With {.Host = iSettings.SshBoundHost,
+            wConn = New NpgsqlConnection(New NpgsqlConnectionStringBuilder With {.Host = iSettings.SshBoundHost,
                                       .Port = iSettings.SshBoundPort,
                                       .Username = iSettings.Userid,
                                       .Password = iSettings.Password_text,
                                       .Database = iSettings.Dbname}.ConnectionString)
         Else
-            sx = New NpgsqlConnection(New NpgsqlConnectionStringBuilder With {.Host = iSettings.Host,
+            wConn = New NpgsqlConnection(New NpgsqlConnectionStringBuilder With {.Host = iSettings.Host,
                                      .Port = iSettings.Port,
                                      .Username = iSettings.Userid,
                                      .Password = iSettings.Password_text,
@@ -34,10 +34,10 @@ Module modAccessPostgreSQL
         ' Open throws on failure. With no handler here, the error reaches the caller, so the
         ' function only ever returns True. The open connection is handed back through oConn and is
         ' not closed here.
-        sx.Open()
-        oConn = sx
+        wConn.Open()
+        oConn = wConn
         ' Read right after opening, so pVersion describes this connection.
-        oVersion = getVersionPostgreSQL(sx)
+        oVersion = getVersionPostgreSQL(wConn)
 
         pVersion = oVersion
 
@@ -47,8 +47,8 @@ Module modAccessPostgreSQL
 
     Public Function getTableListPostgreSQL(ByRef iCon As Object, iSettings As TypSettings, ByRef oTableList As DataTable) As Boolean
 
-        Dim tout As DataTable = getInitTableList()
-        Dim rowx As DataRow
+        Dim wTableList As DataTable = getInitTableList()
+        Dim wRow As DataRow
 
         Dim sql As String
 
@@ -137,43 +137,43 @@ Module modAccessPostgreSQL
         sql += ")"
         sql += " order by t0.table_id"
 
-        Dim cms As NpgsqlCommand = New NpgsqlCommand(sql, iCon)
-        addSqlParam(cms, "dbname", iSettings.Dbname)
-        addSqlParam(cms, "userid", iSettings.Userid)
+        Dim wCmd As NpgsqlCommand = New NpgsqlCommand(sql, iCon)
+        addSqlParam(wCmd, "dbname", iSettings.Dbname)
+        addSqlParam(wCmd, "userid", iSettings.Userid)
         If Trim(iSettings.Schema) <> "" Then
-            addSqlParam(cms, "schema_u", iSettings.Schema.ToUpper)
-            addSqlParam(cms, "schema_l", iSettings.Schema.ToLower)
+            addSqlParam(wCmd, "schema_u", iSettings.Schema.ToUpper)
+            addSqlParam(wCmd, "schema_l", iSettings.Schema.ToLower)
         End If
-        Dim dap As NpgsqlDataAdapter = New NpgsqlDataAdapter(cms)
+        Dim wAdp As NpgsqlDataAdapter = New NpgsqlDataAdapter(wCmd)
         Dim tdat As New DataTable
-        dap.Fill(tdat)
+        wAdp.Fill(tdat)
 
         Dim row As DataRow
         For Each row In tdat.Rows
-            rowx = tout.NewRow
-            rowx.Item("objid") = row.Item("table_id").ToString
-            rowx.Item("objname") = ""
-            rowx.Item("objcomment") = row.Item("table_comment").ToString
-            rowx.Item("tag") = ""
-            rowx.Item("schema") = row.Item("schema_id").ToString
-            rowx.Item("objtypeno") = getDBObjectNo(row.Item("table_type").ToString)
-            rowx.Item("primarykeyid") = row.Item("pk_id").ToString
+            wRow = wTableList.NewRow
+            wRow.Item("objid") = row.Item("table_id").ToString
+            wRow.Item("objname") = ""
+            wRow.Item("objcomment") = row.Item("table_comment").ToString
+            wRow.Item("tag") = ""
+            wRow.Item("schema") = row.Item("schema_id").ToString
+            wRow.Item("objtypeno") = getDBObjectNo(row.Item("table_type").ToString)
+            wRow.Item("primarykeyid") = row.Item("pk_id").ToString
             ' The flags start as "0" and the remaining text columns empty. Only id, comment,
             ' schema, type number and key name come from the catalogue.
-            rowx.Item("addtableflg") = "0"
-            rowx.Item("orgobjid") = ""
-            rowx.Item("createddl") = ""
-            rowx.Item("exist_idx") = "0"
-            rowx.Item("exist_fk") = "0"
-            rowx.Item("exist_tr") = "0"
-            tout.Rows.Add(rowx)
+            wRow.Item("addtableflg") = "0"
+            wRow.Item("orgobjid") = ""
+            wRow.Item("createddl") = ""
+            wRow.Item("exist_idx") = "0"
+            wRow.Item("exist_fk") = "0"
+            wRow.Item("exist_tr") = "0"
+            wTableList.Rows.Add(wRow)
         Next
 
-        cms.Dispose()
-        dap.Dispose()
+        wCmd.Dispose()
+        wAdp.Dispose()
         tdat.Dispose()
 
-        oTableList = tout
+        oTableList = wTableList
 
         Return True
 
@@ -188,13 +188,13 @@ Module modAccessPostgreSQL
         ' assigned it by then, so a failure returns False and leaves oTableInfo unchanged.
         On Error GoTo L0
 
-        Dim jx As Integer = 0
+        Dim wNo As Integer = 0
 
         Dim cResults As New Collection
 
         Dim strSQL As String
 
-        Dim rowx As DataRow
+        Dim wRow As DataRow
 
         Dim tDat As DataTable = getInitTableData()
 
@@ -256,72 +256,72 @@ Module modAccessPostgreSQL
         strSQL += " and T1.table_name in (@objid_u, @objid_l)"
         strSQL += "  order by T1.ordinal_position"
 
-        Dim cms As NpgsqlCommand = New NpgsqlCommand(strSQL, iCon)
-        addSqlParam(cms, "dbname_u", iSettings.Dbname.ToUpper)
-        addSqlParam(cms, "dbname_l", iSettings.Dbname.ToLower)
+        Dim wCmd As NpgsqlCommand = New NpgsqlCommand(strSQL, iCon)
+        addSqlParam(wCmd, "dbname_u", iSettings.Dbname.ToUpper)
+        addSqlParam(wCmd, "dbname_l", iSettings.Dbname.ToLower)
         If Trim(iSettings.Schema) <> "" Then
-            addSqlParam(cms, "schema_u", iSettings.Schema.ToUpper)
-            addSqlParam(cms, "schema_l", iSettings.Schema.ToLower)
+            addSqlParam(wCmd, "schema_u", iSettings.Schema.ToUpper)
+            addSqlParam(wCmd, "schema_l", iSettings.Schema.ToLower)
         Else
-            addSqlParam(cms, "schema_u", iTableH.Item("schema").ToUpper)
-            addSqlParam(cms, "schema_l", iTableH.Item("schema").ToLower)
+            addSqlParam(wCmd, "schema_u", iTableH.Item("schema").ToUpper)
+            addSqlParam(wCmd, "schema_l", iTableH.Item("schema").ToLower)
         End If
-        addSqlParam(cms, "objid_u", iTableH.Item("objid").ToUpper)
-        addSqlParam(cms, "objid_l", iTableH.Item("objid").ToLower)
-        Dim dap As NpgsqlDataAdapter = New NpgsqlDataAdapter(cms)
+        addSqlParam(wCmd, "objid_u", iTableH.Item("objid").ToUpper)
+        addSqlParam(wCmd, "objid_l", iTableH.Item("objid").ToLower)
+        Dim wAdp As NpgsqlDataAdapter = New NpgsqlDataAdapter(wCmd)
         Dim tQuery As DataTable = New DataTable
-        dap.Fill(tQuery)
+        wAdp.Fill(tQuery)
 
         Dim row As DataRow
 
         For Each row In tQuery.Rows
-            jx = jx + 1
-            rowx = tDat.NewRow
-            rowx.Item("no") = CStr(jx)
-            rowx.Item("id") = row.Item("col_id").ToString
-            rowx.Item("name") = ""
-            rowx.Item("type") = getColType(iTableH.Item("objid"),
+            wNo = wNo + 1
+            wRow = tDat.NewRow
+            wRow.Item("no") = CStr(wNo)
+            wRow.Item("id") = row.Item("col_id").ToString
+            wRow.Item("name") = ""
+            wRow.Item("type") = getColType(iTableH.Item("objid"),
                                            row.Item("col_id").ToString,
                                            row.Item("data_type").ToString,
                                            row.Item("def_val").ToString)
 
             If row.Item("pri").ToString = "*" Then
-                rowx.Item("pk") = "PK"
+                wRow.Item("pk") = "PK"
             Else
-                rowx.Item("pk") = ""
+                wRow.Item("pk") = ""
             End If
 
             ' A serial column is never marked "No" here, whatever is_nullable says, and its
             ' nextval default is blanked below.
             If row.Item("nullable").ToString = "YES" OrElse
-                rowx.Item("type").ToString.ToLower.IndexOf("serial") > -1 Then
-                rowx.Item("null") = ""
+                wRow.Item("type").ToString.ToLower.IndexOf("serial") > -1 Then
+                wRow.Item("null") = ""
             Else
-                rowx.Item("null") = "No"
+                wRow.Item("null") = "No"
             End If
 
-            rowx.Item("code") = ""
+            wRow.Item("code") = ""
 
-            If rowx.Item("type").ToString.ToLower.IndexOf("serial") > -1 Then
-                rowx.Item("defval") = ""
+            If wRow.Item("type").ToString.ToLower.IndexOf("serial") > -1 Then
+                wRow.Item("defval") = ""
             Else
                 ' "::bpchar" casts are dropped so a char default reads 'A' instead of 'A'::bpchar.
                 ' Only defaults containing "now", such as now(), go through retUpperLower with the
                 ' IdUpperLower setting; the rest are kept as returned.
                 Dim sVal As String = row.Item("def_val").ToString.Replace("::bpchar", "")
                 If sVal.ToLower.IndexOf("now") > -1 Then
-                    rowx.Item("defval") = retUpperLower(sVal, iSettings.IdUpperLower)
+                    wRow.Item("defval") = retUpperLower(sVal, iSettings.IdUpperLower)
                 Else
-                    rowx.Item("defval") = sVal
+                    wRow.Item("defval") = sVal
                 End If
             End If
 
-            rowx.Item("join") = ""
-            rowx.Item("comment") = row.Item("col_comment").ToString
+            wRow.Item("join") = ""
+            wRow.Item("comment") = row.Item("col_comment").ToString
 
-            rowx.Item("seqopt") = ""
+            wRow.Item("seqopt") = ""
 
-            tDat.Rows.Add(rowx)
+            tDat.Rows.Add(wRow)
 
         Next
 
@@ -374,46 +374,46 @@ Module modAccessPostgreSQL
             strSQL += " and T1.table_name in (@objid_u, @objid_l)"
             strSQL += " order by T1.ordinal_position"
 
-            cms = New NpgsqlCommand(strSQL, iCon)
-            addSqlParam(cms, "dbname_u", iSettings.Dbname.ToUpper)
-            addSqlParam(cms, "dbname_l", iSettings.Dbname.ToLower)
+            wCmd = New NpgsqlCommand(strSQL, iCon)
+            addSqlParam(wCmd, "dbname_u", iSettings.Dbname.ToUpper)
+            addSqlParam(wCmd, "dbname_l", iSettings.Dbname.ToLower)
             If Trim(iSettings.Schema) <> "" Then
-                addSqlParam(cms, "schema_u", iSettings.Schema.ToUpper)
-                addSqlParam(cms, "schema_l", iSettings.Schema.ToLower)
+                addSqlParam(wCmd, "schema_u", iSettings.Schema.ToUpper)
+                addSqlParam(wCmd, "schema_l", iSettings.Schema.ToLower)
             Else
-                addSqlParam(cms, "schema_u", iTableH.Item("schema").ToUpper)
-                addSqlParam(cms, "schema_l", iTableH.Item("schema").ToLower)
+                addSqlParam(wCmd, "schema_u", iTableH.Item("schema").ToUpper)
+                addSqlParam(wCmd, "schema_l", iTableH.Item("schema").ToLower)
             End If
-            addSqlParam(cms, "objid_u", iTableH.Item("objid").ToUpper)
-            addSqlParam(cms, "objid_l", iTableH.Item("objid").ToLower)
+            addSqlParam(wCmd, "objid_u", iTableH.Item("objid").ToUpper)
+            addSqlParam(wCmd, "objid_l", iTableH.Item("objid").ToLower)
             tQuery = New DataTable
-            dap = New NpgsqlDataAdapter(cms)
-            dap.Fill(tQuery)
+            wAdp = New NpgsqlDataAdapter(wCmd)
+            wAdp.Fill(tQuery)
 
             For Each row In tQuery.Rows
-                jx = jx + 1
-                rowx = tDat.NewRow
-                rowx.Item("no") = CStr(jx)
-                rowx.Item("id") = row.Item("col_id").ToString
-                rowx.Item("name") = ""
-                rowx.Item("type") = row.Item("data_type").ToString
+                wNo = wNo + 1
+                wRow = tDat.NewRow
+                wRow.Item("no") = CStr(wNo)
+                wRow.Item("id") = row.Item("col_id").ToString
+                wRow.Item("name") = ""
+                wRow.Item("type") = row.Item("data_type").ToString
                 If row.Item("pri").ToString = "*" Then
-                    rowx.Item("pk") = "PK"
+                    wRow.Item("pk") = "PK"
                 Else
-                    rowx.Item("pk") = ""
+                    wRow.Item("pk") = ""
                 End If
                 If row.Item("nullable").ToString = "YES" Then
-                    rowx.Item("null") = ""
+                    wRow.Item("null") = ""
                 Else
-                    rowx.Item("null") = "No"
+                    wRow.Item("null") = "No"
                 End If
-                rowx.Item("code") = ""
-                rowx.Item("defval") = row.Item("def_val").ToString
-                rowx.Item("join") = ""
-                rowx.Item("comment") = row.Item("col_comment").ToString
-                rowx.Item("seqopt") = ""
+                wRow.Item("code") = ""
+                wRow.Item("defval") = row.Item("def_val").ToString
+                wRow.Item("join") = ""
+                wRow.Item("comment") = row.Item("col_comment").ToString
+                wRow.Item("seqopt") = ""
 
-                tDat.Rows.Add(rowx)
+                tDat.Rows.Add(wRow)
             Next
 
         End If
@@ -447,39 +447,39 @@ Module modAccessPostgreSQL
             strSQL += " and t3.attstorage = 'x'"
             strSQL += " order by t3.attnum"
 
-            cms = New NpgsqlCommand(strSQL, iCon)
-            addSqlParam(cms, "objid_u", iTableH.Item("objid").ToUpper)
-            addSqlParam(cms, "objid_l", iTableH.Item("objid").ToLower)
+            wCmd = New NpgsqlCommand(strSQL, iCon)
+            addSqlParam(wCmd, "objid_u", iTableH.Item("objid").ToUpper)
+            addSqlParam(wCmd, "objid_l", iTableH.Item("objid").ToLower)
             tQuery = New DataTable
-            dap = New NpgsqlDataAdapter(cms)
-            dap.Fill(tQuery)
+            wAdp = New NpgsqlDataAdapter(wCmd)
+            wAdp.Fill(tQuery)
 
             For Each row In tQuery.Rows
-                jx = jx + 1
-                rowx = tDat.NewRow
-                rowx.Item("no") = CStr(jx)
-                rowx.Item("id") = row.Item("col_id").ToString
-                rowx.Item("name") = ""
-                rowx.Item("type") = ""
-                rowx.Item("pk") = ""
+                wNo = wNo + 1
+                wRow = tDat.NewRow
+                wRow.Item("no") = CStr(wNo)
+                wRow.Item("id") = row.Item("col_id").ToString
+                wRow.Item("name") = ""
+                wRow.Item("type") = ""
+                wRow.Item("pk") = ""
                 If row.Item("nullable").ToString = "1" Then
-                    rowx.Item("null") = ""
+                    wRow.Item("null") = ""
                 Else
-                    rowx.Item("null") = "No"
+                    wRow.Item("null") = "No"
                 End If
-                rowx.Item("code") = ""
-                rowx.Item("defval") = ""
-                rowx.Item("join") = ""
-                rowx.Item("comment") = row.Item("col_comment").ToString
-                rowx.Item("seqopt") = ""
+                wRow.Item("code") = ""
+                wRow.Item("defval") = ""
+                wRow.Item("join") = ""
+                wRow.Item("comment") = row.Item("col_comment").ToString
+                wRow.Item("seqopt") = ""
 
-                tDat.Rows.Add(rowx)
+                tDat.Rows.Add(wRow)
             Next
 
         End If
 
-        cms.Dispose()
-        dap.Dispose()
+        wCmd.Dispose()
+        wAdp.Dispose()
         tQuery.Dispose()
 
         cResults.Add(tDat, "tableinfo")
@@ -497,11 +497,11 @@ L0:
     Public Function getIndexInfoPostgreSQL(ByRef iCon As Object, iSettings As TypSettings, iTableH As DataRow, ByRef oIndexInfo As Collection()) As Boolean
 
         Dim strSQL As String
-        Dim jx As Long = 0
+        Dim wNo As Long = 0
         Dim oIdxInfo() As Collection = {}
         Dim cInfo As New Collection
         Dim tDat As DataTable = getInitIndexData()
-        Dim rowx As DataRow
+        Dim wRow As DataRow
         strSQL = "select"
         strSQL += " t1.relname as index_id"
         ' indkey is a space-separated list of column numbers. With the spaces removed, the
@@ -542,16 +542,16 @@ L0:
         strSQL += " t1.relname"
         strSQL += ",col_no"
 
-        Dim cms As NpgsqlCommand = New NpgsqlCommand(strSQL, iCon)
+        Dim wCmd As NpgsqlCommand = New NpgsqlCommand(strSQL, iCon)
         If Trim(iSettings.Schema) <> "" Then
-            addSqlParam(cms, "schema_u", iSettings.Schema.ToUpper)
-            addSqlParam(cms, "schema_l", iSettings.Schema.ToLower)
+            addSqlParam(wCmd, "schema_u", iSettings.Schema.ToUpper)
+            addSqlParam(wCmd, "schema_l", iSettings.Schema.ToLower)
         End If
-        addSqlParam(cms, "objid_u", iTableH.Item("objid").ToUpper)
-        addSqlParam(cms, "objid_l", iTableH.Item("objid").ToLower)
-        Dim dap As NpgsqlDataAdapter = New NpgsqlDataAdapter(cms)
+        addSqlParam(wCmd, "objid_u", iTableH.Item("objid").ToUpper)
+        addSqlParam(wCmd, "objid_l", iTableH.Item("objid").ToLower)
+        Dim wAdp As NpgsqlDataAdapter = New NpgsqlDataAdapter(wCmd)
         Dim tQuery As DataTable = New DataTable
-        dap.Fill(tQuery)
+        wAdp.Fill(tQuery)
 
         Dim keyid_bk As String = ""
         Dim uniqkey_bk As String = ""
@@ -566,20 +566,20 @@ L0:
                     cInfo.Add(keyid_bk, "indexid")
                     cInfo.Add(uniqkey_bk, "uniq")
                     cInfo.Add(tDat, "cols")
-                    ' The array grows by one slot per finished index, and jx is always the next
+                    ' The array grows by one slot per finished index, and wNo is always the next
                     ' free slot.
-                    ReDim Preserve oIdxInfo(jx)
-                    oIdxInfo(jx) = cInfo
-                    jx = jx + 1
+                    ReDim Preserve oIdxInfo(wNo)
+                    oIdxInfo(wNo) = cInfo
+                    wNo = wNo + 1
                 End If
                 cInfo = New Collection
                 tDat = getInitIndexData()
             End If
-            rowx = tDat.NewRow
-            rowx.Item("no") = row.Item("col_no").ToString
-            rowx.Item("id") = row.Item("col_id").ToString
-            rowx.Item("comment") = row.Item("memo").ToString
-            tDat.Rows.Add(rowx)
+            wRow = tDat.NewRow
+            wRow.Item("no") = row.Item("col_no").ToString
+            wRow.Item("id") = row.Item("col_id").ToString
+            wRow.Item("comment") = row.Item("memo").ToString
+            tDat.Rows.Add(wRow)
 
             keyid_bk = row.Item("index_id").ToString
             uniqkey_bk = row.Item("uniq_key").ToString
@@ -589,12 +589,12 @@ L0:
             cInfo.Add(keyid_bk, "indexid")
             cInfo.Add(uniqkey_bk, "uniq")
             cInfo.Add(tDat, "cols")
-            ReDim Preserve oIdxInfo(jx)
-            oIdxInfo(jx) = cInfo
+            ReDim Preserve oIdxInfo(wNo)
+            oIdxInfo(wNo) = cInfo
         End If
 
-        cms.Dispose()
-        dap.Dispose()
+        wCmd.Dispose()
+        wAdp.Dispose()
         tQuery.Dispose()
 
         oIndexInfo = oIdxInfo
@@ -610,14 +610,14 @@ L0:
 
     Public Function getForeignKeyInfoPostgreSQL(ByRef iCon As Object, iSettings As TypSettings, iTableH As DataRow, ByRef oForeignKeyInfo As Collection()) As Boolean
 
-        Dim jx As Integer = 0
+        Dim wNo As Integer = 0
         Dim strSQL As String
         Dim oFkInfo() As Collection = {}
         Dim cInfo As New Collection
 
         Dim tDat As DataTable = getInitForeignKeyData()
 
-        Dim rowx As DataRow
+        Dim wRow As DataRow
 
         strSQL = "SELECT"
         strSQL += " T0.FK_ID"
@@ -707,16 +707,16 @@ L0:
         strSQL += ") T0"
         strSQL += " ORDER BY T0.REFREV,T0.FK_ID,T0.ORDINAL_POSITION"
 
-        Dim cms As NpgsqlCommand = New NpgsqlCommand(strSQL, iCon)
-        addSqlParam(cms, "objid_u", iTableH.Item("objid").ToUpper)
-        addSqlParam(cms, "objid_l", iTableH.Item("objid").ToLower)
+        Dim wCmd As NpgsqlCommand = New NpgsqlCommand(strSQL, iCon)
+        addSqlParam(wCmd, "objid_u", iTableH.Item("objid").ToUpper)
+        addSqlParam(wCmd, "objid_l", iTableH.Item("objid").ToLower)
         If Trim(iSettings.Schema) <> "" Then
-            addSqlParam(cms, "schema_u", iSettings.Schema.ToUpper)
-            addSqlParam(cms, "schema_l", iSettings.Schema.ToLower)
+            addSqlParam(wCmd, "schema_u", iSettings.Schema.ToUpper)
+            addSqlParam(wCmd, "schema_l", iSettings.Schema.ToLower)
         End If
-        Dim dap As NpgsqlDataAdapter = New NpgsqlDataAdapter(cms)
+        Dim wAdp As NpgsqlDataAdapter = New NpgsqlDataAdapter(wCmd)
         Dim tQuery As New DataTable
-        dap.Fill(tQuery)
+        wAdp.Fill(tQuery)
 
         Dim fk_bk As String = ""
         Dim delR_bk As String = ""
@@ -739,22 +739,22 @@ L0:
                     cInfo.Add(udR_bk, "updaterule")
                     cInfo.Add(refrev_bk, "refrev")
                     cInfo.Add(tDat, "cols")
-                    ReDim Preserve oFkInfo(jx)
-                    oFkInfo(jx) = cInfo
-                    jx = jx + 1
+                    ReDim Preserve oFkInfo(wNo)
+                    oFkInfo(wNo) = cInfo
+                    wNo = wNo + 1
                 End If
                 cInfo = New Collection
                 tDat = getInitForeignKeyData()
             End If
 
-            rowx = tDat.NewRow
-            rowx.Item("schema") = row.Item("TABLE_SCHEMA").ToString
-            rowx.Item("tableid") = row.Item("TABLE_ID").ToString
-            rowx.Item("id") = row.Item("COL_ID").ToString
-            rowx.Item("refschema") = row.Item("REF_TABLE_SCHEMA").ToString
-            rowx.Item("reftableid") = row.Item("REF_TABLE_ID").ToString
-            rowx.Item("refid") = row.Item("REF_COL_ID").ToString
-            tDat.Rows.Add(rowx)
+            wRow = tDat.NewRow
+            wRow.Item("schema") = row.Item("TABLE_SCHEMA").ToString
+            wRow.Item("tableid") = row.Item("TABLE_ID").ToString
+            wRow.Item("id") = row.Item("COL_ID").ToString
+            wRow.Item("refschema") = row.Item("REF_TABLE_SCHEMA").ToString
+            wRow.Item("reftableid") = row.Item("REF_TABLE_ID").ToString
+            wRow.Item("refid") = row.Item("REF_COL_ID").ToString
+            tDat.Rows.Add(wRow)
 
             fk_bk = row.Item("FK_ID").ToString
             delR_bk = row.Item("DELETE_RULE").ToString
@@ -769,12 +769,12 @@ L0:
             cInfo.Add(udR_bk, "updaterule")
             cInfo.Add(refrev_bk, "refrev")
             cInfo.Add(tDat, "cols")
-            ReDim Preserve oFkInfo(jx)
-            oFkInfo(jx) = cInfo
+            ReDim Preserve oFkInfo(wNo)
+            oFkInfo(wNo) = cInfo
         End If
 
-        cms.Dispose()
-        dap.Dispose()
+        wCmd.Dispose()
+        wAdp.Dispose()
         tQuery.Dispose()
 
         oForeignKeyInfo = oFkInfo
@@ -809,16 +809,16 @@ L0:
             strSQL += " and schemaname in (@schema_u, @schema_l)"
         End If
 
-        Dim cms As NpgsqlCommand = New NpgsqlCommand(strSQL, iCon)
-        addSqlParam(cms, "objid_u", iTableH.Item("objid").ToUpper)
-        addSqlParam(cms, "objid_l", iTableH.Item("objid").ToLower)
+        Dim wCmd As NpgsqlCommand = New NpgsqlCommand(strSQL, iCon)
+        addSqlParam(wCmd, "objid_u", iTableH.Item("objid").ToUpper)
+        addSqlParam(wCmd, "objid_l", iTableH.Item("objid").ToLower)
         If Trim(iSettings.Schema) <> "" Then
-            addSqlParam(cms, "schema_u", iSettings.Schema.ToUpper)
-            addSqlParam(cms, "schema_l", iSettings.Schema.ToLower)
+            addSqlParam(wCmd, "schema_u", iSettings.Schema.ToUpper)
+            addSqlParam(wCmd, "schema_l", iSettings.Schema.ToLower)
         End If
-        Dim dap As NpgsqlDataAdapter = New NpgsqlDataAdapter(cms)
+        Dim wAdp As NpgsqlDataAdapter = New NpgsqlDataAdapter(wCmd)
         Dim tdat As DataTable = New DataTable
-        dap.Fill(tdat)
+        wAdp.Fill(tdat)
 
         Dim row As DataRow
         ' If several rows match, e.g. when no schema is set and the name exists in more than one
@@ -832,8 +832,8 @@ L0:
         cResults.Add(iTableH.Item("objid"), "viewid")
         cResults.Add(definitionS, "viewformula")
 
-        cms.Dispose()
-        dap.Dispose()
+        wCmd.Dispose()
+        wAdp.Dispose()
         tdat.Dispose()
 
         ' Materialized views are not in information_schema.view_table_usage, so their used tables
@@ -850,16 +850,16 @@ L0:
                 strSQL += " and table_schema in (@schema_u, @schema_l)"
             End If
 
-            cms = New NpgsqlCommand(strSQL, iCon)
-            addSqlParam(cms, "objid_u", iTableH.Item("objid").ToUpper)
-            addSqlParam(cms, "objid_l", iTableH.Item("objid").ToLower)
+            wCmd = New NpgsqlCommand(strSQL, iCon)
+            addSqlParam(wCmd, "objid_u", iTableH.Item("objid").ToUpper)
+            addSqlParam(wCmd, "objid_l", iTableH.Item("objid").ToLower)
             If Trim(iSettings.Schema) <> "" Then
-                addSqlParam(cms, "schema_u", iSettings.Schema.ToUpper)
-                addSqlParam(cms, "schema_l", iSettings.Schema.ToLower)
+                addSqlParam(wCmd, "schema_u", iSettings.Schema.ToUpper)
+                addSqlParam(wCmd, "schema_l", iSettings.Schema.ToLower)
             End If
-            dap = New NpgsqlDataAdapter(cms)
+            wAdp = New NpgsqlDataAdapter(wCmd)
             tdat = New DataTable
-            dap.Fill(tdat)
+            wAdp.Fill(tdat)
 
             For Each row In tdat.Rows
                 ReDim Preserve useTableIds(currTableN)
@@ -867,8 +867,8 @@ L0:
                 currTableN = currTableN + 1
             Next
 
-            cms.Dispose()
-            dap.Dispose()
+            wCmd.Dispose()
+            wAdp.Dispose()
             tdat.Dispose()
         End If
 
@@ -966,18 +966,18 @@ L0:
         strSQL += " EVENT_NO"
         strSQL += ",ACTION_ORDER"
 
-        Dim cms As NpgsqlCommand = New NpgsqlCommand(strSQL, iCon)
-        addSqlParam(cms, "dbname_u", iSettings.Dbname.ToUpper)
-        addSqlParam(cms, "dbname_l", iSettings.Dbname.ToLower)
+        Dim wCmd As NpgsqlCommand = New NpgsqlCommand(strSQL, iCon)
+        addSqlParam(wCmd, "dbname_u", iSettings.Dbname.ToUpper)
+        addSqlParam(wCmd, "dbname_l", iSettings.Dbname.ToLower)
         If Trim(iSettings.Schema) <> "" Then
-            addSqlParam(cms, "schema_u", iSettings.Schema.ToUpper)
-            addSqlParam(cms, "schema_l", iSettings.Schema.ToLower)
+            addSqlParam(wCmd, "schema_u", iSettings.Schema.ToUpper)
+            addSqlParam(wCmd, "schema_l", iSettings.Schema.ToLower)
         End If
-        addSqlParam(cms, "objid_u", iTableH.Item("objid").ToUpper)
-        addSqlParam(cms, "objid_l", iTableH.Item("objid").ToLower)
-        Dim dap As NpgsqlDataAdapter = New NpgsqlDataAdapter(cms)
+        addSqlParam(wCmd, "objid_u", iTableH.Item("objid").ToUpper)
+        addSqlParam(wCmd, "objid_l", iTableH.Item("objid").ToLower)
+        Dim wAdp As NpgsqlDataAdapter = New NpgsqlDataAdapter(wCmd)
         Dim tdat As DataTable = New DataTable
-        dap.Fill(tdat)
+        wAdp.Fill(tdat)
 
         Dim row As DataRow
         For Each row In tdat.Rows
@@ -1013,8 +1013,8 @@ L0:
 
         Next
 
-        cms.Dispose()
-        dap.Dispose()
+        wCmd.Dispose()
+        wAdp.Dispose()
         tdat.Dispose()
 
         oTriggerInfo = oTrInfo
@@ -1081,16 +1081,16 @@ L0:
             strSQL += " t1.proname"
         End If
 
-        Dim cms As NpgsqlCommand = New NpgsqlCommand(strSQL, iCon)
-        addSqlParam(cms, "dbname", iSettings.Dbname)
-        addSqlParam(cms, "userid", iSettings.Userid)
+        Dim wCmd As NpgsqlCommand = New NpgsqlCommand(strSQL, iCon)
+        addSqlParam(wCmd, "dbname", iSettings.Dbname)
+        addSqlParam(wCmd, "userid", iSettings.Userid)
         If Trim(iSettings.Schema) <> "" Then
-            addSqlParam(cms, "schema_u", iSettings.Schema.ToUpper)
-            addSqlParam(cms, "schema_l", iSettings.Schema.ToLower)
+            addSqlParam(wCmd, "schema_u", iSettings.Schema.ToUpper)
+            addSqlParam(wCmd, "schema_l", iSettings.Schema.ToLower)
         End If
-        Dim dap As NpgsqlDataAdapter = New NpgsqlDataAdapter(cms)
+        Dim wAdp As NpgsqlDataAdapter = New NpgsqlDataAdapter(wCmd)
         Dim tdat As DataTable = New DataTable
-        dap.Fill(tdat)
+        wAdp.Fill(tdat)
 
         Dim row As DataRow
         For Each row In tdat.Rows
@@ -1108,8 +1108,8 @@ L0:
             k = k + 1
         Next
 
-        cms.Dispose()
-        dap.Dispose()
+        wCmd.Dispose()
+        wAdp.Dispose()
         tdat.Dispose()
 
         oSrcInfo = oSrcInf
@@ -1126,10 +1126,10 @@ L0:
 
         strSQL = "select version() as version"
 
-        Dim cms As NpgsqlCommand = New NpgsqlCommand(strSQL, iCon)
-        Dim dap As NpgsqlDataAdapter = New NpgsqlDataAdapter(cms)
+        Dim wCmd As NpgsqlCommand = New NpgsqlCommand(strSQL, iCon)
+        Dim wAdp As NpgsqlDataAdapter = New NpgsqlDataAdapter(wCmd)
         Dim tdat As DataTable = New DataTable
-        dap.Fill(tdat)
+        wAdp.Fill(tdat)
 
         Dim row As DataRow
         ' version() returns a single row.
@@ -1137,8 +1137,8 @@ L0:
             retVersion = row.Item("version").ToString
         Next
 
-        cms.Dispose()
-        dap.Dispose()
+        wCmd.Dispose()
+        wAdp.Dispose()
         tdat.Dispose()
 
         ' version() returns text such as "PostgreSQL 12.3 on x86_64-pc-linux-gnu, compiled by
