@@ -145,11 +145,11 @@ Module modAccessPostgreSQL
             addSqlParam(wCmd, "schema_l", iSettings.Schema.ToLower)
         End If
         Dim wAdp As NpgsqlDataAdapter = New NpgsqlDataAdapter(wCmd)
-        Dim tdat As New DataTable
-        wAdp.Fill(tdat)
+        Dim tQuery As New DataTable
+        wAdp.Fill(tQuery)
 
         Dim row As DataRow
-        For Each row In tdat.Rows
+        For Each row In tQuery.Rows
             wRow = wTableList.NewRow
             wRow.Item("objid") = row.Item("table_id").ToString
             wRow.Item("objname") = ""
@@ -171,7 +171,7 @@ Module modAccessPostgreSQL
 
         wCmd.Dispose()
         wAdp.Dispose()
-        tdat.Dispose()
+        tQuery.Dispose()
 
         oTableList = wTableList
 
@@ -817,13 +817,13 @@ L0:
             addSqlParam(wCmd, "schema_l", iSettings.Schema.ToLower)
         End If
         Dim wAdp As NpgsqlDataAdapter = New NpgsqlDataAdapter(wCmd)
-        Dim tdat As DataTable = New DataTable
-        wAdp.Fill(tdat)
+        Dim tQuery As DataTable = New DataTable
+        wAdp.Fill(tQuery)
 
         Dim row As DataRow
         ' If several rows match, e.g. when no schema is set and the name exists in more than one
         ' schema, the last row's definition is kept. Backticks and "dbname." prefixes are removed.
-        For Each row In tdat.Rows
+        For Each row In tQuery.Rows
             definitionS = row.Item("definition").ToString.
                 Replace("`", "").
                 Replace(iSettings.Dbname & ".", "")
@@ -834,7 +834,7 @@ L0:
 
         wCmd.Dispose()
         wAdp.Dispose()
-        tdat.Dispose()
+        tQuery.Dispose()
 
         ' Materialized views are not in information_schema.view_table_usage, so their used tables
         ' come from matching the definition text against the table list.
@@ -858,10 +858,10 @@ L0:
                 addSqlParam(wCmd, "schema_l", iSettings.Schema.ToLower)
             End If
             wAdp = New NpgsqlDataAdapter(wCmd)
-            tdat = New DataTable
-            wAdp.Fill(tdat)
+            tQuery = New DataTable
+            wAdp.Fill(tQuery)
 
-            For Each row In tdat.Rows
+            For Each row In tQuery.Rows
                 ReDim Preserve useTableIds(currTableN)
                 useTableIds(currTableN) = row.Item("table_id").ToString
                 currTableN = currTableN + 1
@@ -869,7 +869,7 @@ L0:
 
             wCmd.Dispose()
             wAdp.Dispose()
-            tdat.Dispose()
+            tQuery.Dispose()
         End If
 
         ' Table ids are joined with commas, and a view with no used tables gives "".
@@ -976,11 +976,11 @@ L0:
         addSqlParam(wCmd, "objid_u", iTableH.Item("objid").ToUpper)
         addSqlParam(wCmd, "objid_l", iTableH.Item("objid").ToLower)
         Dim wAdp As NpgsqlDataAdapter = New NpgsqlDataAdapter(wCmd)
-        Dim tdat As DataTable = New DataTable
-        wAdp.Fill(tdat)
+        Dim tQuery As DataTable = New DataTable
+        wAdp.Fill(tQuery)
 
         Dim row As DataRow
-        For Each row In tdat.Rows
+        For Each row In tQuery.Rows
 
             ReDim Preserve oTrInfo(k)
 
@@ -1015,7 +1015,7 @@ L0:
 
         wCmd.Dispose()
         wAdp.Dispose()
-        tdat.Dispose()
+        tQuery.Dispose()
 
         oTriggerInfo = oTrInfo
 
@@ -1089,11 +1089,11 @@ L0:
             addSqlParam(wCmd, "schema_l", iSettings.Schema.ToLower)
         End If
         Dim wAdp As NpgsqlDataAdapter = New NpgsqlDataAdapter(wCmd)
-        Dim tdat As DataTable = New DataTable
-        wAdp.Fill(tdat)
+        Dim tQuery As DataTable = New DataTable
+        wAdp.Fill(tQuery)
 
         Dim row As DataRow
-        For Each row In tdat.Rows
+        For Each row In tQuery.Rows
             ReDim Preserve oSrcInf(k)
             With oSrcInf(k)
                 .sSrcType = row.Item("srctype").ToString
@@ -1110,7 +1110,7 @@ L0:
 
         wCmd.Dispose()
         wAdp.Dispose()
-        tdat.Dispose()
+        tQuery.Dispose()
 
         oSrcInfo = oSrcInf
 
@@ -1128,18 +1128,18 @@ L0:
 
         Dim wCmd As NpgsqlCommand = New NpgsqlCommand(strSQL, iCon)
         Dim wAdp As NpgsqlDataAdapter = New NpgsqlDataAdapter(wCmd)
-        Dim tdat As DataTable = New DataTable
-        wAdp.Fill(tdat)
+        Dim tQuery As DataTable = New DataTable
+        wAdp.Fill(tQuery)
 
         Dim row As DataRow
         ' version() returns a single row.
-        For Each row In tdat.Rows
+        For Each row In tQuery.Rows
             retVersion = row.Item("version").ToString
         Next
 
         wCmd.Dispose()
         wAdp.Dispose()
-        tdat.Dispose()
+        tQuery.Dispose()
 
         ' version() returns text such as "PostgreSQL 12.3 on x86_64-pc-linux-gnu, compiled by
         ' ...". Only the part before the first "ON", in any case, is kept, giving "PostgreSQL
