@@ -931,9 +931,9 @@ L0:
         strSQL += " it.trigger_name TRIGGER_NAME"
         strSQL += ",it.event_object_table"
         strSQL += ",case it.event_manipulation"
-        strSQL += " when 'INSERT' then '" & 1 & "'"
-        strSQL += " when 'UPDATE' then '" & 2 & "'"
-        strSQL += " when 'DELETE' then '" & 3 & "'"
+        strSQL += " when 'INSERT' then '" & EnmTrigerEventNo.Insert & "'"
+        strSQL += " when 'UPDATE' then '" & EnmTrigerEventNo.Update & "'"
+        strSQL += " when 'DELETE' then '" & EnmTrigerEventNo.Delete & "'"
         strSQL += " end EVENT_NO"
         strSQL += ",it.event_manipulation EVENT_NAME"
         strSQL += ",it.action_timing TIMING"
@@ -1043,11 +1043,11 @@ L0:
         ' case to null and is read as an empty srctype.
         If jdVersion11 = True Then
             strSQL += ",case t1.prokind"
-            strSQL += " when 'f' then '" & 10 & "'"
-            strSQL += " when 'p' then '" & 11 & "'"
+            strSQL += " when 'f' then '" & EnmDBObjectType.Func & "'"
+            strSQL += " when 'p' then '" & EnmDBObjectType.Proc & "'"
             strSQL += " end srctype"
         Else
-            strSQL += ",'" & 10 & "' srctype"
+            strSQL += ",'" & EnmDBObjectType.Func & "' srctype"
         End If
         strSQL += ",pg_get_functiondef(t1.oid) src"
         strSQL += ",t3.description src_comment"
