@@ -196,7 +196,7 @@ Module modAccessMySQL
         Dim wColNo As Integer = 0
         Dim wRow As DataRow
         Dim wSql As String = ""
-        Dim wTmpSql As Object
+        Dim wTypeName As Object
 
         Dim dateTypes As Object = {
             EnmDateType.DATE.ToString,
@@ -212,7 +212,7 @@ Module modAccessMySQL
 
         Dim wReturn As New Collection
         Dim dtTableInfo As DataTable = getInitTableData()
-        Dim dt As DataRow
+        Dim wNewRow As DataRow
 
         'コマンドオブジェクト生成
         Dim command As New MySqlConnector.MySqlCommand(wSql, CType(iCon, MySqlConnector.MySqlConnection))
@@ -267,23 +267,23 @@ Module modAccessMySQL
             ' sort order.
             wColNo += 1
 
-            dt = dtTableInfo.NewRow
-            dt.Item(C_DB_TAG.No.ToString) = wColNo.ToString      'No
-            dt.Item(C_DB_TAG.Id.ToString) = wRow.Item("col_id").ToString   '物理カラム名
-            dt.Item(C_DB_TAG.Name.ToString) = ""    '論理カラム名
-            dt.Item(C_DB_TAG.Type.ToString) = wRow.Item("data_type").ToString   'データ型
+            wNewRow = dtTableInfo.NewRow
+            wNewRow.Item(C_DB_TAG.No.ToString) = wColNo.ToString      'No
+            wNewRow.Item(C_DB_TAG.Id.ToString) = wRow.Item("col_id").ToString   '物理カラム名
+            wNewRow.Item(C_DB_TAG.Name.ToString) = ""    '論理カラム名
+            wNewRow.Item(C_DB_TAG.Type.ToString) = wRow.Item("data_type").ToString   'データ型
             If wRow.Item("pri").ToString = "*" Then '主キー
-                dt.Item(C_DB_TAG.PK.ToString) = "PK"
+                wNewRow.Item(C_DB_TAG.PK.ToString) = "PK"
             Else
-                dt.Item(C_DB_TAG.PK.ToString) = ""
+                wNewRow.Item(C_DB_TAG.PK.ToString) = ""
             End If
             If wRow.Item("nullable").ToString = "YES" Then 'Null許可
-                dt.Item(C_DB_TAG.[Null].ToString) = ""
+                wNewRow.Item(C_DB_TAG.[Null].ToString) = ""
             Else
-                dt.Item(C_DB_TAG.[Null].ToString) = "No"
+                wNewRow.Item(C_DB_TAG.[Null].ToString) = "No"
             End If
 
-            dt.Item(C_DB_TAG.Code.ToString) = ""
+            wNewRow.Item(C_DB_TAG.Code.ToString) = ""
 
             ' Only an EXTRA equal to auto_increment, in any case, takes the identity branch. Any
             ' other EXTRA text is treated as a column with an ordinary default.
@@ -296,22 +296,22 @@ Module modAccessMySQL
                     wRow.Item("def_val").ToString.ToUpper.IndexOf("NOW") > -1) Then
                     ' Defaults containing CURRENT_TIMESTAMP or NOW anywhere are recased to the
                     ' IdUpperLower setting. All other defaults are copied unchanged.
-                    dt.Item(C_DB_TAG.DefVal.ToString) = modCommon.retUpperLower(wRow.Item("def_val").ToString, iSettings.IdUpperLower)
+                    wNewRow.Item(C_DB_TAG.DefVal.ToString) = modCommon.retUpperLower(wRow.Item("def_val").ToString, iSettings.IdUpperLower)
                 Else
-                    dt.Item(C_DB_TAG.DefVal.ToString) = wRow.Item("def_val").ToString
+                    wNewRow.Item(C_DB_TAG.DefVal.ToString) = wRow.Item("def_val").ToString
                 End If
 
                 ' The type match is by substring, so DATETIME and TIMESTAMP also match the shorter
                 ' names. Exit For stops at the first hit, so the quoting happens at most once. A
                 ' default that starts with a digit and has no quote is wrapped, so 2000-01-01
                 ' becomes '2000-01-01'. CURRENT_TIMESTAMP starts with a letter and stays bare.
-                For Each wTmpSql In dateTypes
+                For Each wTypeName In dateTypes
                     '日付型のデフォルト設定がある場合
-                    If (InStr(dt.Item(C_DB_TAG.Type.ToString).ToUpper, wTmpSql.ToString) > 0) Then
+                    If (InStr(wNewRow.Item(C_DB_TAG.Type.ToString).ToUpper, wTypeName.ToString) > 0) Then
                         '先頭が数字 かつ 文字データを示す文字がない場合
                         If IsNumeric(Mid(wRow.Item("def_val").ToString, 1, 1)) And (InStr(wRow.Item("def_val").ToString, "'") = 0) Then
                             '前後に追加
-                            dt.Item(C_DB_TAG.DefVal.ToString) = "'" & wRow.Item("def_val").ToString & "'"
+                            wNewRow.Item(C_DB_TAG.DefVal.ToString) = "'" & wRow.Item("def_val").ToString & "'"
                         End If
                         Exit For
                     End If
@@ -320,12 +320,12 @@ Module modAccessMySQL
                 ' VARCHAR contains CHAR, so both string types are caught by the first entry. A
                 ' non-empty unquoted default is wrapped, so abc becomes 'abc'. An empty default
                 ' stays empty and so looks the same as no default.
-                For Each wTmpSql In charaTypes
+                For Each wTypeName In charaTypes
                     '文字型のデフォルト設定ありの場合
-                    If (InStr(dt.Item(C_DB_TAG.Type.ToString).ToUpper, wTmpSql.ToString) > 0) Then
+                    If (InStr(wNewRow.Item(C_DB_TAG.Type.ToString).ToUpper, wTypeName.ToString) > 0) Then
                         '前後に追加
                         If (InStr(wRow.Item("def_val").ToString, "'") = 0 And wRow.Item("def_val").ToString <> "") Then
-                            dt.Item(C_DB_TAG.DefVal.ToString) = "'" & wRow.Item("def_val").ToString & "'"
+                            wNewRow.Item(C_DB_TAG.DefVal.ToString) = "'" & wRow.Item("def_val").ToString & "'"
                         End If
                         Exit For
                     End If
@@ -333,16 +333,16 @@ Module modAccessMySQL
 
             Else
                 'Identity制約があるカラムの場合
-                dt.Item(C_DB_TAG.DefVal.ToString) = modCommon.retUpperLower(wRow.Item("identity_info").ToString, iSettings.IdUpperLower)
+                wNewRow.Item(C_DB_TAG.DefVal.ToString) = modCommon.retUpperLower(wRow.Item("identity_info").ToString, iSettings.IdUpperLower)
 
             End If
 
-            dt.Item(C_DB_TAG.Join.ToString) = ""   'ジョイン
-            dt.Item(C_DB_TAG.Comment.ToString) = wRow.Item("comment").ToString '論理名
-            dt.Item(C_DB_TAG.SeqOpt.ToString) = "" 'シーケンスオプション
+            wNewRow.Item(C_DB_TAG.Join.ToString) = ""   'ジョイン
+            wNewRow.Item(C_DB_TAG.Comment.ToString) = wRow.Item("comment").ToString '論理名
+            wNewRow.Item(C_DB_TAG.SeqOpt.ToString) = "" 'シーケンスオプション
 
 
-            dtTableInfo.Rows.Add(dt)
+            dtTableInfo.Rows.Add(wNewRow)
 
         Next
 
@@ -374,7 +374,7 @@ Module modAccessMySQL
         Dim cnt As Long = 0
         ' Callers always get an array back, empty when the table has no secondary indexes.
         Dim wReturn() As Collection = {}
-        Dim wRet As DataTable = getInitIndexData()
+        Dim wCols As DataTable = getInitIndexData()
         Dim wRow As DataRow
         Dim wDBRow As DataRow
         Dim wSql As String
@@ -433,20 +433,20 @@ Module modAccessMySQL
                 'インデックスID切り替わり時
                 wKey.Add(idxid_bef, C_DB_TAG.IndexId.ToString)
                 wKey.Add(uniq_bef, C_DB_TAG.Uniq.ToString)
-                wKey.Add(wRet, C_DB_TAG.Cols.ToString)
+                wKey.Add(wCols, C_DB_TAG.Cols.ToString)
                 'カラム順に格納
                 ReDim Preserve wReturn(cnt)
                 wReturn(cnt) = wKey
                 cnt += 1
                 wKey = New Collection
-                wRet = getInitIndexData()
+                wCols = getInitIndexData()
             End If
 
-            wRow = wRet.NewRow
+            wRow = wCols.NewRow
             wRow.Item(C_DB_TAG.No.ToString) = wDBRow.Item("key_ordinal").ToString   'No
             wRow.Item(C_DB_TAG.Id.ToString) = wDBRow.Item("colid").ToString          '物理カラム名
             wRow.Item(C_DB_TAG.Comment.ToString) = wDBRow.Item("comment").ToString   'カラムコメント
-            wRet.Rows.Add(wRow)
+            wCols.Rows.Add(wRow)
 
             idxid_bef = wDBRow.Item("index_name").ToString
             ' NON_UNIQUE is inverted into a uniqueness flag: NON_UNIQUE 1 gives uniq "0", and
@@ -462,11 +462,11 @@ Module modAccessMySQL
 
         ' The last index is never closed inside the loop, so it is stored here. With no rows,
         ' wReturn stays a zero-length array rather than Nothing.
-        If Not wRet.Rows.Count = 0 Then
+        If Not wCols.Rows.Count = 0 Then
             '最終作成分の格納
             wKey.Add(idxid_bef, C_DB_TAG.IndexId.ToString)
             wKey.Add(uniq_bef, C_DB_TAG.Uniq.ToString)
-            wKey.Add(wRet, C_DB_TAG.Cols.ToString)
+            wKey.Add(wCols, C_DB_TAG.Cols.ToString)
             'カラム順に格納
             ReDim Preserve wReturn(cnt)
             wReturn(cnt) = wKey
@@ -500,7 +500,7 @@ Module modAccessMySQL
 
         Dim cnt As Long = 0
         Dim wReturn() As Collection = {}
-        Dim wRet As DataTable = getInitForeignKeyData()
+        Dim wCols As DataTable = getInitForeignKeyData()
         Dim wRow As DataRow
         Dim wDBRow As DataRow
         Dim wSql As String
@@ -601,15 +601,15 @@ Module modAccessMySQL
                 wKey.Add(wDeleteRule_bef, C_DB_TAG.DeleteRule.ToString)
                 wKey.Add(wUpdateRule_bef, C_DB_TAG.UpdateRule.ToString)
                 wKey.Add(wRefRev_bef, C_DB_TAG.RefRev.ToString)
-                wKey.Add(wRet, C_DB_TAG.Cols.ToString)
+                wKey.Add(wCols, C_DB_TAG.Cols.ToString)
                 'カラム順に格納
                 ReDim Preserve wReturn(cnt)
                 wReturn(cnt) = wKey
                 cnt += 1
                 wKey = New Collection
-                wRet = getInitForeignKeyData()
+                wCols = getInitForeignKeyData()
             End If
-            wRow = wRet.NewRow
+            wRow = wCols.NewRow
             wRow.Item(C_DB_TAG.TableId.ToString) = wDBRow.Item("TABLE_ID").ToString.Replace(iSettings.Dbname.ToUpper, "").Replace(iSettings.Dbname.ToLower, "").Replace("/", "")   'テーブルスキーマのテーブルID
             wRow.Item(C_DB_TAG.Schema.ToString) = ""   'テーブルのスキーマ
 
@@ -617,7 +617,7 @@ Module modAccessMySQL
             wRow.Item(C_DB_TAG.RefTableId.ToString) = wDBRow.Item("REF_TABLE_ID").ToString.Replace(iSettings.Dbname.ToUpper, "").Replace(iSettings.Dbname.ToLower, "").Replace("/", "")   '相手先テーブルID
             wRow.Item(C_DB_TAG.RefSchema.ToString) = ""   '相手先のスキーマ
             wRow.Item(C_DB_TAG.RefId.ToString) = wDBRow.Item("REF_COL_ID").ToString   '相手先カラムID
-            wRet.Rows.Add(wRow)  '行追加
+            wCols.Rows.Add(wRow)  '行追加
 
             wFkey_bef = wDBRow.Item("FK_ID").ToString
             wDeleteRule_bef = wDBRow.Item("DELETE_RULE").ToString
@@ -628,13 +628,13 @@ Module modAccessMySQL
 
         Next
 
-        If Not wRet.Rows.Count = 0 Then
+        If Not wCols.Rows.Count = 0 Then
             '最終作成分の格納
             wKey.Add(wFkey_bef.Replace(iSettings.Dbname.ToUpper, "").Replace(iSettings.Dbname.ToLower, "").Replace("/", ""), C_DB_TAG.ForeignKeyId.ToString)
             wKey.Add(wDeleteRule_bef, C_DB_TAG.DeleteRule.ToString)
             wKey.Add(wUpdateRule_bef, C_DB_TAG.UpdateRule.ToString)
             wKey.Add(wRefRev_bef, C_DB_TAG.RefRev.ToString)
-            wKey.Add(wRet, C_DB_TAG.Cols.ToString)
+            wKey.Add(wCols, C_DB_TAG.Cols.ToString)
             'カラム順に格納
             ReDim Preserve wReturn(cnt)
             wReturn(cnt) = wKey
@@ -1067,7 +1067,7 @@ L0:
     Public Function judgeDistinguishMySQL(ByRef iCon As Object) As Boolean
 
         Dim wRet As Boolean = False
-        Dim wCNT As String = ""
+        Dim wValue As String = ""
         Dim wSql As String = ""
 
         ''大文字・小文字の判別設定方法
@@ -1077,19 +1077,19 @@ L0:
         Dim dTable As New DataTable
         mAdapter.Fill(dTable)
         For Each wRowRel As DataRow In dTable.Rows
-            wCNT = wRowRel.Item("Value").ToString
+            wValue = wRowRel.Item("Value").ToString
         Next
         Lcommand.Dispose()
         mAdapter.Dispose()
         dTable.Dispose()
 
-        If wCNT = "0" Then
+        If wValue = "0" Then
             'On(=1)/Off(=0)
             wRet = True
-        ElseIf wCNT = "1" Then
+        ElseIf wValue = "1" Then
             'On(=1)/Off(=0)
             wRet = False
-        ElseIf wCNT = "2" Then
+        ElseIf wValue = "2" Then
             'On(=1)/Off(=0)
             wRet = False
         End If
