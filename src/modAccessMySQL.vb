@@ -906,9 +906,9 @@ Module modAccessMySQL
                 ' The stored source comes from SHOW CREATE, not from ROUTINE_DEFINITION, so it
                 ' includes the routine header and its parameter list.
                 If .sSrcType = EnmDBObjectType.Func Then
-                    .sSrc = getCreateFunctionDDL(.sSrcId, iCon).ToString
+                    .sSrc = getCreateFunctionDDL(.sSrcId, iCon)
                 Else
-                    .sSrc = getCreateProcedureDDL(.sSrcId, iCon).ToString
+                    .sSrc = getCreateProcedureDDL(.sSrcId, iCon)
                 End If
                 .sSrcComment = wRow.Item("COMMENT").ToString
                 .sSchema = ""
