@@ -43,9 +43,9 @@ Partial Public Class clsSubInfo
         ' pExcelExits is set, otherwise the csv folder under pCurrentPath. Each file's rows are
         ' fetched by its CsvType name and read by column index, in the order of the nested Col
         ' constants.
-        Dim dDummyS As New Collection
+        Dim dSubInfoData As New Collection
         Dim dUpperLimitS As Long
-        Dim dUpperLimitD As Long
+        Dim dRowIdx As Long
         Dim dCodeIdD As Long
         Dim dCodeCsv_Id As String
         Dim dCodeCsv_Name As String
@@ -103,25 +103,25 @@ Partial Public Class clsSubInfo
         If pExcelExits Then
             ' The returned collection must hold an item under every CsvType name used below, even
             ' if it has no rows, because each one is read by key.
-            dDummyS = getSubInfoExcel(getExcelSubFileName(True, True, False, True))
+            dSubInfoData = getSubInfoExcel(getExcelSubFileName(True, True, False, True))
         Else
-            dDummyS = getSubInfoCSV(pCurrentPath & ".\csv\")
+            dSubInfoData = getSubInfoCSV(pCurrentPath & ".\csv\")
         End If
-        dUpperLimitS = 0 : dUpperLimitD = 0 : dCodeIdD = 0 : dCodeCsv_Id = "" : dCodeCsv_Name = "" : dValueArgD = 0
+        dUpperLimitS = 0 : dRowIdx = 0 : dCodeIdD = 0 : dCodeCsv_Id = "" : dCodeCsv_Name = "" : dValueArgD = 0
         ' Seeding with the first row's id and name keeps the first iteration from closing an empty
         ' group.
-        If dDummyS.Item(CodeCsv.CsvType).Length > 0 Then
-            dCodeCsv_Id = dDummyS.Item(CodeCsv.CsvType)(0)(0)
-            dCodeCsv_Name = dDummyS.Item(CodeCsv.CsvType)(0)(1)
+        If dSubInfoData.Item(CodeCsv.CsvType).Length > 0 Then
+            dCodeCsv_Id = dSubInfoData.Item(CodeCsv.CsvType)(0)(0)
+            dCodeCsv_Name = dSubInfoData.Item(CodeCsv.CsvType)(0)(1)
         End If
-        dUpperLimitS = UBound(dDummyS.Item(CodeCsv.CsvType))
+        dUpperLimitS = UBound(dSubInfoData.Item(CodeCsv.CsvType))
         ' Rows are grouped by runs of equal Code Id, and a new group starts whenever the id
         ' differs from the previous row. Rows A/1, A/2, B/1 give two entries: A with two values
         ' and B with one. A later A row would start a third entry, which getCodeInfo never reaches
         ' because the first A matches. The comparison here is exact, unlike the case-insensitive
         ' lookups.
-        For dUpperLimitD = 0 To dUpperLimitS
-            If dCodeCsv_Id <> dDummyS.Item(CodeCsv.CsvType)(dUpperLimitD)(0) Then
+        For dRowIdx = 0 To dUpperLimitS
+            If dCodeCsv_Id <> dSubInfoData.Item(CodeCsv.CsvType)(dRowIdx)(0) Then
                 ReDim Preserve dCodeCsv(dCodeIdD)
                 dCodeCsv(dCodeIdD).Id = dCodeCsv_Id
                 dCodeCsv(dCodeIdD).Name = dCodeCsv_Name
@@ -131,12 +131,12 @@ Partial Public Class clsSubInfo
                 ' intact, and the next ReDim Preserve starts a fresh one-element array.
                 Erase dCodeValue
                 dValueArgD = 0
-                dCodeCsv_Id = dDummyS.Item(CodeCsv.CsvType)(dUpperLimitD)(0)
-                dCodeCsv_Name = dDummyS.Item(CodeCsv.CsvType)(dUpperLimitD)(1)
+                dCodeCsv_Id = dSubInfoData.Item(CodeCsv.CsvType)(dRowIdx)(0)
+                dCodeCsv_Name = dSubInfoData.Item(CodeCsv.CsvType)(dRowIdx)(1)
             End If
             ReDim Preserve dCodeValue(dValueArgD)
-            dCodeValue(dValueArgD).Value = dDummyS.Item(CodeCsv.CsvType)(dUpperLimitD)(2)
-            dCodeValue(dValueArgD).ValueName = dDummyS.Item(CodeCsv.CsvType)(dUpperLimitD)(3)
+            dCodeValue(dValueArgD).Value = dSubInfoData.Item(CodeCsv.CsvType)(dRowIdx)(2)
+            dCodeValue(dValueArgD).ValueName = dSubInfoData.Item(CodeCsv.CsvType)(dRowIdx)(3)
             dValueArgD = dValueArgD + 1
         Next
         ' Closes the last group, which the loop never flushes. With no code rows the loop body
@@ -149,97 +149,97 @@ Partial Public Class clsSubInfo
             dCodeIdD = dCodeIdD + 1
         End If
         '
-        dUpperLimitS = UBound(dDummyS.Item(ColCsv.CsvType))
-        For dUpperLimitD = 0 To dUpperLimitS
+        dUpperLimitS = UBound(dSubInfoData.Item(ColCsv.CsvType))
+        For dRowIdx = 0 To dUpperLimitS
             ' Growing by one per row leaves the array exactly as long as the row count.
-            ReDim Preserve dColCsv(dUpperLimitD)
-            dColCsv(dUpperLimitD).Id = dDummyS.Item(ColCsv.CsvType)(dUpperLimitD)(0)
-            dColCsv(dUpperLimitD).Name = dDummyS.Item(ColCsv.CsvType)(dUpperLimitD)(1)
-            dColCsv(dUpperLimitD).Comment = dDummyS.Item(ColCsv.CsvType)(dUpperLimitD)(2)
+            ReDim Preserve dColCsv(dRowIdx)
+            dColCsv(dRowIdx).Id = dSubInfoData.Item(ColCsv.CsvType)(dRowIdx)(0)
+            dColCsv(dRowIdx).Name = dSubInfoData.Item(ColCsv.CsvType)(dRowIdx)(1)
+            dColCsv(dRowIdx).Comment = dSubInfoData.Item(ColCsv.CsvType)(dRowIdx)(2)
         Next
-        dUpperLimitS = UBound(dDummyS.Item(ColCodeCsv.CsvType))
-        For dUpperLimitD = 0 To dUpperLimitS
-            ReDim Preserve dColCodeCsv(dUpperLimitD)
-            dColCodeCsv(dUpperLimitD).ColId = dDummyS.Item(ColCodeCsv.CsvType)(dUpperLimitD)(0)
-            dColCodeCsv(dUpperLimitD).CodeId = dDummyS.Item(ColCodeCsv.CsvType)(dUpperLimitD)(1)
+        dUpperLimitS = UBound(dSubInfoData.Item(ColCodeCsv.CsvType))
+        For dRowIdx = 0 To dUpperLimitS
+            ReDim Preserve dColCodeCsv(dRowIdx)
+            dColCodeCsv(dRowIdx).ColId = dSubInfoData.Item(ColCodeCsv.CsvType)(dRowIdx)(0)
+            dColCodeCsv(dRowIdx).CodeId = dSubInfoData.Item(ColCodeCsv.CsvType)(dRowIdx)(1)
         Next
         ' Only the first four fields are copied, so the Schema column counted in TableCsv.ColCnt
         ' is not kept.
-        dUpperLimitS = UBound(dDummyS.Item(TableCsv.CsvType))
-        For dUpperLimitD = 0 To dUpperLimitS
-            ReDim Preserve dTableCsv(dUpperLimitD)
-            dTableCsv(dUpperLimitD).Id = dDummyS.Item(TableCsv.CsvType)(dUpperLimitD)(0)
-            dTableCsv(dUpperLimitD).Name = dDummyS.Item(TableCsv.CsvType)(dUpperLimitD)(1)
-            dTableCsv(dUpperLimitD).Comment = dDummyS.Item(TableCsv.CsvType)(dUpperLimitD)(2)
-            dTableCsv(dUpperLimitD).Tag = dDummyS.Item(TableCsv.CsvType)(dUpperLimitD)(3)
+        dUpperLimitS = UBound(dSubInfoData.Item(TableCsv.CsvType))
+        For dRowIdx = 0 To dUpperLimitS
+            ReDim Preserve dTableCsv(dRowIdx)
+            dTableCsv(dRowIdx).Id = dSubInfoData.Item(TableCsv.CsvType)(dRowIdx)(0)
+            dTableCsv(dRowIdx).Name = dSubInfoData.Item(TableCsv.CsvType)(dRowIdx)(1)
+            dTableCsv(dRowIdx).Comment = dSubInfoData.Item(TableCsv.CsvType)(dRowIdx)(2)
+            dTableCsv(dRowIdx).Tag = dSubInfoData.Item(TableCsv.CsvType)(dRowIdx)(3)
         Next
-        dUpperLimitS = UBound(dDummyS.Item(TableColCsv.CsvType))
-        For dUpperLimitD = 0 To dUpperLimitS
-            ReDim Preserve dTableColCsv(dUpperLimitD)
-            dTableColCsv(dUpperLimitD).TableId = dDummyS.Item(TableColCsv.CsvType)(dUpperLimitD)(0)
-            dTableColCsv(dUpperLimitD).Id = dDummyS.Item(TableColCsv.CsvType)(dUpperLimitD)(1)
-            dTableColCsv(dUpperLimitD).Name = dDummyS.Item(TableColCsv.CsvType)(dUpperLimitD)(2)
-            dTableColCsv(dUpperLimitD).Comment = dDummyS.Item(TableColCsv.CsvType)(dUpperLimitD)(3)
+        dUpperLimitS = UBound(dSubInfoData.Item(TableColCsv.CsvType))
+        For dRowIdx = 0 To dUpperLimitS
+            ReDim Preserve dTableColCsv(dRowIdx)
+            dTableColCsv(dRowIdx).TableId = dSubInfoData.Item(TableColCsv.CsvType)(dRowIdx)(0)
+            dTableColCsv(dRowIdx).Id = dSubInfoData.Item(TableColCsv.CsvType)(dRowIdx)(1)
+            dTableColCsv(dRowIdx).Name = dSubInfoData.Item(TableColCsv.CsvType)(dRowIdx)(2)
+            dTableColCsv(dRowIdx).Comment = dSubInfoData.Item(TableColCsv.CsvType)(dRowIdx)(3)
         Next
-        dUpperLimitS = UBound(dDummyS.Item(TableColCodeCsv.CsvType))
-        For dUpperLimitD = 0 To dUpperLimitS
-            ReDim Preserve dTableColCodeCsv(dUpperLimitD)
-            dTableColCodeCsv(dUpperLimitD).TableId = dDummyS.Item(TableColCodeCsv.CsvType)(dUpperLimitD)(0)
-            dTableColCodeCsv(dUpperLimitD).ColId = dDummyS.Item(TableColCodeCsv.CsvType)(dUpperLimitD)(1)
-            dTableColCodeCsv(dUpperLimitD).CodeId = dDummyS.Item(TableColCodeCsv.CsvType)(dUpperLimitD)(2)
+        dUpperLimitS = UBound(dSubInfoData.Item(TableColCodeCsv.CsvType))
+        For dRowIdx = 0 To dUpperLimitS
+            ReDim Preserve dTableColCodeCsv(dRowIdx)
+            dTableColCodeCsv(dRowIdx).TableId = dSubInfoData.Item(TableColCodeCsv.CsvType)(dRowIdx)(0)
+            dTableColCodeCsv(dRowIdx).ColId = dSubInfoData.Item(TableColCodeCsv.CsvType)(dRowIdx)(1)
+            dTableColCodeCsv(dRowIdx).CodeId = dSubInfoData.Item(TableColCodeCsv.CsvType)(dRowIdx)(2)
         Next
-        dUpperLimitS = UBound(dDummyS.Item(JoinColCsv.CsvType))
-        For dUpperLimitD = 0 To dUpperLimitS
-            ReDim Preserve dJoinColCsv(dUpperLimitD)
-            dJoinColCsv(dUpperLimitD).ColId = dDummyS.Item(JoinColCsv.CsvType)(dUpperLimitD)(0)
-            dJoinColCsv(dUpperLimitD).LinkTableId = dDummyS.Item(JoinColCsv.CsvType)(dUpperLimitD)(1)
+        dUpperLimitS = UBound(dSubInfoData.Item(JoinColCsv.CsvType))
+        For dRowIdx = 0 To dUpperLimitS
+            ReDim Preserve dJoinColCsv(dRowIdx)
+            dJoinColCsv(dRowIdx).ColId = dSubInfoData.Item(JoinColCsv.CsvType)(dRowIdx)(0)
+            dJoinColCsv(dRowIdx).LinkTableId = dSubInfoData.Item(JoinColCsv.CsvType)(dRowIdx)(1)
         Next
-        dUpperLimitS = UBound(dDummyS.Item(JoinTableColCsv.CsvType))
-        For dUpperLimitD = 0 To dUpperLimitS
-            ReDim Preserve dJoinTableColCsv(dUpperLimitD)
-            dJoinTableColCsv(dUpperLimitD).TableId = dDummyS.Item(JoinTableColCsv.CsvType)(dUpperLimitD)(0)
-            dJoinTableColCsv(dUpperLimitD).ColId = dDummyS.Item(JoinTableColCsv.CsvType)(dUpperLimitD)(1)
-            dJoinTableColCsv(dUpperLimitD).LinkTableId = dDummyS.Item(JoinTableColCsv.CsvType)(dUpperLimitD)(2)
+        dUpperLimitS = UBound(dSubInfoData.Item(JoinTableColCsv.CsvType))
+        For dRowIdx = 0 To dUpperLimitS
+            ReDim Preserve dJoinTableColCsv(dRowIdx)
+            dJoinTableColCsv(dRowIdx).TableId = dSubInfoData.Item(JoinTableColCsv.CsvType)(dRowIdx)(0)
+            dJoinTableColCsv(dRowIdx).ColId = dSubInfoData.Item(JoinTableColCsv.CsvType)(dRowIdx)(1)
+            dJoinTableColCsv(dRowIdx).LinkTableId = dSubInfoData.Item(JoinTableColCsv.CsvType)(dRowIdx)(2)
         Next
-        dUpperLimitS = UBound(dDummyS.Item(TriggerCsv.CsvType))
-        For dUpperLimitD = 0 To dUpperLimitS
-            ReDim Preserve dTriggerCsv(dUpperLimitD)
-            dTriggerCsv(dUpperLimitD).TableId = dDummyS.Item(TriggerCsv.CsvType)(dUpperLimitD)(0)
-            dTriggerCsv(dUpperLimitD).Id = dDummyS.Item(TriggerCsv.CsvType)(dUpperLimitD)(1)
-            dTriggerCsv(dUpperLimitD).Name = dDummyS.Item(TriggerCsv.CsvType)(dUpperLimitD)(2)
-            dTriggerCsv(dUpperLimitD).Comment = dDummyS.Item(TriggerCsv.CsvType)(dUpperLimitD)(3)
+        dUpperLimitS = UBound(dSubInfoData.Item(TriggerCsv.CsvType))
+        For dRowIdx = 0 To dUpperLimitS
+            ReDim Preserve dTriggerCsv(dRowIdx)
+            dTriggerCsv(dRowIdx).TableId = dSubInfoData.Item(TriggerCsv.CsvType)(dRowIdx)(0)
+            dTriggerCsv(dRowIdx).Id = dSubInfoData.Item(TriggerCsv.CsvType)(dRowIdx)(1)
+            dTriggerCsv(dRowIdx).Name = dSubInfoData.Item(TriggerCsv.CsvType)(dRowIdx)(2)
+            dTriggerCsv(dRowIdx).Comment = dSubInfoData.Item(TriggerCsv.CsvType)(dRowIdx)(3)
         Next
-        dUpperLimitS = UBound(dDummyS.Item(FuncProcCsv.CsvType))
-        For dUpperLimitD = 0 To dUpperLimitS
-            ReDim Preserve dFuncProcCsv(dUpperLimitD)
-            dFuncProcCsv(dUpperLimitD).Id = dDummyS.Item(FuncProcCsv.CsvType)(dUpperLimitD)(0)
-            dFuncProcCsv(dUpperLimitD).Name = dDummyS.Item(FuncProcCsv.CsvType)(dUpperLimitD)(1)
-            dFuncProcCsv(dUpperLimitD).Comment = dDummyS.Item(FuncProcCsv.CsvType)(dUpperLimitD)(2)
-            dFuncProcCsv(dUpperLimitD).Tag = dDummyS.Item(FuncProcCsv.CsvType)(dUpperLimitD)(3)
+        dUpperLimitS = UBound(dSubInfoData.Item(FuncProcCsv.CsvType))
+        For dRowIdx = 0 To dUpperLimitS
+            ReDim Preserve dFuncProcCsv(dRowIdx)
+            dFuncProcCsv(dRowIdx).Id = dSubInfoData.Item(FuncProcCsv.CsvType)(dRowIdx)(0)
+            dFuncProcCsv(dRowIdx).Name = dSubInfoData.Item(FuncProcCsv.CsvType)(dRowIdx)(1)
+            dFuncProcCsv(dRowIdx).Comment = dSubInfoData.Item(FuncProcCsv.CsvType)(dRowIdx)(2)
+            dFuncProcCsv(dRowIdx).Tag = dSubInfoData.Item(FuncProcCsv.CsvType)(dRowIdx)(3)
         Next
         ReDim dTableCsvOriginal(0)
         ' Structures are copied by value, so later edits to dTableCsv elements leave the snapshot
         ' unchanged. The last ReDim Preserve sets the snapshot length to that of the source.
-        For dUpperLimitD = 0 To UBound(dTableCsv)
-            ReDim Preserve dTableCsvOriginal(dUpperLimitD)
-            dTableCsvOriginal(dUpperLimitD) = dTableCsv(dUpperLimitD)
+        For dRowIdx = 0 To UBound(dTableCsv)
+            ReDim Preserve dTableCsvOriginal(dRowIdx)
+            dTableCsvOriginal(dRowIdx) = dTableCsv(dRowIdx)
         Next
         ReDim dTableColCsvOriginal(0)
-        For dUpperLimitD = 0 To UBound(dTableColCsv)
-            ReDim Preserve dTableColCsvOriginal(dUpperLimitD)
-            dTableColCsvOriginal(dUpperLimitD) = dTableColCsv(dUpperLimitD)
+        For dRowIdx = 0 To UBound(dTableColCsv)
+            ReDim Preserve dTableColCsvOriginal(dRowIdx)
+            dTableColCsvOriginal(dRowIdx) = dTableColCsv(dRowIdx)
         Next
         ' Whatever size this ReDim gives, the loop's final ReDim Preserve sets the length to that
         ' of dTriggerCsv.
         ReDim dTriggerCsvOriginal(dUpperLimitS)
-        For dUpperLimitD = 0 To UBound(dTriggerCsv)
-            ReDim Preserve dTriggerCsvOriginal(dUpperLimitD)
-            dTriggerCsvOriginal(dUpperLimitD) = dTriggerCsv(dUpperLimitD)
+        For dRowIdx = 0 To UBound(dTriggerCsv)
+            ReDim Preserve dTriggerCsvOriginal(dRowIdx)
+            dTriggerCsvOriginal(dRowIdx) = dTriggerCsv(dRowIdx)
         Next
         ReDim dFuncProcCsvOriginal(dUpperLimitS)
-        For dUpperLimitD = 0 To UBound(dFuncProcCsv)
-            ReDim Preserve dFuncProcCsvOriginal(dUpperLimitD)
-            dFuncProcCsvOriginal(dUpperLimitD) = dFuncProcCsv(dUpperLimitD)
+        For dRowIdx = 0 To UBound(dFuncProcCsv)
+            ReDim Preserve dFuncProcCsvOriginal(dRowIdx)
+            dFuncProcCsvOriginal(dRowIdx) = dFuncProcCsv(dRowIdx)
         Next
         ' Starts as an empty array. UpdObjectCsv hands it to the write routines.
         ReDim dErrorInfo(-1)
